@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On
+
+Module GGlobal
+    ''' <summary>
+    ''' Set by Init even after a failed step, so setup runs once.
+    ''' </summary>
+    Public InitOK As Boolean
+
+    '-- Error class
+    Public MMessage As GBasic.GMMessage
+    Public Config As GBasic.GConfig
+    Public MDB As GBasic.GMDB
+
+    Public MRideContract As GMRideContract
+
+    '-- Constants
+    Public Const CONTROL As Short = 1
+
+    Public GDCRI As GGDCRide
+
+    Public MHelp As New GBasic.GMHelp
+End Module
