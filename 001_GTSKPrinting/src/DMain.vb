@@ -1,9 +1,10 @@
 Imports GDevice
 Imports GUI
 Imports GBasic
+Imports GDeclaration = GDevice.GDeclaration
 
 Module DMain
-    Private Const MyDomain As GDeclaration.EUITSKPDomain = GDeclaration.EUITSKPDomain.EUITDTskPrinting
+    Private Const MyDomain As GDeclarationTSK.EUITSKPDomain = GDeclarationTSK.EUITSKPDomain.EUITDTskPrinting
     Public frmPrinting As frmGTSKPrinting
     Public TSK As GGTSKPrinting
     Public Config As New GBasic.GConfig

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Module GDeclaration
+Module GDeclarationTSK
 
 	''' <summary>
 	''' Values start at 0 and go up by one, so EUITDTskPrinting is 1.

@@ -65,15 +65,15 @@ Friend Class frmConfigureAndTest
         AddFieldText(42, 24, 1, 1, EFieldWritingDirection.ELeftRight, "3-5", EFieldStyle.ENormal)
         AddFieldText(50, 24, 1, 1, EFieldWritingDirection.ELeftRight, "4-6", EFieldStyle.ENormal)
 
-        AddFieldText(2, 30, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, 3), EFieldStyle.EBold)
-        AddFieldText(2, 35, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, 2), EFieldStyle.EUnderline)
-        AddFieldText(2, 40, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, 1), EFieldStyle.EReverse)
+        AddFieldText(2, 30, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, ELabel.EBold), EFieldStyle.EBold)
+        AddFieldText(2, 35, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, ELabel.EUnderline), EFieldStyle.EUnderline)
+        AddFieldText(2, 40, 1, 2, EFieldWritingDirection.ELeftRight, GGlobal.MMessage.FindMessage(0, ELabel.EReverse), EFieldStyle.EReverse)
         ' These four fields share one start point and differ only in direction, so the page shows
         ' a cross of text around it; the leading space keeps each text off that point.
         AddFieldText(40, 35, 1, 2, EFieldWritingDirection.ELeftRight, " " & GGlobal.MMessage.FindMessage(0, 4), EFieldStyle.ENormal)
         AddFieldText(40, 35, 1, 2, EFieldWritingDirection.ETopBottom, " " & GGlobal.MMessage.FindMessage(0, 6), EFieldStyle.ENormal)
-        AddFieldText(40, 35, 1, 2, EFieldWritingDirection.EBottomTop, " " & GGlobal.MMessage.FindMessage(0, 5), EFieldStyle.ENormal)
-        AddFieldText(40, 35, 1, 2, EFieldWritingDirection.ERightLeft, " " & GGlobal.MMessage.FindMessage(0, 7), EFieldStyle.ENormal)
+        AddFieldText(40, 35, 1, 2, EFieldWritingDirection.EBottomTop, " " & GGlobal.MMessage.FindMessage(0, ELabel.EBottomTop), EFieldStyle.ENormal)
+        AddFieldText(40, 35, 1, 2, EFieldWritingDirection.ERightLeft, " " & GGlobal.MMessage.FindMessage(0, ELabel.ERightLeft), EFieldStyle.ENormal)
 
         ' Only printing is guarded; building the fields above is not.
         Try

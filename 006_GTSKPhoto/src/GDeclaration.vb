@@ -1,7 +1,9 @@
 Imports GBasicCS
 
 Module GDeclaration
-	Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+	Sub Sleep(ByVal dwMilliseconds As Integer)
+		GBasicGBGlobal_definst.GB.FSystem.Sleep(dwMilliseconds)
+	End Sub
 
     Public Enum eState
         EStateInit

@@ -1,0 +1,46 @@
+''' <summary>
+''' A text value, with its SQL literal forms.
+''' </summary>
+Partial Public Class GBString
+
+    Public Value As String = ""
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal Value As String)
+        Me.Value = Value
+    End Sub
+
+    ''' <summary>
+    ''' Splits Value at the first Separator: Left gets what stands before it, Right what follows
+    ''' (all of Value and "" when the separator is absent).
+    ''' </summary>
+    Public Sub Separate(ByVal Separator As String, ByRef Left As String, ByRef Right As String, ByVal Compare As CompareMethod)
+        Dim Pos As Integer = InStr(1, Value, Separator, Compare)
+        If Pos = 0 Then
+            Left = Value
+            Right = ""
+        Else
+            Left = Mid(Value, 1, Pos - 1)
+            Right = Mid(Value, Pos + Len(Separator))
+        End If
+    End Sub
+
+    Public Function VBtoSQL() As String
+        Return VBtoSQL(Value)
+    End Function
+
+    Public Shared Function VBtoSQL(ByVal s As String) As String
+        Return "'" & Replace(If(s, ""), "'", "''") & "'"
+    End Function
+
+    ''' <summary>
+    ''' The comparison to append to a column name: ='x', or IS NULL for an empty value.
+    ''' </summary>
+    Public Function VBtoSQLEgal() As String
+        If Value = "" Then Return " IS NULL"
+        Return "=" & VBtoSQL()
+    End Function
+
+End Class

@@ -1,0 +1,39 @@
+''' <summary>
+''' One ticket code of a request.
+''' </summary>
+Public Class GRTicketCode
+
+    Public PermissionSerialNumber As String = ""
+    Public PermissionUPID As String = ""
+
+End Class
+
+''' <summary>
+''' The ticket codes of a request, numbered from 1.
+''' </summary>
+Public Class GCollectionGRTicketCode
+    Implements IEnumerable
+
+    Private ReadOnly m_Items As New List(Of GRTicketCode)
+
+    Public Sub Add(ByVal Item As GRTicketCode)
+        m_Items.Add(Item)
+    End Sub
+
+    Public ReadOnly Property Count() As Integer
+        Get
+            Return m_Items.Count
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As GRTicketCode
+        Get
+            Return m_Items(Index - 1)
+        End Get
+    End Property
+
+    Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+        Return m_Items.GetEnumerator()
+    End Function
+
+End Class

@@ -1,0 +1,204 @@
+''' <summary>
+''' One print request, kept as an ini-style file named by its keys (BuildFileName):
+''' [Request] with its values, [Field1]..[FieldN] the layout fields (FieldCount),
+''' [Ticket1]..[TicketN] the ticket codes (TicketCount), and [Trace] the lines of a request that
+''' keeps its own trace.
+''' </summary>
+Public Class GRequest
+
+    Public CashDeskCode As New GBString
+    Public Code As New GBString
+    Public LocalPrinterCode As Short
+    Public DistantPrinterCode As Short
+    Public CompanyCode As New GBString
+    Public MainTicketCode As New GBString
+    Public SerialNumber As New GBString
+    Public RequestType As GDeclaration.ERequestType
+    Public Status As GDeclaration.ERequestStatus
+    Public StatusText As String = ""
+    Public LogMessage As String = ""
+    Public Quantity As Integer
+    Public NumberOfPrinted As Integer
+    Public BatchNumOrder As Integer
+    Public BatchQuantity As Integer
+    Public EndBatch As Boolean
+    Public RTicketsCodes As New GCollectionGRTicketCode
+    Public PermissionsRawData As Object
+    Public PermissionRental As Object
+    Public TraceRequest As Boolean
+
+    Private m_Specimen As Boolean
+    Private ReadOnly m_Fields As New List(Of GRField)
+    Private m_FieldIndex As Integer
+    Private ReadOnly m_TraceData As New List(Of String)
+
+    Public ReadOnly Property IsSpecimen() As Boolean
+        Get
+            Return m_Specimen
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A duplicate's code is its original's code followed by "-D".
+    ''' </summary>
+    Public Function IsDuplicate() As Boolean
+        Return Code.Value.EndsWith("-D")
+    End Function
+
+    ''' <summary>
+    ''' The number the main ticket code ends with (0 when it ends with no digit).
+    ''' </summary>
+    Public Function GetControlNumber() As Integer
+        Dim Digits As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(MainTicketCode.Value, "\d+$")
+        If Not Digits.Success Then Return 0
+        Return CInt(Digits.Value)
+    End Function
+
+    Public Function BuildFileName() As String
+        Return CashDeskCode.Value & "_" & Code.Value & "_" & LocalPrinterCode & "_" & DistantPrinterCode & ".REQ"
+    End Function
+
+    Public Function GetFileName(ByVal SubDirectory As String) As String
+        Dim GB As GGBasic = (New GBGlobal).GB
+        Return GB.ConcatDirectoryFile(GB.ConcatDirectoryFile(GB.GLocalPath, SubDirectory), BuildFileName())
+    End Function
+
+    Public Function FindFirstField(ByRef Field As GRField) As Boolean
+        m_FieldIndex = 0
+        Return FindNextField(Field)
+    End Function
+
+    Public Function FindNextField(ByRef Field As GRField) As Boolean
+        If m_FieldIndex >= m_Fields.Count Then Return False
+        Field = m_Fields(m_FieldIndex)
+        m_FieldIndex += 1
+        Return True
+    End Function
+
+    Public Sub AddTraceData(ByVal Text As String)
+        m_TraceData.Add(Text)
+    End Sub
+
+    Public Function UpdateInProcess() As Boolean
+        Return Save(GetFileName("PRINT\INPROCESS"))
+    End Function
+
+    Public Sub DeleteInProcess()
+        File.Delete(GetFileName("PRINT\INPROCESS"))
+    End Sub
+
+    ''' <summary>
+    ''' Reads a request file; False when it is missing or holds no request code.
+    ''' </summary>
+    Friend Function Load(ByVal Path As String) As Boolean
+        Dim Config As New GConfig
+        Dim s As String = ""
+        If Not Config.Init(Path) OrElse Not Config.ReadString("Request", "Code", "", s, False) Then Return False
+        Code.Value = s
+        Config.ReadString("Request", "CashDeskCode", "", CashDeskCode.Value, False)
+        Config.ReadString("Request", "CompanyCode", "", CompanyCode.Value, False)
+        Config.ReadString("Request", "MainTicketCode", "", MainTicketCode.Value, False)
+        Config.ReadString("Request", "SerialNumber", "", SerialNumber.Value, False)
+        Config.ReadString("Request", "StatusText", "", StatusText, False)
+        Config.ReadString("Request", "LogMessage", "", LogMessage, False)
+        Config.ReadInteger("Request", "LocalPrinterCode", 0, LocalPrinterCode)
+        Config.ReadInteger("Request", "DistantPrinterCode", 0, DistantPrinterCode)
+        Dim n As Integer
+        Config.ReadLong("Request", "Type", 0, n) : RequestType = CType(n, GDeclaration.ERequestType)
+        Config.ReadLong("Request", "Status", 0, n) : Status = CType(n, GDeclaration.ERequestStatus)
+        Config.ReadLong("Request", "Quantity", 0, Quantity)
+        Config.ReadLong("Request", "NumberOfPrinted", 0, NumberOfPrinted)
+        Config.ReadLong("Request", "BatchNumOrder", 0, BatchNumOrder)
+        Config.ReadLong("Request", "BatchQuantity", 0, BatchQuantity)
+        Config.ReadBoolean("Request", "EndBatch", False, EndBatch)
+        Config.ReadBoolean("Request", "Specimen", False, m_Specimen)
+        Config.ReadLong("Request", "FieldCount", 0, n)
+        For i As Integer = 1 To n
+            Dim Field As New GRField
+            Dim Section As String = "Field" & i
+            Dim Number As Integer
+            Config.ReadLong(Section, "FieldType", 0, Number) : Field.FieldType = CType(Number, GDeclaration.EFieldType)
+            Config.ReadString(Section, "Info", "", Field.Info, False)
+            Config.ReadInteger(Section, "XPos", 0, Field.XPos)
+            Config.ReadInteger(Section, "YPos", 0, Field.YPos)
+            Config.ReadInteger(Section, "XDim", 0, Field.XDim)
+            Config.ReadInteger(Section, "YDim", 0, Field.YDim)
+            Config.ReadInteger(Section, "WritingDirection", 0, Field.WritingDirection)
+            Config.ReadInteger(Section, "Style", 0, Field.Style)
+            Config.ReadInteger(Section, "Format", 0, Field.Format)
+            Config.ReadLong(Section, "AutoIncr", 0, Field.AutoIncr)
+            m_Fields.Add(Field)
+        Next
+        Config.ReadLong("Request", "TicketCount", 0, n)
+        For i As Integer = 1 To n
+            Dim Ticket As New GRTicketCode
+            Config.ReadString("Ticket" & i, "PermissionSerialNumber", "", Ticket.PermissionSerialNumber, False)
+            Config.ReadString("Ticket" & i, "PermissionUPID", "", Ticket.PermissionUPID, False)
+            RTicketsCodes.Add(Ticket)
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Writes the request to Path; the trace lines go with it only while TraceRequest is set.
+    ''' </summary>
+    Public Function Save(ByVal Path As String) As Boolean
+        Dim Text As New System.Text.StringBuilder
+        Text.AppendLine("[Request]")
+        Text.AppendLine("Code=" & Code.Value)
+        Text.AppendLine("CashDeskCode=" & CashDeskCode.Value)
+        Text.AppendLine("CompanyCode=" & CompanyCode.Value)
+        Text.AppendLine("LocalPrinterCode=" & LocalPrinterCode)
+        Text.AppendLine("DistantPrinterCode=" & DistantPrinterCode)
+        Text.AppendLine("Type=" & CInt(RequestType))
+        Text.AppendLine("Status=" & CInt(Status))
+        Text.AppendLine("StatusText=" & StatusText)
+        Text.AppendLine("LogMessage=" & LogMessage)
+        Text.AppendLine("MainTicketCode=" & MainTicketCode.Value)
+        Text.AppendLine("SerialNumber=" & SerialNumber.Value)
+        Text.AppendLine("Quantity=" & Quantity)
+        Text.AppendLine("NumberOfPrinted=" & NumberOfPrinted)
+        Text.AppendLine("BatchNumOrder=" & BatchNumOrder)
+        Text.AppendLine("BatchQuantity=" & BatchQuantity)
+        Text.AppendLine("EndBatch=" & EndBatch)
+        Text.AppendLine("Specimen=" & m_Specimen)
+        Text.AppendLine("FieldCount=" & m_Fields.Count)
+        Text.AppendLine("TicketCount=" & If(RTicketsCodes Is Nothing, 0, RTicketsCodes.Count))
+        For i As Integer = 1 To m_Fields.Count
+            With m_Fields(i - 1)
+                Text.AppendLine("[Field" & i & "]")
+                Text.AppendLine("FieldType=" & CInt(.FieldType))
+                Text.AppendLine("Info=" & .Info)
+                Text.AppendLine("XPos=" & .XPos)
+                Text.AppendLine("YPos=" & .YPos)
+                Text.AppendLine("XDim=" & .XDim)
+                Text.AppendLine("YDim=" & .YDim)
+                Text.AppendLine("WritingDirection=" & .WritingDirection)
+                Text.AppendLine("Style=" & .Style)
+                Text.AppendLine("Format=" & .Format)
+                Text.AppendLine("AutoIncr=" & .AutoIncr)
+            End With
+        Next
+        If RTicketsCodes IsNot Nothing Then
+            For i As Integer = 1 To RTicketsCodes.Count
+                Text.AppendLine("[Ticket" & i & "]")
+                Text.AppendLine("PermissionSerialNumber=" & RTicketsCodes(i).PermissionSerialNumber)
+                Text.AppendLine("PermissionUPID=" & RTicketsCodes(i).PermissionUPID)
+            Next
+        End If
+        If TraceRequest Then
+            Text.AppendLine("[Trace]")
+            For i As Integer = 1 To m_TraceData.Count
+                Text.AppendLine("Line" & i & "=" & m_TraceData(i - 1))
+            Next
+        End If
+        Try
+            File.WriteAllText(Path, Text.ToString())
+            Return True
+        Catch ex As Exception
+            GGDevice.TracePrintEngine.Print(GBasicCS.TraceLevel.Error, "GRequest.Save {0}: {1}", Path, ex.Message)
+            Return False
+        End Try
+    End Function
+
+End Class
