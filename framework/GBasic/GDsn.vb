@@ -31,10 +31,6 @@ Public Class GDsn
         Return ReadLines().Exists(Function(l) l.Trim().Equals("[" & DSN & "]", StringComparison.OrdinalIgnoreCase))
     End Function
 
-    Public Function AddNew(Optional ByVal Flag As Boolean = False) As Boolean
-        Return Save(Flag)
-    End Function
-
     ' Registers the DSN, replacing an entry of the same name
     Public Function Save(Optional ByVal Flag As Boolean = False) As Boolean
         Try

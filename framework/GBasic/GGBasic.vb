@@ -2,8 +2,7 @@
 ''' The framework object: installation paths, workstation settings, the last error and the file
 ''' system helper. Everything comes from the tree named by the environment variable G7ROOT:
 ''' G7ROOT itself (GPath), G7ROOT\G7 (G7Path), G7ROOT\Local (GLocalPath), G7ROOT\Shared
-''' (GSharedPath), G7ROOT\G7\Help (GHelpPath); user, season and workstation key are read from
-''' GLocalPath\LocalIni\Workstation.INI.
+''' (GSharedPath); the workstation key is read from GLocalPath\LocalIni\Workstation.INI.
 ''' </summary>
 Partial Public Class GGBasic
 
@@ -60,34 +59,6 @@ Partial Public Class GGBasic
     Public ReadOnly Property GSharedPath() As String
         Get
             Return ConcatDirectoryFile(m_GPath, "Shared")
-        End Get
-    End Property
-
-    Public ReadOnly Property GHelpPath() As String
-        Get
-            Return ConcatDirectoryFile(G7Path, "Help")
-        End Get
-    End Property
-
-    Public ReadOnly Property GCurrentPath() As String
-        Get
-            Return Environment.CurrentDirectory
-        End Get
-    End Property
-
-    Public ReadOnly Property UserName() As String
-        Get
-            Dim s As String = ""
-            Settings.ReadString("Workstation", "User", "", s, False)
-            Return s
-        End Get
-    End Property
-
-    Public ReadOnly Property ActiveSeasonCode() As String
-        Get
-            Dim s As String = ""
-            Settings.ReadString("Season", "Code", "", s, False)
-            Return s
         End Get
     End Property
 

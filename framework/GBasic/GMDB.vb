@@ -1,6 +1,3 @@
-Imports System.Data
-Imports System.Data.Odbc
-
 Partial Public Module GDeclaration
     ' Kind of database behind a DSN; GMDB.BaseType hands it to the GBDate SQL literals.
     Public Enum EDBJob

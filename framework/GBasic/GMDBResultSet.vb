@@ -1,5 +1,3 @@
-Imports System.Data
-
 '----------------------------------------------------------------------------------------------
 ' GMDBResultSet : rows of a query, read forward with EOF/MoveNext (RDO style)
 '----------------------------------------------------------------------------------------------
@@ -26,10 +24,6 @@ Public Class GMDBResultSet
 
     Public Sub MoveNext()
         mRow += 1
-    End Sub
-
-    Public Sub MoveFirst()
-        mRow = 0
     End Sub
 
     Public Sub Close()

@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 ''' <summary>
 ''' A message catalogue: one SQLite file (table Message: Domain, Number, Text) read through the
 ''' ODBC driver SQLite3 without a DSN. Init loads every text; FindMessage answers "" for a

@@ -1,5 +1,3 @@
-Imports System.Xml.Serialization
-
 ''' <summary>
 ''' XML serialization of an object graph of one root type to and from a string.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports GDevice
-
 ''' <summary>
 ''' Creates printer drivers. A printer's type names its driver: the assembly file
 ''' (&lt;Assembly&gt;.dll) and the class, which takes the printer in its constructor. The assembly is

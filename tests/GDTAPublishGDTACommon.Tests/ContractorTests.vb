@@ -1,6 +1,3 @@
-Imports Xunit
-Imports LorvaNor
-
 Public Class ContractorTests
 
     <Fact> Public Sub RoundTripKeepsLanguagesCurrenciesSeasonAndLocations()
