@@ -86,8 +86,8 @@ Public Class GMDB
     Public Function ExecuteQueryWithResultNoNbr(ByVal SQL As String, ByRef Result As GMDBResultSet, ByVal ParamArray Values() As Object) As Boolean
         Try
             Dim Table As New DataTable
-            Using Reader As OdbcDataReader = NewCommand(SQL, Values).ExecuteReader()
-                Table.Load(Reader)
+            Using Adapter As New OdbcDataAdapter(NewCommand(SQL, Values))
+                Adapter.Fill(Table)
             End Using
             Result = New GMDBResultSet(Table)
             Return True

@@ -68,7 +68,7 @@ Public Class SD350Tests
 
     <Fact>
     Public Sub SamePhotoAgainReplacesTheRow()
-        File.WriteAllBytes(Photo & "ControlImport\" & NAME.Replace("ABC123", "REP1"), {1})
+        File.WriteAllBytes(Photo & "ControlImport\" & NAME.Replace("ABC123", "REP1"), New Byte(299) {})
         Assert.True(GGlobal.MIZ.InsertPhotos(Photo & "ControlImport", False))
         File.WriteAllBytes(Photo & "ControlImport\" & NAME.Replace("ABC123", "REP1"), {9, 9})
         Assert.True(GGlobal.MIZ.InsertPhotos(Photo & "ControlImport", False))
