@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A text value, with its SQL literal forms.
 ''' </summary>
-Partial Public Class GBString
+Public Class GBString
 
     Public Value As String = ""
 

@@ -8,13 +8,11 @@ namespace GBasicCS
     {
         Error = 1,
         Errors = Error,
-        Severe = 2,
         ExceptionCatch = 3,
         Warnings = 4,
         Init = 5,
         Normal = 6,
         Info = 7,
-        Information = Info,
         TRACE = 8,
         Trace1 = 9,
         Debug = 10,

@@ -86,34 +86,18 @@ Public Class GPrinter
 End Class
 
 ''' <summary>
-''' A kind of printer ([PrinterTypeN] of Printers.INI): Label, and the driver that runs it,
-''' Assembly (file name without .dll) and Class (full class name).
+''' A kind of printer ([PrinterTypeN] of Printers.INI): the driver that runs it, Assembly (file
+''' name without .dll) and Class (full class name).
 ''' </summary>
 Public Class GPrinterType
 
-    Private ReadOnly m_Code As Short
-    Private m_Label As String = ""
     Private m_AssemblyName As String = ""
     Private m_ClassName As String = ""
 
     Friend Sub New(ByVal Config As GConfig, ByVal Code As Short)
-        m_Code = Code
-        Config.ReadString("PrinterType" & Code, "Label", "", m_Label, False)
         Config.ReadString("PrinterType" & Code, "Assembly", "", m_AssemblyName, False)
         Config.ReadString("PrinterType" & Code, "Class", "", m_ClassName, False)
     End Sub
-
-    Public ReadOnly Property Code() As Short
-        Get
-            Return m_Code
-        End Get
-    End Property
-
-    Public ReadOnly Property Label() As String
-        Get
-            Return m_Label
-        End Get
-    End Property
 
     Public ReadOnly Property AssemblyName() As String
         Get

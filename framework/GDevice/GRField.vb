@@ -12,7 +12,5 @@ Public Class GRField
     Public YDim As Short
     Public WritingDirection As Short
     Public Style As Short
-    Public Format As Short
-    Public AutoIncr As Integer
 
 End Class

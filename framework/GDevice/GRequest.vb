@@ -125,8 +125,6 @@ Public Class GRequest
             Config.ReadInteger(Section, "YDim", 0, Field.YDim)
             Config.ReadInteger(Section, "WritingDirection", 0, Field.WritingDirection)
             Config.ReadInteger(Section, "Style", 0, Field.Style)
-            Config.ReadInteger(Section, "Format", 0, Field.Format)
-            Config.ReadLong(Section, "AutoIncr", 0, Field.AutoIncr)
             m_Fields.Add(Field)
         Next
         Config.ReadLong("Request", "TicketCount", 0, n)
@@ -175,8 +173,6 @@ Public Class GRequest
                 Text.AppendLine("YDim=" & .YDim)
                 Text.AppendLine("WritingDirection=" & .WritingDirection)
                 Text.AppendLine("Style=" & .Style)
-                Text.AppendLine("Format=" & .Format)
-                Text.AppendLine("AutoIncr=" & .AutoIncr)
             End With
         Next
         If RTicketsCodes IsNot Nothing Then

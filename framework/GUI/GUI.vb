@@ -1,4 +1,4 @@
-Partial Public Module GDeclaration
+Public Module GDeclaration
 
     ''' <summary>
     ''' Numbers of the global texts in G7Path\Message\GUI.mdb (domain 0).
