@@ -9,6 +9,7 @@ using Torvozo.CashDeskServices;
 using Torvozo.Helpers;
 using Torvozo.Internationalization;
 using Torvozo.Services;
+using LoginView = Torvozo.CashDeskServices.LoginView;
 using TorvoZo.Windows.Forms;
 
 namespace Torvozo.CashDeskApplication {

@@ -16,7 +16,6 @@ namespace Torvozo.CashDeskApplication
     using Torvozo.Services;
 
 using CrystalDecisions.CrystalReports.Engine;
-using CrystalDecisions.ReportSource;
 using CrystalDecisions.Shared;
 
     internal partial class CashDeskWindowManager : Torvozo.CashDeskPresentationLayer.CashDeskWindowManager

@@ -7,12 +7,12 @@ using TorvoZo.Resources.CashDeskServices;
 using TorvoZo.Windows.Forms;
 using Torvozo.Application;
 using Torvozo.CashDeskServices;
-using Torvozo.Classes;
 using Torvozo.CRMApplication;
 using Torvozo.Helpers;
 using Torvozo.Internationalization;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
+using LoginView = Torvozo.Services.LoginView;
 
 namespace Torvozo.CashDeskApplication
 {

@@ -11,7 +11,6 @@ using Torvozo.Internationalization;
 using TorvoZo.Windows.Forms;
 using Torvozo.Services;
 using Torvozo.Helpers;
-using TorvoZo.Windows.Forms.GridControls;
 
 namespace Torvozo.CashDeskApplication
 {

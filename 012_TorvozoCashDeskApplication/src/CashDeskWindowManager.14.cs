@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using System.Threading;
 using Torvozo.Internationalization;
 using Torvozo.Services;
+using LoginView = Torvozo.Services.LoginView;
 using Torvozo.PresentationLayer;
 using Torvozo.CashDeskServices;
 using Torvozo.CashDeskPresentationLayer;

@@ -13,8 +13,8 @@ using Torvozo.Helpers;
 using Torvozo.Internationalization;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
+using LoginView = Torvozo.CashDeskServices.LoginView;
 using TorvoZo.Windows.Forms;
-using TorvoZo.Windows.Forms.TouchControls;
 using CrystalDecisions.CrystalReports.Engine;
 using CrystalDecisions.Shared;
 
@@ -422,7 +422,7 @@ namespace Torvozo.CashDeskApplication
 				{
 					this.OnStandardMessageBoxRequired(standardMessageBoxEventArgs);
 
-					if (standardMessageBoxEventArgs.Result == StandardMessageBoxResult.No)
+					if (standardMessageBoxEventArgs.Result == StandardMessageBoxButtons.No)
 					{
 						_closingOrders = true;
 						return _closingOrders;

@@ -3,20 +3,19 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Reflection;
-using DevExpress.XtraEditors;
+using TorvoZo.Windows.Forms;
 
 using Torvozo.CRMApplication;
 using Torvozo.CashDeskPresentationLayer;
 using Torvozo.CashDeskServices;
 using Torvozo.Helpers;
-using Torvozo.Resources;
 using Torvozo.Services;
 using Torvozo.Application;
 using Torvozo.PresentationLayer;
 
 namespace Torvozo.CashDeskApplication
 {
-	internal class CashDeskWindowManager: Torvozo.CashDeskPresentationLayer.CashDeskWindowManager
+	internal partial class CashDeskWindowManager: Torvozo.CashDeskPresentationLayer.CashDeskWindowManager
 	{
 		#region Methods
 

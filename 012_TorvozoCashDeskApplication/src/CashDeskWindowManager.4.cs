@@ -9,8 +9,6 @@ using System.Security.Cryptography;
 
 using TorvoZo.Resources;
 using TorvoZo.Windows.Forms;
-using TorvoZo.Windows.Forms.TouchControls;
-using TorvoZo.Windows.Forms.CrystalReportControls;
 
 using Torvozo.Helpers;
 using Torvozo.Internationalization;
@@ -22,9 +20,6 @@ using Torvozo.CashDeskServices;
 using Torvozo.CRMApplication;
 using Torvozo.ConfiguratorApplication;
 
-using DevExpress.XtraGrid.Views.Grid;
-using DevExpress.XtraGrid.Columns;
-using DevExpress.XtraEditors.Repository;
 using System.Linq;
 
 #endregion Using

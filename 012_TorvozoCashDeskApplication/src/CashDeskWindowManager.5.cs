@@ -10,6 +10,7 @@ using Torvozo.Helpers;
 using Torvozo.Internationalization;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
+using LoginView = Torvozo.CashDeskServices.LoginView;
 using TorvoZo.Resources;
 using TorvoZo.Windows.Forms;
 
@@ -73,7 +74,7 @@ namespace Torvozo.CashDeskApplication
 			}
 		}
 
-		private static string FindMessage(LocalizationEnum localizationNumber)
+		private string FindMessage(LocalizationEnum localizationNumber)
 		{
 			return LocalizedText.MyInstance.GetLocalizedText(MyLocalization.MdbFileName, 0, (int)localizationNumber);
 		}

@@ -11,12 +11,8 @@ using Torvozo.Services;
 using TorvoZo.Windows.Forms;
 using Torvozo.Application;
 using Torvozo.Helpers;
-using Torvozo.CashDeskPresentationLayer.Controls;
-using DevExpress.XtraGrid.Columns;
-using DevExpress.XtraGrid.Views.Layout;
 using Torvozo.Internationalization;
 using Torvozo.CRMApplication;
-using TorvoZo.Windows.Forms.GridControls;
 using Torvozo.ConfiguratorApplication;
 
 #endregion

@@ -10,18 +10,14 @@ using System.Net.Mail;
 
 using System.Windows.Forms;
 
-using DevExpress.XtraGrid;
-using DevExpress.XtraGrid.Views.Grid;
-using DevExpress.Utils;
 using TorvoZo.Windows.Forms;
 using TorvoZo.Resources.CashDeskServices;
-using DevExpress.XtraEditors;
-using TorvoZo.Windows.Forms.GridControls;
 using Torvozo.CashDeskServices;
 using Torvozo.Helpers;
 using Torvozo.Internationalization;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
+using LoginView = Torvozo.CashDeskServices.LoginView;
 
 namespace Torvozo.CashDeskApplication
 {

@@ -11,6 +11,7 @@ using System.Windows.Forms;
 using TorvoZo.Windows.Forms;
 using Torvozo.Helpers;
 using Torvozo.Services;
+using LoginView = Torvozo.CashDeskServices.LoginView;
 using Torvozo.Internationalization;
 using Torvozo.CashDeskPresentationLayer;
 using Torvozo.CashDeskServices;
@@ -25,17 +26,14 @@ namespace Torvozo.CashDeskApplication
 		private const int _cLocalizationDomain = 0;
 		#region Date / Time modes
 
-		private enum DateMode { LowerLimit, UpperLimit, TranslatedDate }
-		private enum TimeMode { LowerLimit, UpperLimit, TranslatedTime }
-
 		/// <summary>
-		/// The date and time modes start in their translated variants rather than at either limit.
+		/// The modes start at today, now, no deposit, key card and no frontal feeding.
 		/// </summary>
-		private DateMode _dateMode = DateMode.TranslatedDate;
-		private TimeMode _timeMode = TimeMode.TranslatedTime;
-		DepositMode _depositMode = DepositMode.Managing;
-		TicketMediumTypeMode _ticketMediumTypeMode = TicketMediumTypeMode.Default;
-		FrontalFeedingMode _frontalFeedingMode = FrontalFeedingMode.Insert;
+		private DateMode _dateMode = DateMode.Today;
+		private TimeMode _timeMode = TimeMode.Now;
+		DepositMode _depositMode = DepositMode.None;
+		TicketMediumTypeMode _ticketMediumTypeMode = TicketMediumTypeMode.Keycard;
+		FrontalFeedingMode _frontalFeedingMode = FrontalFeedingMode.None;
 
 		#endregion Date / Time modes
 

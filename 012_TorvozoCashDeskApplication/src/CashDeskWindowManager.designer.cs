@@ -179,7 +179,9 @@ namespace Torvozo.CashDeskApplication
 			Tomorrow,
 			TomorrowAndBlocked,
 			SpecificDate,
-			SpecificDateAndBlocked
+			SpecificDateAndBlocked,
+			Hidden,
+			Tomorrow2
 		}
 
 		private enum DepositMode
@@ -270,6 +272,7 @@ namespace Torvozo.CashDeskApplication
 		private enum PreferredDataEnum
 		{
 			All = 0,
+			None = All,
 			Quantity = 0x0001,
 			Date = 0x0002,
 			B2CCustomer = 0x0004,
@@ -302,7 +305,8 @@ namespace Torvozo.CashDeskApplication
 		{
 			Now,
 			SpecificTime,
-			SpecificTimeAndBlocked
+			SpecificTimeAndBlocked,
+			Hidden
 		}
 	}
 }

@@ -12,6 +12,7 @@ namespace Torvozo.CashDeskApplication
 	using Torvozo.CashDeskServices;
 	using Torvozo.Internationalization;
 	using Torvozo.Services;
+	using LoginView = Torvozo.CashDeskServices.LoginView;
 	using TorvoZo.Windows.Forms;
 
 	public partial class CoderMaintenanceWindowManager : Torvozo.CashDeskPresentationLayer.CoderMaintenanceWindowManager
@@ -143,7 +144,7 @@ namespace Torvozo.CashDeskApplication
 					standardMessageBoxEventArgs.Parameters.Text = String.Format(Torvozo.Internationalization.LocalizedText.StringConcatenationBrackets, FindMessage(LocalizationEnum.FirmwaresUpdateConfirmation) + '\n', (String.Format(Torvozo.Internationalization.LocalizedText.StringConcatenationColon, FindMessage(LocalizationEnum.Firmware), openFileDialogEventArgs.FileName)));
 					standardMessageBoxEventArgs.Parameters.StandardMessageBoxButtons = StandardMessageBoxButtons.YesNo | StandardMessageBoxButtons.DefaultButton2;
 					this.OnStandardMessageBoxRequired(standardMessageBoxEventArgs);
-					if (standardMessageBoxEventArgs.Result == StandardMessageBoxResult.Yes)
+					if (standardMessageBoxEventArgs.Result == StandardMessageBoxButtons.Yes)
 					{
 						FirmwareUpdateView firmwareUpdateView = new FirmwareUpdateView();
 						firmwareUpdateView.Filename = openFileDialogEventArgs.FileName;

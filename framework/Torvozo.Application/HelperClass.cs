@@ -1,0 +1,109 @@
+using System;
+using System.Collections.Generic;
+using System.Net.Mail;
+using Torvozo.CashDeskServices;
+using Torvozo.Services;
+using TorvoZo.Windows.Forms;
+
+namespace Torvozo.Application
+{
+    /// <summary>
+    /// The message boxes of the applications, asked of the owning window manager (so that its
+    /// window shows them), and the data managers of the attribute editors.
+    /// </summary>
+    public static class HelperClass
+    {
+        private static StandardMessageBoxButtons Ask(WindowManager owner, StandardMessageBoxParameter parameters)
+        {
+            StandardMessageBoxEventArgs e = new StandardMessageBoxEventArgs(parameters);
+            owner.OnStandardMessageBoxRequired(e);
+            return e.Result;
+        }
+
+        private static StandardMessageBoxParameter Parameters(string text, string caption, StandardMessageBoxButtons buttons, StandardMessageBoxIcon icon)
+        {
+            return new StandardMessageBoxParameter { Text = text, Caption = caption ?? string.Empty, StandardMessageBoxButtons = buttons, StandardMessageBoxIcon = icon };
+        }
+
+        /// <summary>Shows the message of a refusal (or of an information when Value is true); nothing without a message.</summary>
+        public static void ShowValidationViewMessage(ValidationView validationView)
+        {
+            if (validationView != null && !string.IsNullOrEmpty(validationView.Message))
+                StandardMessageBox.Show(Parameters(validationView.Message, string.Empty, StandardMessageBoxButtons.OK, validationView.Value ? StandardMessageBoxIcon.Information : StandardMessageBoxIcon.Exclamation));
+        }
+
+        public static void ShowValidationViewMessage(WindowManager owner, ValidationView validationView)
+        {
+            ShowValidationViewMessage(owner, validationView, string.Empty);
+        }
+
+        /// <summary>The same, with a legend above the message.</summary>
+        public static void ShowValidationViewMessage(WindowManager owner, ValidationView validationView, string legend)
+        {
+            if (validationView == null || string.IsNullOrEmpty(validationView.Message))
+                return;
+            StandardMessageBoxParameter parameters = Parameters(validationView.Message, owner.TitleText, StandardMessageBoxButtons.OK, validationView.Value ? StandardMessageBoxIcon.Information : StandardMessageBoxIcon.Exclamation);
+            parameters.HeaderMessage = legend ?? string.Empty;
+            Ask(owner, parameters);
+        }
+
+        public static StandardMessageBoxButtons ShowQuestionMessageBox(WindowManager owner, string text, string caption)
+        {
+            return Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.YesNo, StandardMessageBoxIcon.Question));
+        }
+
+        /// <summary>A question answered by buttons of its own; returns the one chosen.</summary>
+        public static OneToOneRelationStruct ShowQuestionMessageBox(WindowManager owner, string text, string caption, List<OneToOneRelationStruct> buttons, OneToOneRelationStruct defaultButton)
+        {
+            StandardMessageBoxParameter parameters = Parameters(text, caption, StandardMessageBoxButtons.None, StandardMessageBoxIcon.Question);
+            parameters.CustomButtons = buttons;
+            parameters.DefaultCustomButton = defaultButton;
+            Ask(owner, parameters);
+            return parameters.CustomResult;
+        }
+
+        public static void ShowWarningMessageBox(WindowManager owner, string text, string caption)
+        {
+            Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Warning));
+        }
+
+        public static void ShowInformationMessageBox(WindowManager owner, string text, string caption)
+        {
+            Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Information));
+        }
+
+        /// <summary>The server must be named, the port 0 (default) or a port, the sender and feedback addresses well formed.</summary>
+        public static ValidationView ValidateEMailConfiguration(EMailConfigurationView configuration)
+        {
+            if (configuration == null || string.IsNullOrEmpty(configuration.SMTPServerAddress))
+                return new ValidationView(false, "The mail server is not configured.");
+            if (configuration.SMTPPortNumber < 0 || configuration.SMTPPortNumber > 65535)
+                return new ValidationView(false, "The port of the mail server is wrong.");
+            try
+            {
+                foreach (string address in new[] { configuration.ShipperAddress, configuration.FeedbackEMailAddress })
+                    if (!string.IsNullOrEmpty(address))
+                        new MailAddress(address);
+            }
+            catch (FormatException)
+            {
+                return new ValidationView(false, "An address of the mail configuration is malformed.");
+            }
+            return new ValidationView(true);
+        }
+
+        public static IMultilineStringDataControlManager GetMultilineStringAttributeTypeViewControlManager(MultilineStringAttributeTypeView attributeTypeView)
+        {
+            return new MultilineStringDataControlManager { Value = attributeTypeView.DefaultValue };
+        }
+
+        private class MultilineStringDataControlManager : IMultilineStringDataControlManager
+        {
+            public object Value { get; set; }
+
+            public void Dispose()
+            {
+            }
+        }
+    }
+}

@@ -1,0 +1,169 @@
+using System;
+using System.IO;
+using System.Linq;
+using Torvozo.CashDeskServices;
+using Torvozo.PresentationLayer;
+using Torvozo.Services;
+using TorvoZo.Windows.Forms;
+using CashDeskLoginView = Torvozo.CashDeskServices.LoginView;
+using LoginView = Torvozo.Services.LoginView;
+
+namespace Torvozo.CRMApplication
+{
+    /// <summary>
+    /// The customer side of the cash desk: rights, customers by card, and the letters of the
+    /// orders: a letter is the order's text written into Shared/Letters when the letter
+    /// configuration (LetterConfiguration of the server's data) asks for it.
+    /// </summary>
+    public static class CRMApplicationHelper
+    {
+        private static bool Allowed(LoginView login, string function)
+        {
+            return ApplicationServiceManager.MyInstance.IsFunctionAllowed(login, function).Value;
+        }
+
+        public static bool IsB2CCustomerObjectPadAllowed(LoginView login) { return Allowed(login, "B2CCustomerObjectPad"); }
+        public static bool IsB2CCustomerSelectionAllowed(LoginView login) { return Allowed(login, "B2CCustomerSelection"); }
+        public static bool IsGroupWizardAllowed(LoginView login) { return Allowed(login, "GroupWizard"); }
+        public static bool IsLetterConfigurationModificationAllowed(LoginView login) { return Allowed(login, "LetterConfiguration"); }
+        public static bool IsOrderObjectPadAllowed(LoginView login) { return Allowed(login, "OrderObjectPad"); }
+        public static bool IsOrderReportAllowed(LoginView login) { return Allowed(login, "OrderReport"); }
+
+        public static bool WarnIfNullOnB2CCustomerSelection(LoginView login)
+        {
+            return true;
+        }
+
+        public static string GetB2CCustomerIdFromCardId(LoginView login, string cardId)
+        {
+            B2CCustomerView customer = B2CCustomerServiceManager.MyInstance.GetB2CCustomers(null, null, null, null).FirstOrDefault(c => !string.IsNullOrEmpty(cardId) && c.CardId == cardId);
+            return customer == null ? null : customer.Id;
+        }
+
+        /// <summary>A card carries one customer: it may be given to this customer when no other one has it.</summary>
+        public static ValidationView ValidateCardForB2CCustomer(LoginView login, string cardId, string b2cCustomerId)
+        {
+            string owner = GetB2CCustomerIdFromCardId(login, cardId);
+            return owner == null || owner == b2cCustomerId ? new ValidationView(true) : new ValidationView(false, "This card belongs to another customer.");
+        }
+
+        public static ValidationView StopOrderCapture(LoginView login, string orderId)
+        {
+            return OrderServiceManager.MyInstance.GetOrder(null, orderId) == null ? new ValidationView(false, "The order is unknown.") : new ValidationView(true);
+        }
+
+        private static string Letters
+        {
+            get { return Path.Combine(Path.Combine(Environment.GetEnvironmentVariable("G7ROOT") ?? string.Empty, "Shared"), "Letters"); }
+        }
+
+        public static ValidationView ValidateManualLetterConfiguration()
+        {
+            return new ValidationView(true);
+        }
+
+        public static ValidationView ValidateAutomaticLetterConfiguration()
+        {
+            return new ValidationView(true);
+        }
+
+        public static void ShowLetterConfiguration(WindowManager owner)
+        {
+            Torvozo.Application.HelperClass.ShowInformationMessageBox(owner, "The letters are written into " + Letters + ".", owner.TitleText);
+        }
+
+        public static void ProduceLettersAfterEachProducedOrder(WindowManager owner, LoginView login, string orderId)
+        {
+            ProduceLettersAtOrdersProductionEnd(owner, login, new[] { orderId });
+        }
+
+        public static void ProduceLettersAtOrdersProductionEnd(WindowManager owner, LoginView login, string[] orderIds)
+        {
+            Directory.CreateDirectory(Letters);
+            foreach (string orderId in orderIds ?? new string[0])
+            {
+                OrderView order = OrderServiceManager.MyInstance.GetOrder(null, orderId);
+                if (order != null)
+                    File.WriteAllText(Path.Combine(Letters, order.Id + ".txt"), order.StringRepresentation + Environment.NewLine);
+            }
+        }
+    }
+
+    public class B2CCustomerListWindowManager : ListWindowManager
+    {
+        public B2CCustomerListWindowManager(LoginView login, object[] objects) : base("Customers", objects) { }
+    }
+
+    /// <summary>The pad of customers; the family chosen is the one of the customer chosen.</summary>
+    public class B2CCustomerObjectPadWindowManager : ObjectPadWindowManager
+    {
+        public B2CCustomerObjectPadWindowManager(LoginView login, bool cardCapture)
+            : this(B2CCustomerServiceManager.MyInstance.GetB2CCustomers(null, null, null, null))
+        {
+        }
+
+        protected B2CCustomerObjectPadWindowManager(B2CCustomerView[] customers) : base("Customers", customers)
+        {
+        }
+
+        /// <summary>A card read in the pad (none: the pad reads no card).</summary>
+        public string CapturedCardId { get; protected set; }
+
+        public string SelectedFamilyId
+        {
+            get
+            {
+                B2CCustomerView customer = SelectedIds == null || SelectedIds.Length == 0 ? null : B2CCustomerServiceManager.MyInstance.GetB2CCustomer(null, (string)SelectedIds[0]);
+                return customer == null ? null : customer.FamilyId;
+            }
+        }
+    }
+
+    public class B2CFamilyMembersObjectPadWindowManager : B2CCustomerObjectPadWindowManager
+    {
+        public B2CFamilyMembersObjectPadWindowManager(LoginView login, string familyId)
+            : base(B2CCustomerServiceManager.MyInstance.GetB2CCustomers(null, null, null, null).Where(c => c.FamilyId == familyId).ToArray())
+        {
+        }
+    }
+
+    /// <summary>The sheet of a customer.</summary>
+    public class B2CCustomerPropertySheetWindowManager : SecondaryWindowManager
+    {
+        public B2CCustomerPropertySheetWindowManager(CashDeskLoginView login, string b2cCustomerId)
+        {
+            B2CCustomerView customer = B2CCustomerServiceManager.MyInstance.GetB2CCustomer(login, b2cCustomerId);
+            TitleText = "Customer";
+            ControlHeader = customer == null ? string.Empty : customer.StringRepresentation;
+            DefinitionText = customer == null ? string.Empty : customer.Id;
+        }
+    }
+
+    public class OrderObjectPadWindowManager : ObjectPadWindowManager
+    {
+        public OrderObjectPadWindowManager(LoginView login) : base("Orders", OrderServiceManager.MyInstance.GetOrders(login, null)) { }
+
+        /// <summary>An order to capture into the transaction (none: the orders chosen are closed).</summary>
+        public object CapturingOrderId { get; protected set; }
+        public object[] MassOrderIds { get; protected set; }
+    }
+
+    public class PendingOrderObjectPadWindowManager : ObjectPadWindowManager
+    {
+        public PendingOrderObjectPadWindowManager(LoginView login) : this(login, TimeSpan.FromDays(1)) { }
+
+        /// <summary>The pending orders to produce within the deadline.</summary>
+        public PendingOrderObjectPadWindowManager(LoginView login, TimeSpan deadline)
+            : base("Pending orders", OrderServiceManager.MyInstance.GetOrders(login, "Pending").Where(o => o.ProductionDate <= DateTime.Now + deadline)) { }
+    }
+
+    public class ProducedOrderObjectPadWindowManager : ObjectPadWindowManager
+    {
+        public ProducedOrderObjectPadWindowManager(LoginView login) : base("Produced orders", OrderServiceManager.MyInstance.GetOrders(login, "Produced")) { }
+    }
+
+    public class LabelsOrderObjectPadWindowManager : ObjectPadWindowManager
+    {
+        public LabelsOrderObjectPadWindowManager(LoginView login) : base("Orders", OrderServiceManager.MyInstance.GetOrders(login, null)) { }
+    }
+}

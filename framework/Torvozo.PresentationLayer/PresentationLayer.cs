@@ -1,0 +1,160 @@
+using System;
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+using Torvozo.CashDeskPresentationLayer;
+using TorvoZo.Windows.Forms;
+
+namespace Torvozo.PresentationLayer
+{
+    /// <summary>A pick list: the objects listed, the one chosen.</summary>
+    public interface IListWindowManager : ISecondaryWindowManager
+    {
+        object[] Objects { get; }
+        object SelectedObject { get; set; }
+        DialogResult DialogResult { get; }
+    }
+
+    /// <summary>A pad of objects (related object = id, text = caption); the ids chosen.</summary>
+    public interface IObjectPadWindowManager : ISecondaryWindowManager
+    {
+        OneToOneRelationStruct[] PadObjects { get; }
+        object[] SelectedIds { get; set; }
+        DialogResult DialogResult { get; }
+    }
+
+    public static class PresentationLayerHelper
+    {
+        public static readonly Size cSecondaryWindowBigSize = new Size(760, 560);
+
+        public static void ShowStandardMessageBox(object owner, StandardMessageBoxEventArgs e)
+        {
+            e.Result = StandardMessageBox.Show(e.Parameters);
+        }
+
+        /// <summary>The window of a manager: its own form by the manager's type, else a window around the control.</summary>
+        public static Form CreateForm(ISecondaryWindowManager manager, Control control)
+        {
+            if (manager is OnLineConfigurationWindowManager)
+                return new FormOnLineConfiguration((OnLineConfigurationWindowManager)manager);
+            if (manager is LoginWindowManager)
+                return new FormLogin((LoginWindowManager)manager);
+            if (manager is IssuingConfigurationWindowManager)
+                return new FormIssuingConfiguration((IssuingConfigurationWindowManager)manager);
+            if (manager is SelectShiftWindowManager)
+                return new FormSelectShift((SelectShiftWindowManager)manager);
+            if (manager is ReportsWindowManager)
+                return new FormReports((ReportsWindowManager)manager);
+            if (manager is IObjectPadWindowManager)
+                return new ObjectPadForm(manager);
+            if (manager is IListWindowManager)
+                return new ListWindowForm((SecondaryWindowManager)manager);
+            return new SecondaryWindowForm((SecondaryWindowManager)manager, control);
+        }
+
+        /// <summary>Shows the window of the request modally.</summary>
+        public static void ShowSecondaryWindow(IWin32Window owner, SecondaryWindowEventArgs e)
+        {
+            using (Form form = CreateForm(e.Manager, e.Control))
+            {
+                form.ShowDialog(owner);
+                if (e.Control != null && e.Control.Parent != null)
+                    e.Control.Parent.Controls.Remove(e.Control);
+            }
+        }
+    }
+
+    /// <summary>A dialog around a content control (or the manager's texts alone), OK and Cancel.</summary>
+    public class SecondaryWindowForm : WindowManagerForm
+    {
+        public SecondaryWindowForm(SecondaryWindowManager manager, Control control) : base(manager)
+        {
+            if (control != null)
+            {
+                control.Dock = DockStyle.Fill;
+                Controls.Add(control);
+                control.BringToFront();
+            }
+            AcceptButton = AddButton("OK", delegate { CloseWith(DialogResult.OK); });
+            CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+        }
+    }
+
+    /// <summary>The pick list of a list window manager.</summary>
+    public class ListWindowForm : WindowManagerForm
+    {
+        public ListWindowForm(SecondaryWindowManager manager) : base(manager)
+        {
+            IListWindowManager list = (IListWindowManager)manager;
+            ListBox box = new ListBox { Dock = DockStyle.Fill, IntegralHeight = false, Font = new Font(Font.FontFamily, 14) };
+            box.Items.AddRange(list.Objects ?? new object[0]);
+            box.SelectedItem = list.SelectedObject;
+            Controls.Add(box);
+            box.BringToFront();
+            AcceptButton = AddButton("OK", delegate
+            {
+                list.SelectedObject = box.SelectedItem;
+                CloseWith(box.SelectedItem == null ? DialogResult.Cancel : DialogResult.OK);
+            });
+            CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+            box.DoubleClick += delegate { ((Button)AcceptButton).PerformClick(); };
+        }
+    }
+
+    /// <summary>The pad of an object pad manager: a big button per object; a button chooses its object.</summary>
+    public class ObjectPadForm : WindowManagerForm
+    {
+        public ObjectPadForm(object manager) : base((WindowManager)manager)
+        {
+            IObjectPadWindowManager pad = (IObjectPadWindowManager)manager;
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true, Padding = new Padding(8) };
+            foreach (OneToOneRelationStruct padObject in pad.PadObjects ?? new OneToOneRelationStruct[0])
+            {
+                object id = padObject.RelatedObject;
+                Button button = new Button { Text = padObject.Text, Size = new Size(160, 64) };
+                button.Click += delegate
+                {
+                    pad.SelectedIds = new[] { id };
+                    CloseWith(DialogResult.OK);
+                };
+                buttons.Controls.Add(button);
+            }
+            Controls.Add(buttons);
+            buttons.BringToFront();
+            CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+        }
+    }
+}
+
+namespace Torvozo.PresentationLayer
+{
+    /// <summary>A pad of views (their Id chosen, their text shown).</summary>
+    public class ObjectPadWindowManager : SecondaryWindowManager, IObjectPadWindowManager
+    {
+        public ObjectPadWindowManager(string title, System.Collections.Generic.IEnumerable<Torvozo.Services.BaseView> views)
+        {
+            TitleText = title;
+            ControlHeader = title;
+            PadObjects = views == null ? new OneToOneRelationStruct[0] : views.Select(v => new OneToOneRelationStruct(v.Id, v.StringRepresentation)).ToArray();
+            DialogResult = DialogResult.Cancel;
+        }
+
+        public OneToOneRelationStruct[] PadObjects { get; private set; }
+        public object[] SelectedIds { get; set; }
+    }
+
+    /// <summary>A pick list of objects.</summary>
+    public class ListWindowManager : SecondaryWindowManager, IListWindowManager
+    {
+        public ListWindowManager(string title, object[] objects)
+        {
+            TitleText = title;
+            ControlHeader = title;
+            Objects = objects;
+            DialogResult = DialogResult.Cancel;
+        }
+
+        public object[] Objects { get; private set; }
+        public object SelectedObject { get; set; }
+    }
+}
