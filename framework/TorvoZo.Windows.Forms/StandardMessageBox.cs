@@ -160,7 +160,7 @@ namespace TorvoZo.Windows.Forms
                         if ((parameters.StandardMessageBoxButtons & value) != value)
                             continue;
                         StandardMessageBoxButtons answer = value;
-                        Button button = new Button { Text = value.ToString() };
+                        Button button = new Button { Text = value == StandardMessageBoxButtons.OK ? "OK" : value.ToString() };
                         button.Click += delegate { result = answer; form.Close(); };
                         buttons.Add(button);
                         if (value == defaultButton)

@@ -42,7 +42,8 @@ namespace Torvozo.CashDeskPresentationLayer
 
             TableLayoutPanel cashDesk = Page("Cash desk");
             Control clientShortName = AddField(cashDesk, string.Empty, BindText("ClientShortName", false));
-            OnRefresh("ClientShortNameLabel", delegate { cashDesk.GetControlFromPosition(0, 0).Text = manager.ClientShortNameLabel; });
+            Control clientLabel = cashDesk.Controls[cashDesk.Controls.Count - 2];
+            OnRefresh("ClientShortNameLabel", delegate { clientLabel.Text = manager.ClientShortNameLabel; });
             Control clientUser = AddField(cashDesk, "Client user", BindText("ClientUserShortName", false));
             Control clientPassword = AddField(cashDesk, "Client password", BindText("ClientUserPassword", true));
             Control pointOfSale = AddField(cashDesk, "Point of sale", BindText("PointOfSaleShortName", false));
@@ -108,7 +109,7 @@ namespace Torvozo.CashDeskPresentationLayer
         private TableLayoutPanel Page(string text)
         {
             TabPage page = new TabPage(text);
-            TableLayoutPanel fields = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, AutoScroll = true, Padding = new Padding(8) };
+            TableLayoutPanel fields = new TableLayoutPanel { Dock = DockStyle.Top, AutoSize = true, ColumnCount = 2, Padding = new Padding(8) };
             page.Controls.Add(fields);
             _tabs.TabPages.Add(page);
             return fields;

@@ -195,10 +195,10 @@ namespace Torvozo.PresentationLayer
             Close();
         }
 
-        /// <summary>A panel of labelled fields, filling the window between header and buttons.</summary>
+        /// <summary>A panel of labelled fields below the header.</summary>
         protected TableLayoutPanel AddFields()
         {
-            TableLayoutPanel fields = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2, AutoScroll = true, Padding = new Padding(8) };
+            TableLayoutPanel fields = new TableLayoutPanel { Dock = DockStyle.Top, AutoSize = true, ColumnCount = 2, Padding = new Padding(8) };
             Controls.Add(fields);
             fields.BringToFront();
             return fields;

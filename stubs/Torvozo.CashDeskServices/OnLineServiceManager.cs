@@ -36,17 +36,17 @@ namespace Torvozo.CashDeskServices
             get { return Model.Rows("Server").FirstOrDefault() ?? new XElement("Server"); }
         }
 
-        /// <summary>The configuration this cash desk stored, or null before the first one.</summary>
+        /// <summary>The configuration this cash desk stored; before the first one, an empty standard configuration.</summary>
         public OnLineConfigurationView GetOnLineConfiguration()
         {
-            return Model.View<OnLineConfigurationView>(Model.Local("OnLineConfiguration"));
+            return Model.View<OnLineConfigurationView>(Model.Local("OnLineConfiguration")) ?? new OnLineConfigurationView { UseStandardConfiguration = true, StandardConfigurationTimeoutInSeconds = 30, ExtendedConfigurationTimeoutInSeconds = 30 };
         }
 
         /// <summary>The services stored with the configuration, else the server's.</summary>
         public OnLineServiceView[] GetOnLineServices(OnLineConfigurationView onLineConfiguration)
         {
             XElement stored = Model.Local("OnLineServices");
-            if (onLineConfiguration != null && stored != null)
+            if (stored != null)
                 return stored.Elements("OnLineService").Select(Model.View<OnLineServiceView>).ToArray();
             return Model.Views<OnLineServiceView>("OnLineService");
         }
