@@ -51,7 +51,7 @@ namespace Torvozo.CashDeskServices
         internal static TransactionView View(XElement row)
         {
             TransactionView transaction = Model.View<TransactionView>(row);
-            if (transaction != null)
+            if (transaction != null && !transaction.Closed)
                 transaction.Amount = Amount(transaction.Id);
             return transaction;
         }
