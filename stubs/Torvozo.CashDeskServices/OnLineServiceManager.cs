@@ -182,19 +182,20 @@ namespace Torvozo.CashDeskServices
         public CashDeskLoadingValidationView SetOnLineConfiguration(OnLineConfigurationView configuration, OnLineServiceView[] onLineServices)
         {
             OnLineConfigurationValidationView validation = ValidateOnLineConfiguration(configuration, onLineServices);
-            XElement previous = Model.Local("OnLineConfiguration");
-            XElement previousServices = Model.Local("OnLineServices");
-            XElement stored = Model.Element("OnLineConfiguration", configuration);
-            XElement services = new XElement("OnLineServices", (onLineServices ?? new OnLineServiceView[0]).Select(s => Model.Element("OnLineService", s)));
-            Model.SetLocal("OnLineConfiguration", stored);
-            Model.SetLocal("OnLineServices", services);
-            _restartNeeded = previous != null && (Connection(previous) != Connection(stored) || previousServices == null || previousServices.ToString() != services.ToString());
+            bool stored = Model.Local("OnLineConfiguration") != null;
+            OnLineConfigurationView previous = GetOnLineConfiguration();
+            string previousConnection = Connection(previous, GetOnLineServices(previous));
+            Model.SetLocal("OnLineConfiguration", Model.Element("OnLineConfiguration", configuration));
+            Model.SetLocal("OnLineServices", new XElement("OnLineServices", (onLineServices ?? new OnLineServiceView[0]).Select(s => Model.Element("OnLineService", s))));
+            _restartNeeded = stored && previousConnection != Connection(configuration, onLineServices);
             return new CashDeskLoadingValidationView { OnLineConfigurationValidation = validation.Value, Message = validation.Message };
         }
 
-        private static string Connection(XElement configuration)
+        private static string Connection(OnLineConfigurationView configuration, OnLineServiceView[] onLineServices)
         {
-            return string.Join("|", configuration.Attributes().Where(a => a.Name.LocalName.Contains("Configuration")).Select(a => a.ToString()).ToArray());
+            object[] connection = { configuration.UseStandardConfiguration, configuration.StandardConfigurationServer, configuration.StandardConfigurationPortNumber, configuration.StandardConfigurationUseSecuredProtocol,
+                configuration.UseExtendedConfiguration, configuration.ExtendedConfigurationServer, configuration.ExtendedConfigurationPortNumber, configuration.ExtendedConfigurationUseSecuredProtocol };
+            return string.Join("|", connection.Concat((onLineServices ?? new OnLineServiceView[0]).Select(s => (object)(s.Server + ":" + s.PortNumber + "/" + s.ServiceAddress + s.UseSecuredProtocol))).Select(Convert.ToString).ToArray());
         }
 
         public ValidationView IsRestartNeededAfterSetOnLineConfiguration()

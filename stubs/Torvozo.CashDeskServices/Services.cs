@@ -176,7 +176,8 @@ namespace Torvozo.Services
     /// <summary>
     /// The application's own service: its name, title, icons and copyright from the server's
     /// Application element (empty when not set), the software update it offers (UpdateVersion,
-    /// newer than the version installed here; UpdateRefusable false makes it mandatory) and the
+    /// newer than the version installed here, at first its Version; UpdateRefusable false makes
+    /// it mandatory) and the
     /// application rights (its Rights list).
     /// </summary>
     public class ApplicationServiceManager
@@ -221,7 +222,7 @@ namespace Torvozo.Services
         {
             get
             {
-                string installed = Model.Value(Model.Local("Installation"), "Version");
+                string installed = Model.Value(Model.Local("Installation"), "Version") ?? Setting("Version");
                 return string.IsNullOrEmpty(installed) ? Assembly.GetEntryAssembly().GetName().Version : new Version(installed);
             }
         }
