@@ -673,7 +673,7 @@ EdError:
 
     End Sub
 #End Region
-    Public Function EjectCard(Request As GDevice.GRequest) As Boolean
+    Public Function EjectCard(Request As GDevice.GRequest) As Boolean Implements GDevice.IPrinterReadPermission.EjectCard
         If Not OpenPortUpdateRequest(Request) Then Return False
         If GGlobal.bInitAfterError Then
             ReInitParameters()
@@ -735,7 +735,7 @@ EdError:
     ''' The serial number is read from the card. Non-card sources leave it empty, and the result is
     ''' True only when a serial number was found.
     ''' </summary>
-    Public Function GetSerialNumber(Request As GDevice.GRequest) As Boolean
+    Public Function GetSerialNumber(Request As GDevice.GRequest) As Boolean Implements GDevice.IPrinterReadPermission.GetSerialNumber
         ' Les données sont sur la piste magnétique.
 
         Request.SerialNumber.Value = ""

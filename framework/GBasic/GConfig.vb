@@ -6,6 +6,9 @@
 Public Class GConfig
 
     Private m_Path As String = ""
+    ' Asks that a missing file be created when written; every write here saves the whole file,
+    ' creating it, so the setting changes nothing.
+    Public bUseOpenFile As Boolean
     Private ReadOnly m_Sections As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
 
     Public Function Init(ByVal Path As String) As Boolean
@@ -91,6 +94,10 @@ Public Class GConfig
         Keys = New List(Of String)(Entries.Keys).ToArray()
         Values = New List(Of String)(Entries.Values).ToArray()
         Return True
+    End Function
+
+    Public Function WriteBoolean(ByVal Section As String, ByVal Key As String, ByVal Value As Boolean) As Boolean
+        Return WriteString(Section, Key, CStr(Value))
     End Function
 
     Public Function WriteString(ByVal Section As String, ByVal Key As String, ByVal Value As String) As Boolean

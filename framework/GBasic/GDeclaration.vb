@@ -4,4 +4,11 @@ Partial Public Module GDeclaration
         [Error] = 2
     End Enum
 
+    ''' <summary>
+    ''' Formats GGBasic.ConvertPicture writes.
+    ''' </summary>
+    Public Enum EPictureFormat
+        GBasic_BMPBinary = 1
+    End Enum
+
 End Module

@@ -13,6 +13,7 @@ Partial Public Class GGBasic
     End Enum
 
     Private m_Init As Boolean
+    Private m_Batch As Boolean
     Private m_GPath As String = ""
     ' Workstation settings (Workstation.INI), open to the other parts of this class.
     Friend Settings As New GConfig
@@ -33,6 +34,7 @@ Partial Public Class GGBasic
             Return False
         End If
         m_GPath = Root
+        m_Batch = bBatch
         Settings.Init(ConcatDirectoryFile(GLocalPath, "LocalIni\Workstation.INI"))
         m_Init = True
         Return True
@@ -85,10 +87,23 @@ Partial Public Class GGBasic
 
     ''' <summary>
     ''' Joins a folder and a relative path that may hold backslashes, with this system's separator.
+    ''' As on Windows, names are found whatever their case: a part of the path that does not exist
+    ''' as written takes the name of the entry that differs from it only in case.
     ''' </summary>
     Public Function ConcatDirectoryFile(ByVal Dir As String, ByVal File As String) As String
         Dim Sep As Char = System.IO.Path.DirectorySeparatorChar
-        Return System.IO.Path.Combine(Dir.Replace("\"c, Sep), File.Replace("\"c, Sep).TrimStart(Sep))
+        Dim Result As String = System.IO.Path.Combine(Dir.Replace("\"c, Sep), File.Replace("\"c, Sep).TrimStart(Sep))
+        Dim Found As String = If(Result.StartsWith(Sep), Sep.ToString(), "")
+        For Each Part As String In Result.Split(New Char() {Sep}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Name As String = System.IO.Path.Combine(Found, Part)
+            If Not System.IO.File.Exists(Name) AndAlso Not Directory.Exists(Name) AndAlso Directory.Exists(If(Found = "", ".", Found)) Then
+                For Each Entry As String In Directory.GetFileSystemEntries(If(Found = "", ".", Found))
+                    If String.Equals(System.IO.Path.GetFileName(Entry), Part, StringComparison.OrdinalIgnoreCase) Then Name = System.IO.Path.Combine(Found, System.IO.Path.GetFileName(Entry))
+                Next
+            End If
+            Found = Name
+        Next
+        Return Found
     End Function
 
     ''' <summary>

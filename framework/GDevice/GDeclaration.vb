@@ -33,6 +33,45 @@ Public Module GDeclaration
         CodeMainTicketCodeDuplicated = 9
         ReadingUPID = 10
         WritingUPID = 11
+        krPrinterNotOnLine = 12
+        krPlainPaper = 13
+        krUnsealedKeycard = 14
+        krHeadOverHeat = 15
+        krPaperSourceError = 16
+        krKeycardPresented = 17
+        krPaperSourceUnknown = 18
+        krReadingMediaError = 19
+        krMoneticProtocol = 20
+        CoverOpen = 21
+    End Enum
+
+    ''' <summary>
+    ''' Where the ticket or keycard comes from. Keycard sources: 2 back, 3 the card presented on
+    ''' the coder's reader (Up), 4 front, 9-11 tray 1-3, 20-23 trays 1/2, 1/3, 2/3 and 1/2/3 taken
+    ''' in turn. Paper sources: 1 and 32 back, 16 front, 12-14 tray 1-3, 15, 17, 18, 19 the tray
+    ''' pairs and all three.
+    ''' </summary>
+    Public Enum EPaperSource
+        ePaperSourceBW = 2
+        krPaperSourceUp = 3
+        ePaperSourceUP = krPaperSourceUp
+        ePaperSourceFR = 4
+        ePaperSourceLC1 = 9
+        ePaperSourceLC2 = 10
+        ePaperSourceLC3 = 11
+        ePaperSourceLC4 = 20
+        ePaperSourceLC6 = 22
+        ePaperSourceLC7 = 23
+    End Enum
+
+    ''' <summary>
+    ''' Electronic-purse operation of a CashLoad request.
+    ''' </summary>
+    Public Enum ERTRequestMoneticType
+        krMoneticInsert = 1
+        krMoneticRead = 2
+        krMoneticWrite = 3
+        krMoneticEject = 4
     End Enum
 
     Public Enum EFieldType

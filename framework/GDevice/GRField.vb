@@ -12,5 +12,23 @@ Public Class GRField
     Public YDim As Short
     Public WritingDirection As Short
     Public Style As Short
+    ' Added to a numeric Info for each ticket of the request already printed
+    Public AutoIncr As Integer
+
+    ''' <summary>
+    ''' The field's point in millimetres.
+    ''' </summary>
+    Public ReadOnly Property Location() As System.Drawing.PointF
+        Get
+            Return New System.Drawing.PointF(XPos, YPos)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Character height (YDim) and width (XDim) and the direction of a text field.
+    ''' </summary>
+    Public Function MakePrintTextParam() As GBasicCS.PrintTextParam
+        Return New GBasicCS.PrintTextParam With {.FontHeight = YDim, .FontWidth = XDim, .Rotation = WritingDirection}
+    End Function
 
 End Class

@@ -5,6 +5,9 @@ Public Class GRTicketCode
 
     Public PermissionSerialNumber As String = ""
     Public PermissionUPID As String = ""
+    ' The permission to encode: its ticket code and its last valid day (none when empty)
+    Public TicketCode As String = ""
+    Public ValidTo As String = ""
 
 End Class
 

@@ -26,6 +26,17 @@ Public Class GRequest
     Public PermissionsRawData As Object
     Public PermissionRental As Object
     Public TraceRequest As Boolean
+    Public PaperSource As GDeclaration.EPaperSource
+    Public Support As New GCodeAndCompany
+    Public PrintingFormatCode As New GBString
+    Public SerialNumberToCheck As New GBString
+    Public NumberOfRecycledKeycard As Integer
+    Public PersoClient As Object
+    Public BarcodeData As String = ""
+    Public MoneticFunction As GDeclaration.ERTRequestMoneticType
+    Public MoneticWithEject As Boolean
+    ' The electronic purse record read from or to be written to the keycard
+    Public MoneticData As String = ""
 
     Private m_Specimen As Boolean
     Private ReadOnly m_Fields As New List(Of GRField)
@@ -37,6 +48,34 @@ Public Class GRequest
             Return m_Specimen
         End Get
     End Property
+
+    Public ReadOnly Property NumberOfField() As Integer
+        Get
+            Return m_Fields.Count
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Paper tickets come from the paper sources 1, 12 to 19 and 32 (see EPaperSource).
+    ''' </summary>
+    Public Function IsPaper() As Boolean
+        Select Case PaperSource
+            Case 1, 12 To 19, 32
+                Return True
+        End Select
+        Return False
+    End Function
+
+    Public Function IsKeyCard() As Boolean
+        Return Not IsPaper()
+    End Function
+
+    ''' <summary>
+    ''' The keycard is presented on the coder's reader from outside (source Up).
+    ''' </summary>
+    Public Function IsKeycardExternal() As Boolean
+        Return PaperSource = GDeclaration.EPaperSource.krPaperSourceUp
+    End Function
 
     ''' <summary>
     ''' A duplicate's code is its original's code followed by "-D".
@@ -112,6 +151,19 @@ Public Class GRequest
         Config.ReadLong("Request", "BatchQuantity", 0, BatchQuantity)
         Config.ReadBoolean("Request", "EndBatch", False, EndBatch)
         Config.ReadBoolean("Request", "Specimen", False, m_Specimen)
+        Config.ReadLong("Request", "PaperSource", 0, n) : PaperSource = CType(n, GDeclaration.EPaperSource)
+        Config.ReadString("Request", "SupportCode", "", Support.Code, False)
+        Config.ReadString("Request", "SupportCompanyCode", "", Support.CompanyCode, False)
+        Config.ReadString("Request", "PrintingFormatCode", "", PrintingFormatCode.Value, False)
+        Config.ReadString("Request", "SerialNumberToCheck", "", SerialNumberToCheck.Value, False)
+        Config.ReadLong("Request", "NumberOfRecycledKeycard", 0, NumberOfRecycledKeycard)
+        If Config.ReadString("Request", "PersoClient", "", s, False) Then PersoClient = s
+        If Config.ReadString("Request", "PermissionsRawData", "", s, False) Then PermissionsRawData = s
+        If Config.ReadString("Request", "PermissionRental", "", s, False) Then PermissionRental = s
+        Config.ReadString("Request", "BarcodeData", "", BarcodeData, False)
+        Config.ReadLong("Request", "MoneticFunction", 0, n) : MoneticFunction = CType(n, GDeclaration.ERTRequestMoneticType)
+        Config.ReadBoolean("Request", "MoneticWithEject", False, MoneticWithEject)
+        Config.ReadString("Request", "MoneticData", "", MoneticData, False)
         Config.ReadLong("Request", "FieldCount", 0, n)
         For i As Integer = 1 To n
             Dim Field As New GRField
@@ -125,6 +177,7 @@ Public Class GRequest
             Config.ReadInteger(Section, "YDim", 0, Field.YDim)
             Config.ReadInteger(Section, "WritingDirection", 0, Field.WritingDirection)
             Config.ReadInteger(Section, "Style", 0, Field.Style)
+            Config.ReadLong(Section, "AutoIncr", 0, Field.AutoIncr)
             m_Fields.Add(Field)
         Next
         Config.ReadLong("Request", "TicketCount", 0, n)
@@ -132,6 +185,8 @@ Public Class GRequest
             Dim Ticket As New GRTicketCode
             Config.ReadString("Ticket" & i, "PermissionSerialNumber", "", Ticket.PermissionSerialNumber, False)
             Config.ReadString("Ticket" & i, "PermissionUPID", "", Ticket.PermissionUPID, False)
+            Config.ReadString("Ticket" & i, "TicketCode", "", Ticket.TicketCode, False)
+            Config.ReadString("Ticket" & i, "ValidTo", "", Ticket.ValidTo, False)
             RTicketsCodes.Add(Ticket)
         Next
         Return True
@@ -160,6 +215,19 @@ Public Class GRequest
         Text.AppendLine("BatchQuantity=" & BatchQuantity)
         Text.AppendLine("EndBatch=" & EndBatch)
         Text.AppendLine("Specimen=" & m_Specimen)
+        Text.AppendLine("PaperSource=" & CInt(PaperSource))
+        Text.AppendLine("SupportCode=" & Support.Code)
+        Text.AppendLine("SupportCompanyCode=" & Support.CompanyCode)
+        Text.AppendLine("PrintingFormatCode=" & PrintingFormatCode.Value)
+        Text.AppendLine("SerialNumberToCheck=" & SerialNumberToCheck.Value)
+        Text.AppendLine("NumberOfRecycledKeycard=" & NumberOfRecycledKeycard)
+        If PersoClient IsNot Nothing Then Text.AppendLine("PersoClient=" & CStr(PersoClient))
+        If PermissionsRawData IsNot Nothing Then Text.AppendLine("PermissionsRawData=" & CStr(PermissionsRawData))
+        If PermissionRental IsNot Nothing Then Text.AppendLine("PermissionRental=" & CStr(PermissionRental))
+        Text.AppendLine("BarcodeData=" & BarcodeData)
+        Text.AppendLine("MoneticFunction=" & CInt(MoneticFunction))
+        Text.AppendLine("MoneticWithEject=" & MoneticWithEject)
+        Text.AppendLine("MoneticData=" & MoneticData)
         Text.AppendLine("FieldCount=" & m_Fields.Count)
         Text.AppendLine("TicketCount=" & If(RTicketsCodes Is Nothing, 0, RTicketsCodes.Count))
         For i As Integer = 1 To m_Fields.Count
@@ -173,6 +241,7 @@ Public Class GRequest
                 Text.AppendLine("YDim=" & .YDim)
                 Text.AppendLine("WritingDirection=" & .WritingDirection)
                 Text.AppendLine("Style=" & .Style)
+                Text.AppendLine("AutoIncr=" & .AutoIncr)
             End With
         Next
         If RTicketsCodes IsNot Nothing Then
@@ -180,6 +249,8 @@ Public Class GRequest
                 Text.AppendLine("[Ticket" & i & "]")
                 Text.AppendLine("PermissionSerialNumber=" & RTicketsCodes(i).PermissionSerialNumber)
                 Text.AppendLine("PermissionUPID=" & RTicketsCodes(i).PermissionUPID)
+                Text.AppendLine("TicketCode=" & RTicketsCodes(i).TicketCode)
+                Text.AppendLine("ValidTo=" & RTicketsCodes(i).ValidTo)
             Next
         End If
         If TraceRequest Then

@@ -60,6 +60,17 @@ Public Class GGSDControl
             Return mCommonConfig
         End Get
     End Property
+
+    ' Splits a printed keycard number TTT-NNNNNNNNNN-K into its card type and card number and
+    ' checks its Luhn key K
+    Public Shared Function CheckSerialNumber(ByVal SerialNumber As String, ByRef CardType As String, ByRef CardNumber As String, ByRef CardTypeCode As Integer) As Boolean
+        Dim Parts() As String = SerialNumber.Trim().Split("-"c)
+        If Parts.Length <> 3 OrElse Not IsNumeric(Parts(0)) OrElse Not IsNumeric(Parts(1)) OrElse Parts(0).Length > 3 Then Return False
+        CardType = Parts(0)
+        CardNumber = Parts(1)
+        CardTypeCode = CInt(Parts(0))
+        Return GGBasic.FormatSerialNumberWithLuhnKey(CardType.PadLeft(3, "0"c) & CardNumber, True).EndsWith("-" & Parts(2))
+    End Function
 End Class
 
 Public Class GSDCommonConfig

@@ -5,6 +5,9 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EcmdClose = 0
+        EGGOK = 1
+        EGGCancel = 2
+        EGGClear = 3
     End Enum
 
 End Module
