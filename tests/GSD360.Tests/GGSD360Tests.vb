@@ -50,14 +50,19 @@ Public Class GGSD360Tests
     End Sub
 
     <Fact>
-    Public Sub TrayCardIsEncodedPrintedWithItsNumbersAndEjected()
+    Public Sub TrayCardIsEncodedPrintedWithItsNumbersAndTheNextOneEjected()
         Dim Edit As GRequest = Coder.Request("E1", "PaperSource=9", "MainTicketCode=T2", "PrintingFormatCode=F1", "FieldCount=2", "[Field1]", "FieldType=1", "Info=Day pass", "XPos=5", "YPos=10", "XDim=2", "YDim=3", "[Field2]", "FieldType=11", "XPos=5", "YPos=20", "XDim=2", "YDim=2")
         Assert.Equal(ERequestStatus.krSuccess, Driver.Edit(Edit, ""))
         Assert.Equal(1, Edit.NumberOfPrinted)
         Dim Printed As String = File.ReadAllText(Assert.Single(Directory.GetFiles(Coder.Output, "card-*" & Edit.SerialNumber.Value & ".txt")))
         Assert.Contains("text ""Day pass"" at 5,10 mm height 3", Printed)
         Assert.Contains("text """ & GBasic.GGBasic.FormatSerialNumberWithLuhnKey(Edit.SerialNumber.Value, True) & ".1"" at 5,20", Printed)
-        Assert.Contains("ejected card " & Edit.SerialNumber.Value, File.ReadAllText(Path.Combine(Coder.Output, "CO370.log")))
+        Dim Log As String = Path.Combine(Coder.Output, "CO370.log")
+        Assert.Contains("ejected card " & Edit.SerialNumber.Value, File.ReadAllText(Log))
+        ' PreInsert fed the next card of the tray: EjectCard takes it out
+        Dim Ejected As Integer = File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length
+        Assert.True(CType(Driver, IPrinterReadPermission).EjectCard(Coder.Request("E3", "PaperSource=9")))
+        Assert.Equal(Ejected + 1, File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length)
     End Sub
 
     <Fact>
@@ -114,15 +119,15 @@ Public Class GGSD360Tests
                                    Click.Stop()
                                    Dim Dialog As Windows.Forms.Form = Windows.Forms.Application.OpenForms(Windows.Forms.Application.OpenForms.Count - 1)
                                    CType(Dialog.Controls.Find("chkRecycleBack", True)(0), Windows.Forms.CheckBox).Checked = True
-                                   CType(Dialog.Controls.Find("chkPreInsert", True)(0), Windows.Forms.CheckBox).Checked = False
+                                   CType(Dialog.Controls.Find("chkDeleteExpiredLevels", True)(0), Windows.Forms.CheckBox).Checked = False
                                    CType(Dialog.Controls.Find("cmdOK", True)(0), Windows.Forms.Button).PerformClick()
                                End Sub
         Click.Start()
         Driver.ConfigureAndTest()
         Dim Ini As String = File.ReadAllText(Path.Combine(Coder.Root, "Local", "LocalIni", "2425", "GSD360.ini"))
         Assert.Contains("RecycleBack=True", Ini)
-        Assert.Contains("PreInsert=False", Ini)
-        Assert.Contains("DeleteExpiredLevels=True", Ini)
+        Assert.Contains("DeleteExpiredLevels=False", Ini)
+        Assert.Contains("PreInsert=True", Ini)
     End Sub
 
 End Class
