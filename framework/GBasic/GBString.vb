@@ -43,4 +43,29 @@ Public Class GBString
         Return "=" & VBtoSQL()
     End Function
 
+    ''' <summary>
+    ''' The comparison to append to a column name: &lt;&gt;'x', or IS NOT NULL for an empty value.
+    ''' </summary>
+    Public Function VBtoSQLDiff() As String
+        If Value = "" Then Return " IS NOT NULL"
+        Return "<>" & VBtoSQL()
+    End Function
+
+    ''' <summary>
+    ''' Value as a quoted LIKE pattern: the user's wildcards * and ? become SQL's % and _, or stay
+    ''' as they are for a report selection formula.
+    ''' </summary>
+    Public Function TranslateLikeCriteria(ByVal bReportFormula As Boolean) As String
+        If bReportFormula Then Return VBtoSQL()
+        Return VBtoSQL(Value.Replace("*", "%").Replace("?", "_"))
+    End Function
+
+    ''' <summary>
+    ''' Loads a database value, or the column that holds it; NULL gives "".
+    ''' </summary>
+    Public Sub SQLToVB(ByVal Source As Object)
+        If TypeOf Source Is GMDBColumn Then Source = CType(Source, GMDBColumn).Value
+        Value = If(Source Is Nothing OrElse IsDBNull(Source), "", Convert.ToString(Source))
+    End Sub
+
 End Class

@@ -71,6 +71,26 @@ Partial Public Class GGBasic
         Key = New GBString(s)
     End Function
 
+    ''' <summary>
+    ''' The database user and password of this workstation ([Database] UserName, Password), for
+    ''' the connect strings of the reports; "" when none is set.
+    ''' </summary>
+    Public ReadOnly Property UserName() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "UserName", "", Value, False)
+            Return Value
+        End Get
+    End Property
+
+    Public ReadOnly Property Password() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "Password", "", Value, False)
+            Return Value
+        End Get
+    End Property
+
     Public ReadOnly Property [Error]() As GError
         Get
             Return m_Error

@@ -66,9 +66,10 @@ Public Class GMDB
         End Try
     End Function
 
-    Public Function ExecuteQuery(ByVal SQL As String) As Boolean
+    ' Values fill the ? markers of SQL in order.
+    Public Function ExecuteQuery(ByVal SQL As String, ByVal ParamArray Values() As Object) As Boolean
         Try
-            NewCommand(SQL).ExecuteNonQuery()
+            NewCommand(SQL, Values).ExecuteNonQuery()
             Return True
         Catch ex As Exception
             SetError(ex, "ExecuteQuery", SQL)

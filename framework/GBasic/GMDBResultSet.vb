@@ -26,6 +26,10 @@ Public Class GMDBResultSet
         mRow += 1
     End Sub
 
+    Public Sub MoveFirst()
+        mRow = 0
+    End Sub
+
     Public Sub Close()
         mTable.Dispose()
     End Sub

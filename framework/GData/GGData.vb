@@ -1,6 +1,7 @@
 '----------------------------------------------------------------------------------------------
-' GDGlobal / GGData : the general data of the installation (company, shared folder), read from
-' the general database <GPath>\DB\GData.mdb through the DSN "GData".
+' GDGlobal / GGData : the general data of the installation (companies, cashiers and their rights,
+' payment types, contract customers, units, tickets, shared folder), read from the general
+' database <GPath>\DB\GData.mdb through the DSN "GData".
 '----------------------------------------------------------------------------------------------
 Public Class GDGlobal
     Private Shared mGD As New GGData
@@ -16,24 +17,29 @@ Public Class GGData
 
     Public Const DSN_GDATA As String = "GData"
 
-    Private MDB As GMDB
+    Friend MDB As GMDB
     Private mCompanyCode As New GBString
+    Private mGDConfig As New GDConfig
 
-    ' Opens the general database and loads the installation's company
+    ' Starts the framework, opens the general database and loads the installation's settings
     Public Function Init() As Boolean
         If Not MDB Is Nothing Then Return True
         Dim GB As GGBasic = (New GBGlobal).GB
+        If Not GB.Init(True) Then Return False
         Dim Dsn As New GDsn
         Dsn.InitAccess(DSN_GDATA, GB.GPath & "\DB\GData.mdb")
         If Not Dsn.Save(False) Then Return False
 
         MDB = New GMDB
         Dim RS As GMDBResultSet = Nothing
-        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode FROM GDConfig", RS) Then
+        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code FROM GDConfig", RS) Then
             MDB = Nothing
             Return False
         End If
-        If Not RS.EOF Then mCompanyCode.Value = Convert.ToString(RS.rdoColumns("CompanyCode").Value)
+        If Not RS.EOF Then
+            mCompanyCode.Value = Convert.ToString(RS.rdoColumns("CompanyCode").Value)
+            mGDConfig.TermPayment_Code.SQLToVB(RS.rdoColumns("TermPayment_Code"))
+        End If
         RS.Close()
         Return True
     End Function
@@ -45,9 +51,27 @@ Public Class GGData
         End If
     End Sub
 
+    Public ReadOnly Property DSN() As String
+        Get
+            Return DSN_GDATA
+        End Get
+    End Property
+
+    Public ReadOnly Property [Error]() As GError
+        Get
+            Return (New GBGlobal).GB.Error
+        End Get
+    End Property
+
     Public ReadOnly Property CompanyCode() As GBString
         Get
             Return mCompanyCode
+        End Get
+    End Property
+
+    Public ReadOnly Property GDConfig() As GDConfig
+        Get
+            Return mGDConfig
         End Get
     End Property
 
@@ -56,4 +80,83 @@ Public Class GGData
             Return (New GBGlobal).GB.GSharedPath
         End Get
     End Property
+
+    Public ReadOnly Property NumberOfCompany() As Integer
+        Get
+            Dim RS As GMDBResultSet = Nothing
+            Dim Count As Integer = 0
+            MDB.ExecuteQueryWithResult("SELECT Code FROM Company", RS, Count)
+            Return Count
+        End Get
+    End Property
+
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef Result As GMDBResultSet, ByRef nbr As Integer) As Boolean
+        Return MDB.ExecuteQueryWithResult(SQL, Result, nbr)
+    End Function
+
+    ' The first row that SQL selects with Values, or Nothing
+    Friend Function FindRow(ByVal SQL As String, ByVal ParamArray Values() As Object) As GMDBResultSet
+        Dim RS As GMDBResultSet = Nothing
+        If MDB Is Nothing OrElse Not MDB.ExecuteQueryWithResultNoNbr(SQL, RS, Values) OrElse RS.EOF Then Return Nothing
+        Return RS
+    End Function
+
+    Public Function FindCompany(ByVal Code As GBString, ByRef Company As GCompany) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name FROM Company WHERE Code=?", Code.Value)
+        If RS Is Nothing Then Return False
+        Company.Code.SQLToVB(RS.rdoColumns("Code"))
+        Company.Name.SQLToVB(RS.rdoColumns("Name"))
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Checks the user's code and password in the company and loads the cashier with its rights;
+    ''' the cash desk is left as it is (the caller works without one).
+    ''' </summary>
+    Public Function Connect(ByVal CompanyCode As GBString, ByVal UserCode As GBString, ByVal Password As GBString, ByVal bCashDesk As Boolean, ByRef Cashier As GCashier, ByRef CashDesk As GCashDesk) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name FROM Cashier WHERE CompanyCode=? AND Code=? AND Password=?", CompanyCode.Value, UserCode.Value, Password.Value)
+        If RS Is Nothing Then
+            Me.Error.InitWithString("Unknown user or wrong password", EErrorLevel.Error, "GGData", "Connect", UserCode.Value, "", 0)
+            Return False
+        End If
+        Cashier.Code.SQLToVB(RS.rdoColumns("Code"))
+        Cashier.Name.SQLToVB(RS.rdoColumns("Name"))
+        Cashier.Rights.Clear()
+        If MDB.ExecuteQueryWithResultNoNbr("SELECT RightCode FROM CashierRight WHERE CompanyCode=? AND CashierCode=?", RS, CompanyCode.Value, UserCode.Value) Then
+            Do Until RS.EOF
+                Cashier.Rights.Add(Convert.ToString(RS.rdoColumns("RightCode").Value))
+                RS.MoveNext()
+            Loop
+        End If
+        Return True
+    End Function
+
+    Public Function FindPaymentType(ByVal Code As GBString, ByRef PaymentType As GPaymentType) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Label FROM PaymentType WHERE Code=?", Code.Value)
+        If RS Is Nothing Then Return False
+        PaymentType.Code.Value = Code.Value
+        PaymentType.Label.SQLToVB(RS.rdoColumns("Label"))
+        Return True
+    End Function
+
+    Public Function FindContractCustomer(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Customer As GContractCustomer) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Name FROM ContractCustomer WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then Return False
+        Customer.Code.Value = Code.Value
+        Customer.Name.SQLToVB(RS.rdoColumns("Name"))
+        Return True
+    End Function
+
+    Public Function FindUnit(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Unit As GUnit) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT NumberOfRefUnit FROM Unit WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then Return False
+        Unit.Code.Value = Code.Value
+        Unit.NumberOfRefUnit.Value = Convert.ToDouble(RS.rdoColumns("NumberOfRefUnit").Value)
+        Return True
+    End Function
+End Class
+
+' General settings of the installation (table GDConfig)
+Public Class GDConfig
+    Public ReadOnly TermPayment_Code As New GBString
 End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Holder of the rights and services framework (GSafe).
+''' </summary>
+Public Class GSGlobal
+End Class

@@ -1,0 +1,5 @@
+''' <summary>
+''' Holder of the sales framework (GSale).
+''' </summary>
+Public Class GSLGlobal
+End Class

@@ -1,0 +1,117 @@
+''' <summary>
+''' A report to run, set up the way the report control of the forms was: file, ODBC connect string,
+''' selection formula, formulas ("Name='text'") and sort fields ("{Table.Field}+" or "-") by slot,
+''' destination; setting Action to 1 runs it through the report engine, to a preview window or to
+''' the printer.
+''' </summary>
+Public Class GReportDoc
+
+    Private mFormulas As New SortedDictionary(Of Integer, String)
+    Private mSortFields As New SortedDictionary(Of Integer, String)
+    Private mAction As Integer
+
+    Public ReportFileName As String = ""
+    Public Connect As String = ""
+    Public SelectionFormula As String = ""
+    Public WindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Normal
+    Public Destination As GReportViewer.DestinationEnum
+
+    Public Sub Reset()
+        mFormulas.Clear()
+        mSortFields.Clear()
+        ReportFileName = ""
+        Connect = ""
+        SelectionFormula = ""
+        WindowState = System.Windows.Forms.FormWindowState.Normal
+        Destination = GReportViewer.DestinationEnum.RptToWindow
+    End Sub
+
+    Public Property FFormulas(ByVal Index As Integer) As String
+        Get
+            Dim Value As String = ""
+            mFormulas.TryGetValue(Index, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As String)
+            mFormulas(Index) = Value
+        End Set
+    End Property
+
+    Public Property SortFields(ByVal Index As Integer) As String
+        Get
+            Dim Value As String = ""
+            mSortFields.TryGetValue(Index, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As String)
+            mSortFields(Index) = Value
+        End Set
+    End Property
+
+    Public Property Action() As Integer
+        Get
+            Return mAction
+        End Get
+        Set(ByVal Value As Integer)
+            mAction = Value
+            If Value = 1 Then Run()
+        End Set
+    End Property
+
+    ' The value of Key in the connect string ("DSN=...;UID=...;PWD=...;")
+    Private Function ConnectValue(ByVal Key As String) As String
+        For Each Part As String In Connect.Split(";"c)
+            If Part.StartsWith(Key & "=", StringComparison.OrdinalIgnoreCase) Then Return Part.Substring(Key.Length + 1)
+        Next
+        Return ""
+    End Function
+
+    Private Sub Run()
+        Dim Report As New ReportDocument
+        Report.Load(ReportFileName)
+        Report.SetDatabaseLogon(ConnectValue("UID"), ConnectValue("PWD"), ConnectValue("DSN"), "")
+        For Each Formula As String In mFormulas.Values
+            Dim Pos As Integer = Formula.IndexOf("="c)
+            If Pos > 0 Then Report.DataDefinition.FormulaFields(Formula.Substring(0, Pos).Trim()).Text = Formula.Substring(Pos + 1)
+        Next
+        Report.RecordSelectionFormula = SelectionFormula
+        For Each Sort As String In mSortFields.Values
+            Report.DataDefinition.SortFields.Add(New SortField With {.Field = Sort.TrimEnd("+"c, "-"c), .SortDirection = If(Sort.EndsWith("-"), SortDirection.DescendingOrder, SortDirection.AscendingOrder)})
+        Next
+        If Destination = GReportViewer.DestinationEnum.DestinationToPrinter Then
+            Report.PrintToPrinter(1, False, 0, 0)
+        Else
+            Dim Viewer As New GReportViewer
+            Viewer.Text = IO.Path.GetFileNameWithoutExtension(ReportFileName.Replace("\"c, "/"c))
+            Viewer.WindowState = WindowState
+            Viewer.CrystalReportViewer1.ReportSource = Report
+            Viewer.Show()
+        End If
+    End Sub
+
+End Class
+
+''' <summary>
+''' Preview window of a report.
+''' </summary>
+Public Class GReportViewer
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Where a report goes: the preview window (under each name the forms use) or the printer.
+    ''' </summary>
+    Public Enum DestinationEnum
+        RptToWindow = 0
+        GReportDestinationScreen = RptToWindow
+        DestinationToPrinter = 1
+    End Enum
+
+    Public ReadOnly CrystalReportViewer1 As New CrystalDecisions.Windows.Forms.CrystalReportViewer
+
+    Public Sub New()
+        Size = New System.Drawing.Size(800, 600)
+        CrystalReportViewer1.Dock = System.Windows.Forms.DockStyle.Fill
+        Controls.Add(CrystalReportViewer1)
+    End Sub
+
+End Class
