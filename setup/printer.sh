@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Printer stand-in for 004_GDrvWinPrinter: a CUPS queue (default G7PDF) on Debian's cups-pdf
+# Printer stand-in for 004_GDrvWinPrinter and the reports: a CUPS queue (default G7PDF) on Debian's cups-pdf
 # backend, which turns every page printed to it into a PDF file in the output folder (default
 # /var/spool/cups-pdf/G7PDF; read it with pdftotext). Starts cupsd when it is not running.
 # Needs root and the Debian packages cups, printer-driver-cups-pdf (and poppler-utils to read).
@@ -12,4 +12,6 @@ mkdir -p "$out"
 # cups-pdf reads /etc/cups/cups-pdf-<name>.conf for a device URI cups-pdf:/<name>.
 echo "Out $out" > "/etc/cups/cups-pdf-$queue.conf"
 lpadmin -p "$queue" -E -v "cups-pdf:/$queue" -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd 2>&1 | grep -v deprecated || true
+# The system's default printer, where the reports are printed.
+lpadmin -d "$queue"
 echo "printer $queue: output in $out"

@@ -37,6 +37,7 @@ Partial Class FrmTarJours
 		Me.Grid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColPriceGroup, Me.ColValAss, Me.ColValSansAss})
 		Me.Grid.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right
 		Me.Grid.Location = New System.Drawing.Point(12, 12)
+		Me.Grid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
 		Me.Grid.Name = "Grid"
 		Me.Grid.Size = New System.Drawing.Size(376, 220)
 		Me.Grid.TabIndex = 0

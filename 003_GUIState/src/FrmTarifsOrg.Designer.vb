@@ -53,6 +53,7 @@ Partial Class FrmTarifsOrg
 		Me.Grid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ColDuree, Me.ColCLUBEnfant, Me.ColSTGMEnfant, Me.ColSNTFEnfant, Me.ColCLUBAdulte, Me.ColSTGMAdulte, Me.ColSNTFAdulte})
 		Me.Grid.Anchor = System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right
 		Me.Grid.Location = New System.Drawing.Point(12, 12)
+		Me.Grid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.Fill
 		Me.Grid.Name = "Grid"
 		Me.Grid.Size = New System.Drawing.Size(736, 220)
 		Me.Grid.TabIndex = 0

@@ -1,3 +1,39 @@
--- General data of the installation
-CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL);
-INSERT INTO GDConfig (CompanyCode) VALUES ('01');
+-- General data of the installation: its company and settings, the users of the cash desks and
+-- their rights, payment types, contract customers, units, tickets and groups of tickets
+CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT);
+INSERT INTO GDConfig (CompanyCode, TermPayment_Code) VALUES ('59', 'TERM');
+CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL);
+INSERT INTO Company (Code, Name) VALUES ('59', 'Station');
+CREATE TABLE Cashier (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT, Password TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO Cashier (CompanyCode, Code, Name, Password) VALUES
+ ('59', 'CHEF1', 'Chef de caisse', 'chef'),
+ ('59', 'CAIS1', 'Caissier', 'caisse');
+CREATE TABLE CashierRight (CompanyCode TEXT NOT NULL, CashierCode TEXT NOT NULL, RightCode TEXT NOT NULL, PRIMARY KEY (CompanyCode, CashierCode, RightCode));
+INSERT INTO CashierRight (CompanyCode, CashierCode, RightCode) VALUES
+ ('59', 'CHEF1', 'SDeviceConfiguration'),
+ ('59', 'CHEF1', 'SSale'),
+ ('59', 'CAIS1', 'SSale');
+CREATE TABLE PaymentType (Code TEXT PRIMARY KEY, Label TEXT NOT NULL);
+INSERT INTO PaymentType (Code, Label) VALUES ('ESP', 'Espèces'), ('CB', 'Carte bancaire'), ('TERM', 'A terme');
+CREATE TABLE ContractCustomer (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO ContractCustomer (CompanyCode, Code, Name) VALUES
+ ('59', 'CC001', 'Hotel du Lac'),
+ ('59', 'CC002', 'Ecole de ski'),
+ ('59', 'INT01', 'Personnel');
+CREATE TABLE Unit (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, NumberOfRefUnit INTEGER NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO Unit (CompanyCode, Code, Label, NumberOfRefUnit) VALUES ('59', 'J', 'Jour', 1), ('59', 'S', 'Semaine', 6);
+-- Tickets by code and usage (number of units); CustomerType_Code AD adult, EN child
+CREATE TABLE Ticket (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Usage INTEGER NOT NULL, Label TEXT, CustomerType_Code TEXT, PRIMARY KEY (CompanyCode, Code, Usage));
+INSERT INTO Ticket (CompanyCode, Code, Usage, Label, CustomerType_Code) VALUES
+ ('59', 'FA', 1, 'Forfait adulte', 'AD'), ('59', 'FA', 2, 'Forfait adulte', 'AD'), ('59', 'FA', 6, 'Forfait adulte', 'AD'),
+ ('59', 'FE', 1, 'Forfait enfant', 'EN'), ('59', 'FE', 6, 'Forfait enfant', 'EN'),
+ ('59', 'AS', 1, 'Assurance adulte', 'AD'), ('59', 'AS', 2, 'Assurance adulte', 'AD'), ('59', 'AS', 6, 'Assurance adulte', 'AD'),
+ ('59', 'AE', 1, 'Assurance enfant', 'EN'), ('59', 'AE', 6, 'Assurance enfant', 'EN'),
+ ('59', 'FD', 1, 'Facture diverse', 'AD');
+-- Groups of tickets: TYPE JASS main tickets of the insured days, COMPT ASSUR insurance tickets,
+-- FACTU DIV miscellaneous invoices
+CREATE TABLE GroupTicket (Group_Type TEXT NOT NULL, Group_Code TEXT NOT NULL, Ticket_Code TEXT NOT NULL, Ticket_MinUnit TEXT NOT NULL);
+INSERT INTO GroupTicket (Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES
+ ('TYPE', 'JASS', 'FA', 'J'), ('TYPE', 'JASS', 'FE', 'J'),
+ ('COMPT', 'ASSUR', 'AS', 'J'), ('COMPT', 'ASSUR', 'AE', 'J'),
+ ('FACTU', 'DIV', 'FD', 'J');
