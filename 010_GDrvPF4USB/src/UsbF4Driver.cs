@@ -654,8 +654,8 @@ namespace GDrvPF4USB {
                 case GDeclaration.EBarCodeFormat.Interleaved2of5: format = "INT2OF5"; break;
                 case GDeclaration.EBarCodeFormat.Code39: format = "CODE39"; break;
                 case GDeclaration.EBarCodeFormat.Ean128: format = "EAN128"; break;
-                case GDeclaration.EBarCodeFormat.Ean13: format = "EAN13"; break;
-                case GDeclaration.EBarCodeFormat.Ean8: format = "EAN8"; break;
+                case GDeclaration.EBarCodeFormat.EAN13: format = "EAN13"; break;
+                case GDeclaration.EBarCodeFormat.EAN8: format = "EAN8"; break;
                 case GDeclaration.EBarCodeFormat.UPCA: format = "UPCA"; break;
                 case GDeclaration.EBarCodeFormat.UPCE: format = "UPCE"; break;
                 // An unknown format falls back to interleaved 2 of 5.

@@ -4,4 +4,8 @@ Partial Public Module GDeclaration
         [Error] = 2
     End Enum
 
+    Public Enum EPictureFormat
+        Bmp
+    End Enum
+
 End Module

@@ -7,4 +7,8 @@ Public Class GFSystem
         System.Threading.Thread.Sleep(Milliseconds)
     End Sub
 
+    Public Function GetTempDir() As String
+        Return System.IO.Path.GetTempPath()
+    End Function
+
 End Class

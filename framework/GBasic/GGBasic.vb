@@ -10,6 +10,7 @@ Partial Public Class GGBasic
         EMessageNotFound
         EMessageInitFirst
         gbLoadConfig
+        LanguageFileNotInstalled
     End Enum
 
     Private m_Init As Boolean

@@ -13,6 +13,7 @@ namespace GBasicCS
         Init = 5,
         Normal = 6,
         Info = 7,
+        Information = Info,
         TRACE = 8,
         Trace1 = 9,
         Debug = 10,

@@ -33,6 +33,15 @@ Public Module GDeclaration
         CodeMainTicketCodeDuplicated = 9
         ReadingUPID = 10
         WritingUPID = 11
+        Busy = InProgress
+        EditError = PrintError
+        PrinterUnknown = 20
+        TimeOutPrinterNotReady = 21
+        PrinterError = 22
+        CoverOpen = 23
+        PrinterOutOfInk = 24
+        CorrectPaperJamm = 25
+        PrintingPaused = 26
     End Enum
 
     Public Enum EFieldType
@@ -40,6 +49,17 @@ Public Module GDeclaration
         Picture = 2
         BarCode = 3
         [Date] = 4
+        PrintingTime = [Date]
+        PictureOld = Picture
+        LoadedPicture = 5
+        Logo = 6
+        SerialNumber = 7
+        SerialNumberMDKL2Of5 = 8
+        SerialNumberLuhnKey2Of5 = 9
+        SerialNumberMPLRandomKey = 10
+        PermissionSerialNumber = 11
+        SerialNumber3_7 = 13
+        PaymentMethod = 15
     End Enum
 
     ''' <summary>
@@ -50,6 +70,10 @@ Public Module GDeclaration
         ETopBottom = 90
         ERightLeft = 180
         EBottomTop = 270
+        Options_Left_To_Right = ELeftRight
+        Options_Top_To_Bottom = ETopBottom
+        Options_Right_To_Left = ERightLeft
+        Options_Bottom_To_Top = EBottomTop
     End Enum
 
     ''' <summary>
@@ -57,9 +81,34 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EFieldStyle
         ENormal = 0
+        options_LegendInBarCode = 1
         EBold = 2
         EUnderline = 4
         EReverse = 8
+    End Enum
+
+    Public Enum EBarCodeFormat
+        Interleaved2of5 = 0
+        Industrial2of5 = 1
+        Code39 = 2
+        CODE128 = 3
+        Ean128 = 4
+        EAN13 = 5
+        EAN8 = 6
+        UPCA = 7
+        UPCE = 8
+    End Enum
+
+    ''' <summary>
+    ''' Kinds of printer: the number of their [PrinterTypeN] section in Printers.INI.
+    ''' </summary>
+    Public Enum EPrinterType
+        PF4 = 4
+    End Enum
+
+    Public Enum EConnectType
+        NativeUSB
+        ThroughCanalbox
     End Enum
 
 End Module

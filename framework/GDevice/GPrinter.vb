@@ -1,8 +1,8 @@
 ''' <summary>
 ''' A configured printer. The site's printers are listed in GSharedPath\Printers.INI:
 ''' [Printers] Count=N, then [Printer1]..[PrinterN] with Workstation (the key of the workstation
-''' it is attached to), LocalPrinterCode, Name, Param, Type, dx, dy; Type names a
-''' [PrinterTypeN] section (see GPrinterType).
+''' it is attached to), LocalPrinterCode, Name, Param, Type, dx, dy, cut (1 cut after each ticket,
+''' 0 after the last of a batch, -1 never); Type names a [PrinterTypeN] section (see GPrinterType).
 ''' </summary>
 Public Class GPrinter
 
@@ -12,6 +12,7 @@ Public Class GPrinter
     Private m_Param As String = ""
     Private m_PrinterType As GPrinterType
     Private m_dx, m_dy As Short
+    Private m_cut As Short
 
     Public Shared Function GetAllPrinters() As IEnumerable(Of GPrinter)
         Dim GB As GGBasic = (New GBGlobal).GB
@@ -30,6 +31,7 @@ Public Class GPrinter
             Config.ReadString(Section, "Param", "", p.m_Param, False)
             Config.ReadInteger(Section, "dx", 0, p.m_dx)
             Config.ReadInteger(Section, "dy", 0, p.m_dy)
+            Config.ReadInteger(Section, "cut", 0, p.m_cut)
             Config.ReadInteger(Section, "Type", 0, TypeCode)
             p.m_PrinterType = New GPrinterType(Config, TypeCode)
             Printers.Add(p)
@@ -83,21 +85,76 @@ Public Class GPrinter
         End Get
     End Property
 
+    Public ReadOnly Property cut() As Short
+        Get
+            Return m_cut
+        End Get
+    End Property
+
 End Class
 
 ''' <summary>
-''' A kind of printer ([PrinterTypeN] of Printers.INI): the driver that runs it, Assembly (file
-''' name without .dll) and Class (full class name).
+''' A kind of printer ([PrinterTypeN] of Printers.INI, N its code): the driver that runs it,
+''' Assembly (file name without .dll) and Class (full class name), its Label, the size in dots of
+''' its photos (PictureWidth, PictureHeight) and, for a USB printer, its hexadecimal VendorId and
+''' ProductId.
 ''' </summary>
 Public Class GPrinterType
 
+    Private m_Code As Short
     Private m_AssemblyName As String = ""
     Private m_ClassName As String = ""
+    Private m_Label As String = ""
+    Private m_PictureWidth, m_PictureHeight As Integer
+    Private m_VendorId, m_ProductId As Integer
 
     Friend Sub New(ByVal Config As GConfig, ByVal Code As Short)
+        Dim s As String = ""
+        m_Code = Code
         Config.ReadString("PrinterType" & Code, "Assembly", "", m_AssemblyName, False)
         Config.ReadString("PrinterType" & Code, "Class", "", m_ClassName, False)
+        Config.ReadString("PrinterType" & Code, "Label", "", m_Label, False)
+        Config.ReadLong("PrinterType" & Code, "PictureWidth", 0, m_PictureWidth)
+        Config.ReadLong("PrinterType" & Code, "PictureHeight", 0, m_PictureHeight)
+        Config.ReadString("PrinterType" & Code, "VendorId", "0", s, False) : m_VendorId = Convert.ToInt32(s, 16)
+        Config.ReadString("PrinterType" & Code, "ProductId", "0", s, False) : m_ProductId = Convert.ToInt32(s, 16)
     End Sub
+
+    Public ReadOnly Property Code() As GDeclaration.EPrinterType
+        Get
+            Return CType(m_Code, GDeclaration.EPrinterType)
+        End Get
+    End Property
+
+    Public ReadOnly Property Label() As String
+        Get
+            Return m_Label
+        End Get
+    End Property
+
+    Public ReadOnly Property PictureWidth() As Integer
+        Get
+            Return m_PictureWidth
+        End Get
+    End Property
+
+    Public ReadOnly Property PictureHeight() As Integer
+        Get
+            Return m_PictureHeight
+        End Get
+    End Property
+
+    Public ReadOnly Property VendorId() As Integer
+        Get
+            Return m_VendorId
+        End Get
+    End Property
+
+    Public ReadOnly Property ProductId() As Integer
+        Get
+            Return m_ProductId
+        End Get
+    End Property
 
     Public ReadOnly Property AssemblyName() As String
         Get

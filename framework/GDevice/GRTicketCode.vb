@@ -20,6 +20,13 @@ Public Class GCollectionGRTicketCode
         m_Items.Add(Item)
     End Sub
 
+    ''' <summary>
+    ''' Adds Item at the end; the key and places of a VB Collection are not kept.
+    ''' </summary>
+    Public Sub Add(ByVal Item As GRTicketCode, ByVal Key As String, ByVal Before As Object, ByVal After As Object)
+        m_Items.Add(Item)
+    End Sub
+
     Public ReadOnly Property Count() As Integer
         Get
             Return m_Items.Count

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' One print request, kept as an ini-style file named by its keys (BuildFileName):
 ''' [Request] with its values, [Field1]..[FieldN] the layout fields (FieldCount),
-''' [Ticket1]..[TicketN] the ticket codes (TicketCount), and [Trace] the lines of a request that
-''' keeps its own trace.
+''' [Ticket1]..[TicketN] the ticket codes (TicketCount), [Background1]..[BackgroundN] the
+''' backgrounds (BackgroundCount), and [Trace] the lines of a request that keeps its own trace.
 ''' </summary>
 Public Class GRequest
 
@@ -30,6 +30,8 @@ Public Class GRequest
     Private m_Specimen As Boolean
     Private ReadOnly m_Fields As New List(Of GRField)
     Private m_FieldIndex As Integer
+    Private ReadOnly m_Backgrounds As New List(Of GRBackground)
+    Private m_BackgroundIndex As Integer
     Private ReadOnly m_TraceData As New List(Of String)
 
     Public ReadOnly Property IsSpecimen() As Boolean
@@ -72,6 +74,18 @@ Public Class GRequest
         If m_FieldIndex >= m_Fields.Count Then Return False
         Field = m_Fields(m_FieldIndex)
         m_FieldIndex += 1
+        Return True
+    End Function
+
+    Public Function FindFirstBackground(ByRef Background As GRBackground) As Boolean
+        m_BackgroundIndex = 0
+        Return FindNextBackground(Background)
+    End Function
+
+    Public Function FindNextBackground(ByRef Background As GRBackground) As Boolean
+        If m_BackgroundIndex >= m_Backgrounds.Count Then Return False
+        Background = m_Backgrounds(m_BackgroundIndex)
+        m_BackgroundIndex += 1
         Return True
     End Function
 
@@ -125,6 +139,7 @@ Public Class GRequest
             Config.ReadInteger(Section, "YDim", 0, Field.YDim)
             Config.ReadInteger(Section, "WritingDirection", 0, Field.WritingDirection)
             Config.ReadInteger(Section, "Style", 0, Field.Style)
+            Config.ReadInteger(Section, "Format", 0, Field.Format)
             m_Fields.Add(Field)
         Next
         Config.ReadLong("Request", "TicketCount", 0, n)
@@ -133,6 +148,12 @@ Public Class GRequest
             Config.ReadString("Ticket" & i, "PermissionSerialNumber", "", Ticket.PermissionSerialNumber, False)
             Config.ReadString("Ticket" & i, "PermissionUPID", "", Ticket.PermissionUPID, False)
             RTicketsCodes.Add(Ticket)
+        Next
+        Config.ReadLong("Request", "BackgroundCount", 0, n)
+        For i As Integer = 1 To n
+            Dim Background As New GRBackground
+            Config.ReadString("Background" & i, "BackgroundCode", "", Background.BackgroundCode, False)
+            m_Backgrounds.Add(Background)
         Next
         Return True
     End Function
@@ -162,6 +183,7 @@ Public Class GRequest
         Text.AppendLine("Specimen=" & m_Specimen)
         Text.AppendLine("FieldCount=" & m_Fields.Count)
         Text.AppendLine("TicketCount=" & If(RTicketsCodes Is Nothing, 0, RTicketsCodes.Count))
+        Text.AppendLine("BackgroundCount=" & m_Backgrounds.Count)
         For i As Integer = 1 To m_Fields.Count
             With m_Fields(i - 1)
                 Text.AppendLine("[Field" & i & "]")
@@ -173,7 +195,12 @@ Public Class GRequest
                 Text.AppendLine("YDim=" & .YDim)
                 Text.AppendLine("WritingDirection=" & .WritingDirection)
                 Text.AppendLine("Style=" & .Style)
+                Text.AppendLine("Format=" & .Format)
             End With
+        Next
+        For i As Integer = 1 To m_Backgrounds.Count
+            Text.AppendLine("[Background" & i & "]")
+            Text.AppendLine("BackgroundCode=" & m_Backgrounds(i - 1).BackgroundCode)
         Next
         If RTicketsCodes IsNot Nothing Then
             For i As Integer = 1 To RTicketsCodes.Count

@@ -5,6 +5,9 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EcmdClose = 0
+        eglobalMessageDlgClose = EcmdClose
+        eglobalMessageClear = 1
+        eglobalMessageDlgPrint = 2
     End Enum
 
 End Module
