@@ -9,6 +9,7 @@
 //   FILE& LOAD "name",n    stores the n bytes that follow as a file (kept in <out>/files)
 //   Files, images          list the stored files (name and size), the stored images (name.1, name.2)
 //   sysvar(18)=n           after each command an acknowledgment, character n then "Ok" (0: none)
+//   input ON, nasc n       settings of the command input, kept out of the ticket
 // Every other command is a layout command of the ticket being built ("prbuf n" takes the n bytes
 // that follow: a run-length bitmap); cll starts the ticket again and pf prints it. Each command
 // is added to <out>/commands.log; each printed ticket becomes <out>/jobN.txt, its layout
@@ -109,6 +110,7 @@ namespace PF4Printer
                 return "";
             }
             if (c.Equals("cll", StringComparison.OrdinalIgnoreCase)) { _ticket.Clear(); return ""; }
+            if (Regex.IsMatch(c, @"^(input|nasc)\s", RegexOptions.IgnoreCase)) return "";
             if (c.Equals("pf", StringComparison.OrdinalIgnoreCase))
             {
                 File.WriteAllLines(Path.Combine(_out, "job" + _job + ".txt"), _ticket);
