@@ -47,7 +47,7 @@ Public Class GGDCitizen
         Send(Chr(27) & "*" & Chr(4))
         Return True
 Erreur:
-        GBasicGBGlobal_definst.GB.Error.InitWithString("Erreur lors de l'initialisation de l'afficheur Citizen", GDeclaration.EErrorLevel.Error, "GGDCitizen", "Init", MyBase.m_Display.Param, Err.Description, Err.Number)
+        GBasicGBGlobal_definst.GB.Error.InitWithString("Erreur lors de l'initialisation de l'afficheur Citizen", GBasic.GDeclaration.EErrorLevel.Error, "GGDCitizen", "Init", MyBase.m_Display.Param, Err.Description, Err.Number)
         ' With the control released, every later Send does nothing.
         MyMScomm = Nothing
         Return False
@@ -63,7 +63,7 @@ Erreur:
         Try
             MyMScomm.Output = s
         Catch ex As Exception
-            GBasicGBGlobal_definst.GB.Error.InitWithString("GGDCitizen Send Error", GDeclaration.EErrorLevel.Error, "GGDCitizen", "Send", MyBase.m_Display.Param, ex.ToString, 0, "")
+            GBasicGBGlobal_definst.GB.Error.InitWithString("GGDCitizen Send Error", GBasic.GDeclaration.EErrorLevel.Error, "GGDCitizen", "Send", MyBase.m_Display.Param, ex.ToString, 0, "")
         End Try
 
     End Sub
