@@ -128,7 +128,7 @@ Public Class GGDrvWinPrinter
             doc.PrinterSettings.PrinterName = Printer.Param
             doc.DocumentName = documentName
             AddHandler doc.PrintPage, Sub(sender As Object, e As PrintPageEventArgs)
-                                          e.Graphics.PageUnit = GraphicsUnit.Millimeter
+                                          e.Graphics.PageUnit = GraphicsUnit.Point
                                           For Each pageField As GRField In pageFields
                                               DrawField(e.Graphics, pageField)
                                           Next
@@ -142,15 +142,15 @@ Public Class GGDrvWinPrinter
     ''' to its writing direction. YDim is the character height and XDim the character width.
     ''' </summary>
     Private Sub DrawField(g As Graphics, field As GRField)
+        ' Drawn in points, 72 to the inch: Mono places and measures text in points whatever the page unit.
+        Const mm As Single = 72 / 25.4!
         Dim state As Drawing2D.GraphicsState = g.Save()
         Dim fontStyle As FontStyle = FontStyle.Regular
         Dim brush As Brush = Brushes.Black
 
-        g.TranslateTransform(field.XPos + Printer.dx, field.YPos + Printer.dy)
+        g.TranslateTransform((field.XPos + Printer.dx) * mm, (field.YPos + Printer.dy) * mm)
         ' EFieldWritingDirection gives the angle in degrees, clockwise
         g.RotateTransform(field.WritingDirection)
-        ' A monospaced character is 0.6 of its height wide.
-        g.ScaleTransform(field.XDim / (0.6! * field.YDim), 1)
 
         Select Case field.Style
             Case EFieldStyle.EBold
@@ -159,11 +159,15 @@ Public Class GGDrvWinPrinter
                 fontStyle = FontStyle.Underline
         End Select
         Using font As New Font(FontFamily.GenericMonospace, field.YDim, fontStyle, GraphicsUnit.Millimeter)
+            ' Each character is XDim wide: the text as this font draws it is scaled to that width.
+            Dim width As Single = g.MeasureString(field.Info, font, PointF.Empty, StringFormat.GenericTypographic).Width
+            If width > 0 Then g.ScaleTransform(field.XDim * mm * Len(field.Info) / width, 1)
             If field.Style = EFieldStyle.EReverse Then
-                g.FillRectangle(Brushes.Black, 0, -field.YDim, Len(field.Info) * 0.6! * field.YDim, 1.2! * field.YDim)
+                ' Measured under the scale, the box covers the text as it is drawn.
+                g.FillRectangle(Brushes.Black, 0, -field.YDim * mm, g.MeasureString(field.Info, font, PointF.Empty, StringFormat.GenericTypographic).Width, 1.2! * field.YDim * mm)
                 brush = Brushes.White
             End If
-            g.DrawString(field.Info, font, brush, 0, -field.YDim, StringFormat.GenericTypographic)
+            g.DrawString(field.Info, font, brush, 0, -field.YDim * mm, StringFormat.GenericTypographic)
         End Using
         g.Restore(state)
     End Sub

@@ -116,8 +116,20 @@ Public Class GGDrvWinPrinterTests
         Assert.Equal("Right to left", Labels("0/" & GDeclaration.EFieldWritingDirection.ERightLeft))
         Assert.Equal("Bottom to top", Labels("0/" & GDeclaration.EFieldWritingDirection.EBottomTop))
         Dim Page As String = Assert.Single(NewPages(Before, 1))
-        For Each Text As String In {"--> X", "--> Y", "Bold", "Underline", "Reverse", "Left to right", "Top to bottom", "Right to left", "Bottom to top"}
+        For Each Text As String In {"--> X", "--> Y", "Bold", "Underline", "Reverse", "Left to right", "Top to bottom", "Right to left", "Bottom to top", "1-1", "1-2", "2-3", "3-4", "3-5", "4-6"}
             Assert.Contains(Text, Page)
+        Next
+        ' The Reverse box is black along the whole word as drawn (its top row, above the glyphs)
+        Dim Pdf As String = Directory.GetFiles(Output, "*.pdf").Except(Before).Single()
+        Dim Tool As Process = Process.Start(New ProcessStartInfo("pdftotext", "-bbox " & Pdf & " -") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Word As String() = Tool.StandardOutput.ReadToEnd().Split(CChar(vbLf)).Single(Function(l) l.EndsWith(">Reverse</word>")).Split(""""c)
+        Tool.WaitForExit()
+        Process.Start("pdftoppm", "-r 72 -gray -singlefile " & Pdf & " " & Path.Combine(Root, "page")).WaitForExit()
+        Dim Pixels As Byte() = File.ReadAllBytes(Path.Combine(Root, "page.pgm"))
+        Dim Size As String() = Text.Encoding.ASCII.GetString(Pixels, 0, 20).Split({" "c, CChar(vbLf)})
+        Dim Row As Integer = Pixels.Length - CInt(Size(1)) * CInt(Size(2)) + (CInt(Val(Word(3))) + 1) * CInt(Size(1))
+        For x As Integer = CInt(Val(Word(1))) + 1 To CInt(Val(Word(5))) - 1
+            Assert.True(Pixels(Row + x) < 128, "Reverse box ends before " & x & " pt, the word at " & Word(1) & "-" & Word(5))
         Next
     End Sub
 
