@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A report to run, set up the way the report control of the forms was: file, ODBC connect string,
-''' selection formula, formulas ("Name='text'") and sort fields ("{Table.Field}+" or "-") by slot,
+''' selection formula, window title, formulas ("Name='text'") and sort fields ("{Table.Field}+" or "-") by slot,
 ''' destination; setting Action to 1 runs it through the report engine, to a preview window or to
 ''' the printer.
 ''' </summary>
@@ -13,6 +13,7 @@ Public Class GReportDoc
     Public ReportFileName As String = ""
     Public Connect As String = ""
     Public SelectionFormula As String = ""
+    Public WindowTitle As String = ""
     Public WindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Normal
     Public Destination As GReportViewer.DestinationEnum
 
@@ -22,6 +23,7 @@ Public Class GReportDoc
         ReportFileName = ""
         Connect = ""
         SelectionFormula = ""
+        WindowTitle = ""
         WindowState = System.Windows.Forms.FormWindowState.Normal
         Destination = GReportViewer.DestinationEnum.RptToWindow
     End Sub
@@ -82,7 +84,7 @@ Public Class GReportDoc
             Report.PrintToPrinter(1, False, 0, 0)
         Else
             Dim Viewer As New GReportViewer
-            Viewer.Text = IO.Path.GetFileNameWithoutExtension(ReportFileName.Replace("\"c, "/"c))
+            Viewer.Text = If(WindowTitle <> "", WindowTitle, IO.Path.GetFileNameWithoutExtension(ReportFileName.Replace("\"c, "/"c)))
             Viewer.WindowState = WindowState
             Viewer.CrystalReportViewer1.ReportSource = Report
             Viewer.Show()
@@ -103,6 +105,7 @@ Public Class GReportViewer
     Public Enum DestinationEnum
         RptToWindow = 0
         GReportDestinationScreen = RptToWindow
+        EWindow = RptToWindow
         DestinationToPrinter = 1
     End Enum
 
