@@ -4,11 +4,9 @@ Partial Public Module GDeclaration
         [Error] = 2
     End Enum
 
-    ''' <summary>
-    ''' Formats GGBasic.ConvertPicture writes.
-    ''' </summary>
     Public Enum EPictureFormat
-        GBasic_BMPBinary = 1
+        Bmp
+        GBasic_BMPBinary = Bmp
     End Enum
 
 End Module

@@ -10,6 +10,7 @@ Partial Public Class GGBasic
         EMessageNotFound
         EMessageInitFirst
         gbLoadConfig
+        LanguageFileNotInstalled
     End Enum
 
     Private m_Init As Boolean
@@ -72,6 +73,26 @@ Partial Public Class GGBasic
         LockKey = Settings.ReadString("Workstation", "Key", "", s, False)
         Key = New GBString(s)
     End Function
+
+    ''' <summary>
+    ''' The database user and password of this workstation ([Database] UserName, Password), for
+    ''' the connect strings of the reports; "" when none is set.
+    ''' </summary>
+    Public ReadOnly Property UserName() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "UserName", "", Value, False)
+            Return Value
+        End Get
+    End Property
+
+    Public ReadOnly Property Password() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "Password", "", Value, False)
+            Return Value
+        End Get
+    End Property
 
     Public ReadOnly Property [Error]() As GError
         Get

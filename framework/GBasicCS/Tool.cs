@@ -14,12 +14,4 @@ namespace GBasicCS
                 return new Bitmap(image);
         }
     }
-
-    /// <summary>How a text is drawn: character height and width in millimetres, and its direction.</summary>
-    public class PrintTextParam
-    {
-        public float FontHeight { get; set; }
-        public float FontWidth { get; set; }
-        public int Rotation { get; set; }
-    }
 }

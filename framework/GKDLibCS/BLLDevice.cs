@@ -10,7 +10,7 @@ namespace GKDLibCS
     /// link (Exchange): a command, then one answer "code[ data]" where code 0 is success and a
     /// negative code a CO_ERROR. Commands: BE (enable the chips), BA (load the authorizations;
     /// cards are refused until both are done), BR unit flags (read the directory: "type number
-    /// recycled" then one "layer,application,company,data" per entry, data in hex), BW unit layer
+    /// key recycled" then one "layer,application,company,data" per entry, data in hex), BW unit layer
     /// application company data (write an entry), BD unit layer (delete one), BC unit 0|1 (clear
     /// or set the recycled mark), BP unit type number (repair: write the serial again), BV
     /// (the unit's version).
@@ -120,8 +120,8 @@ namespace GKDLibCS
         internal static Directory Parse(string data)
         {
             string[] words = data.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
-            Directory dir = new Directory(new DirectoryDescriptor(byte.Parse(words[0]), ulong.Parse(words[1]), words[2] == "1"));
-            for (int i = 3; i < words.Length; i++)
+            Directory dir = new Directory(new DirectoryDescriptor(byte.Parse(words[0]), ulong.Parse(words[1]), words[2], words[3] == "1"));
+            for (int i = 4; i < words.Length; i++)
             {
                 string[] f = words[i].Split(',');
                 dir._entries.Add(new DirectoryEntry(int.Parse(f[0]), int.Parse(f[1]), int.Parse(f[2]), BLLDevice.FromHex(f[3])));
@@ -134,19 +134,22 @@ namespace GKDLibCS
     {
         public readonly byte CardType;
         public readonly ulong CardNumber;
+        /// <summary>The digits the chip adds to the number (random key).</summary>
+        public readonly string Key;
         public readonly bool Recycled;
 
-        public DirectoryDescriptor(byte cardType, ulong cardNumber, bool recycled)
+        public DirectoryDescriptor(byte cardType, ulong cardNumber, string key, bool recycled)
         {
             CardType = cardType;
             CardNumber = cardNumber;
+            Key = key;
             Recycled = recycled;
         }
 
-        /// <summary>The serial number as the framework keeps it: 3 digits of card type, then the card number.</summary>
+        /// <summary>The serial number as the framework keeps it: 3 digits of card type, 6 of card number, then the key.</summary>
         public string SerialNumber
         {
-            get { return CardType.ToString("000") + CardNumber.ToString("0000000000"); }
+            get { return CardType.ToString("000") + CardNumber.ToString("000000") + Key; }
         }
 
         public string ToStringWithLuhnNumber

@@ -1,22 +1,20 @@
 '----------------------------------------------------------------------------------------------
-' GAccessControl : the access-control module that makes the permissions of the tickets, and the
-' keycard reading it needs.
+' GAccessControl : the access-control module of the installation, which creates the permissions
+' of a printed ticket and the barcode that carries them. No such module is installed here, so
+' tickets print without a permission barcode.
 '----------------------------------------------------------------------------------------------
 Public Class GAccessControl
 
-    Private Shared mCurrentAccessControl As IAccessControl
-
-    ' The active access-control module; Nothing when the installation has none
     Public Shared ReadOnly Property CurrentAccessControl() As IAccessControl
         Get
-            Return mCurrentAccessControl
+            Return Nothing
         End Get
     End Property
 
-    ' Cancels the permissions the module made for the request; without a module there are none
+    ' The permissions of a request are those the module created: without one there are none to
+    ' cancel
     Public Shared Function CancelAllPermissionsInRequest(ByVal Request As GDevice.GRequest) As Boolean
-        If mCurrentAccessControl Is Nothing Then Return True
-        Return mCurrentAccessControl.CancelPermissions(Request)
+        Return CurrentAccessControl Is Nothing
     End Function
 
     ' Keycards are read with their entries, the levels the permissions are written in
@@ -27,18 +25,19 @@ End Class
 
 Public Interface IAccessControl
     Function CreateBarcodePermissions(ByVal Request As GDevice.GRequest) As CreateBarcodePermissionsView
-    Function CancelPermissions(ByVal Request As GDevice.GRequest) As Boolean
 End Interface
 
+' The outcome of CreateBarcodePermissions
 Public Enum CreateBarcodePermissionsStatusEnum
-    krError = 1
-    krNoBarcode = 2
-    BarCodePrintDataAvailable = 3
+    NotEnoughTicketsToPrint
+    krError = NotEnoughTicketsToPrint
+    NoPermissionBarCode
+    krNoBarcode = NoPermissionBarCode
+    BarCodePrintDataAvailable
 End Enum
 
-' The permission barcode to print for a request
 Public Class CreateBarcodePermissionsView
-    Public Status As CreateBarcodePermissionsStatusEnum
-    Public BarcodePrintData As GDevice.GRField
-    Public HumanReadableInformation As String = ""
+    Public Property Status As CreateBarcodePermissionsStatusEnum
+    Public Property BarcodePrintData As GDevice.GRField
+    Public Property HumanReadableInformation As String
 End Class

@@ -61,15 +61,15 @@ Public Class GGSDControl
         End Get
     End Property
 
-    ' Splits a printed keycard number TTT-NNNNNNNNNN-K into its card type and card number and
-    ' checks its Luhn key K
+    ' Splits a printed keycard number AAA-BBBBBBK-R (GGBasic.FormatSerialNumberWithLuhnKey) into its
+    ' card type AAA and card number BBBBBB and checks its Luhn key K
     Public Shared Function CheckSerialNumber(ByVal SerialNumber As String, ByRef CardType As String, ByRef CardNumber As String, ByRef CardTypeCode As Integer) As Boolean
         Dim Parts() As String = SerialNumber.Trim().Split("-"c)
-        If Parts.Length <> 3 OrElse Not IsNumeric(Parts(0)) OrElse Not IsNumeric(Parts(1)) OrElse Parts(0).Length > 3 Then Return False
+        If Parts.Length <> 3 OrElse Parts(0).Length <> 3 OrElse Parts(1).Length <> 7 OrElse Not System.Text.RegularExpressions.Regex.IsMatch(Parts(0) & Parts(1) & Parts(2), "^[0-9]+$") Then Return False
         CardType = Parts(0)
-        CardNumber = Parts(1)
+        CardNumber = Parts(1).Substring(0, 6)
         CardTypeCode = CInt(Parts(0))
-        Return GGBasic.FormatSerialNumberWithLuhnKey(CardType.PadLeft(3, "0"c) & CardNumber, True).EndsWith("-" & Parts(2))
+        Return GGBasic.FormatSerialNumberWithLuhnKey(CardType & CardNumber & Parts(2), True) = SerialNumber.Trim()
     End Function
 End Class
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Holder of the rights framework, one per part (UpgradeSupport).
+''' Holder of the rights and services framework (GSafe).
 ''' </summary>
 Public Class GSGlobal
 End Class

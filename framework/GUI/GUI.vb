@@ -5,9 +5,12 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EcmdClose = 0
-        EGGOK = 1
-        EGGCancel = 2
-        EGGClear = 3
+        eglobalMessageDlgClose = EcmdClose
+        eglobalMessageClear = 1
+        eglobalMessageDlgPrint = 2
+        EGGClear = eglobalMessageClear
+        EGGOK = 3
+        EGGCancel = 4
     End Enum
 
 End Module

@@ -7,7 +7,7 @@ using System.Linq;
 
 namespace CO370
 {
-    /// <summary>A keycard: its serial number, recycled mark, entries (layer: application, company, data in hex) and printed face.</summary>
+    /// <summary>A keycard: its serial number (type, number and the chip's key), recycled mark, entries (layer: application, company, data in hex) and printed face.</summary>
     public class Card
     {
         public byte Type;
@@ -18,13 +18,16 @@ namespace CO370
         public readonly List<string> Face = new List<string>();
         public string Barcode = "";
 
+        public readonly string Key;
+
         public Card(byte type, ulong number)
         {
             Type = type;
             Number = number;
+            Key = (number * 37 % 1000).ToString("000");
         }
 
-        public string Serial { get { return Type.ToString("000") + Number.ToString("0000000000"); } }
+        public string Serial { get { return Type.ToString("000") + Number.ToString("000000") + Key; } }
     }
 
     public class ReadWriteUnit
@@ -68,7 +71,7 @@ namespace CO370
             {
                 case "BR":
                     string entries = w[2] == "0" ? "" : string.Concat(card.Entries.Select(e => " " + e.Key + "," + e.Value));
-                    return "0 " + card.Type + " " + card.Number + " " + (card.Recycled ? 1 : 0) + entries;
+                    return "0 " + card.Type + " " + card.Number + " " + card.Key + " " + (card.Recycled ? 1 : 0) + entries;
                 case "BW":
                     int layer = int.Parse(w[2]);
                     if (layer < 0 || layer > 15)

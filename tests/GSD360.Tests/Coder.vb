@@ -20,7 +20,7 @@ Public Class Coder
             File.Copy(f, f.Replace(Source, Root))
         Next
         Dim Bin As String = Path.GetDirectoryName(GetType(Coder).Assembly.Location)
-        File.AppendAllText(Path.Combine(Root, "Shared", "Printers.INI"), "[PrinterType10]" & vbLf & "Assembly=" & Path.Combine(Bin, "GSD360") & vbLf & "[Printers]" & vbLf & "Count=1" & vbLf & "[Printer1]" & vbLf & "Workstation=WS1" & vbLf & "LocalPrinterCode=2" & vbLf & "Name=Coder" & vbLf & "Param=COM1,TX" & vbLf & "Type=10" & vbLf & "CardSupports=01/KC1" & vbLf)
+        File.AppendAllText(Path.Combine(Root, "Shared", "Printers.INI"), "[PrinterType10]" & vbLf & "Assembly=" & Path.Combine(Bin, "GSD360") & vbLf & "[Printers]" & vbLf & "Count=1" & vbLf & "[Printer1]" & vbLf & "Workstation=WS1" & vbLf & "LocalPrinterCode=2" & vbLf & "Name=Coder" & vbLf & "Param=COM1,TX" & vbLf & "Type=10" & vbLf & "CardSupports=59/KC1" & vbLf)
         Directory.CreateDirectory(Path.Combine(Root, "Shared", "Firmware", "CO370"))
         Environment.SetEnvironmentVariable("G7ROOT", Root)
         Environment.SetEnvironmentVariable("COM1", Port)
@@ -49,7 +49,7 @@ Public Class Coder
     ''' </summary>
     Public Function Request(ByVal Code As String, ByVal ParamArray Lines() As String) As GRequest
         Dim FileName As String = Path.Combine(Root, "Local", "PRINT", "WAIT", "C1_" & Code & "_2_1.REQ")
-        File.WriteAllText(FileName, "[Request]" & vbLf & "Code=" & Code & vbLf & "CashDeskCode=C1" & vbLf & "CompanyCode=01" & vbLf & "LocalPrinterCode=2" & vbLf & "DistantPrinterCode=1" & vbLf & "Type=1" & vbLf & "Quantity=1" & vbLf & String.Join(vbLf, Lines) & vbLf)
+        File.WriteAllText(FileName, "[Request]" & vbLf & "Code=" & Code & vbLf & "CashDeskCode=C1" & vbLf & "CompanyCode=59" & vbLf & "LocalPrinterCode=2" & vbLf & "DistantPrinterCode=1" & vbLf & "Type=1" & vbLf & "Quantity=1" & vbLf & String.Join(vbLf, Lines) & vbLf)
         Dim Result As GRequest = Nothing
         Assert.True((New GDevGlobal).GDev.FindRequest(FileName, Result))
         File.Delete(FileName)

@@ -91,12 +91,11 @@ Public Class GGSD360Tests
     <Fact>
     Public Sub PrintedCardNumberIsCheckedByItsLuhnKey()
         Dim CardType As String = "", CardNumber As String = "", TypeCode As Integer
-        Assert.Equal("001-0000900001-7", GBasic.GGBasic.FormatSerialNumberWithLuhnKey("0010000900001", True))
-        Assert.True(GGSDControl.CheckSerialNumber("001-0000900001-7", CardType, CardNumber, TypeCode))
-        Assert.Equal("0000900001", CardNumber)
+        Assert.True(GGSDControl.CheckSerialNumber("001-9000017-037", CardType, CardNumber, TypeCode))
+        Assert.Equal("900001", CardNumber)
         Assert.Equal(1, TypeCode)
-        Assert.False(GGSDControl.CheckSerialNumber("001-0000900001-3", CardType, CardNumber, TypeCode))
-        Assert.False(GGSDControl.CheckSerialNumber("001-0000900001", CardType, CardNumber, TypeCode))
+        Assert.False(GGSDControl.CheckSerialNumber("001-9000013-037", CardType, CardNumber, TypeCode))
+        Assert.False(GGSDControl.CheckSerialNumber("001-900001-7", CardType, CardNumber, TypeCode))
     End Sub
 
     <Fact>
