@@ -4,4 +4,9 @@ Partial Public Module GDeclaration
         [Error] = 2
     End Enum
 
+    Public Enum EPictureFormat
+        Bmp
+        GBasic_BMPBinary = Bmp
+    End Enum
+
 End Module

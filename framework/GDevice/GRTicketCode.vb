@@ -5,6 +5,9 @@ Public Class GRTicketCode
 
     Public PermissionSerialNumber As String = ""
     Public PermissionUPID As String = ""
+    ' The permission to encode: its ticket code and its last valid day (none when empty)
+    Public TicketCode As String = ""
+    Public ValidTo As String = ""
 
 End Class
 
@@ -17,6 +20,13 @@ Public Class GCollectionGRTicketCode
     Private ReadOnly m_Items As New List(Of GRTicketCode)
 
     Public Sub Add(ByVal Item As GRTicketCode)
+        m_Items.Add(Item)
+    End Sub
+
+    ''' <summary>
+    ''' Adds Item at the end; the key and places of a VB Collection are not kept.
+    ''' </summary>
+    Public Sub Add(ByVal Item As GRTicketCode, ByVal Key As String, ByVal Before As Object, ByVal After As Object)
         m_Items.Add(Item)
     End Sub
 

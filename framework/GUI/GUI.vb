@@ -5,6 +5,12 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EcmdClose = 0
+        eglobalMessageDlgClose = EcmdClose
+        eglobalMessageClear = 1
+        eglobalMessageDlgPrint = 2
+        EGGClear = eglobalMessageClear
+        EGGOK = 3
+        EGGCancel = 4
     End Enum
 
 End Module
