@@ -86,6 +86,12 @@ namespace Torvozo.CashDeskApplication
 					case ActionPadActionEnum.ListAllDevice:
 					case ActionPadActionEnum.ListAllDeviceGroup:
 					case ActionPadActionEnum.ListAllCoder:
+					case ActionPadActionEnum.EditCatalog:
+					case ActionPadActionEnum.EditPriceCategory:
+					case ActionPadActionEnum.EditProductCategory:
+					case ActionPadActionEnum.EditConsumerCategory:
+					case ActionPadActionEnum.EditValidityCategory:
+					case ActionPadActionEnum.EditProduct:
 						this.ShowList(actionInfo);
 						break;
 					case ActionPadActionEnum.FindB2BCustomer:
@@ -99,6 +105,12 @@ namespace Torvozo.CashDeskApplication
 					case ActionPadActionEnum.FindDevice:
 					case ActionPadActionEnum.FindDeviceGroup:
 					case ActionPadActionEnum.FindCoder:
+					case ActionPadActionEnum.ShowCatalog:
+					case ActionPadActionEnum.ShowPriceCategory:
+					case ActionPadActionEnum.ShowProductCategory:
+					case ActionPadActionEnum.ShowConsumerCategory:
+					case ActionPadActionEnum.ShowValidityCategory:
+					case ActionPadActionEnum.ShowProduct:
 						this.ClearTransaction();
 						this.ShowActionPad(actionInfo);
 						break;
@@ -231,6 +243,12 @@ namespace Torvozo.CashDeskApplication
 					case ActionPadActionEnum.SelectCashDesk:
 					case ActionPadActionEnum.SelectPayAccount:
 					case ActionPadActionEnum.SelectSigner:
+					case ActionPadActionEnum.Catalog:
+					case ActionPadActionEnum.PriceCategory:
+					case ActionPadActionEnum.ProductCategory:
+					case ActionPadActionEnum.ConsumerCategory:
+					case ActionPadActionEnum.ValidityCategory:
+					case ActionPadActionEnum.Product:
 						updateActionPad = false;
 						this.ClearTransaction();
 						this.SelectObject(actionInfo);

@@ -820,6 +820,8 @@ namespace Torvozo.CashDeskApplication
                         }
                     // cases that don't have a state (button has only one state)
                     case ActionPadActionEnum.ReturnActionPad:
+                    case ActionPadActionEnum.SelectDeposit:
+                    case ActionPadActionEnum.FrontalFeed:
                     case ActionPadActionEnum.SynchronousDisplay:
                     case ActionPadActionEnum.AutomaticEditing:
                     case ActionPadActionEnum.UpdateAllOnlineEntity:

@@ -31,6 +31,7 @@ namespace Torvozo.CashDeskApplication
             GeneralConfigurationHeader,
             CashDeskConfigurationHeader,
             Invoice,
+            Back,
         }
 
         private static string FindMessage(LocalizationEnum localizationNumber)
@@ -69,11 +70,47 @@ namespace Torvozo.CashDeskApplication
             }
         }
 
-        /// <summary>Runs the action of a pad button through the manager's DoAction.</summary>
+        /// <summary>Back to the start panel: from a panel of objects, or the pad's own return buttons.</summary>
+        private static bool IsReturn(ActionPadActionEnum action)
+        {
+            return action == ActionPadActionEnum.ReturnActionPad || action.ToString().StartsWith("Return", StringComparison.Ordinal);
+        }
+
+        /// <summary>
+        /// Runs the action of a pad button. The pad's own moves are done here (back to the start
+        /// panel, to the favourites, to a panel by its id; closing the window); every other action
+        /// goes to the manager's DoAction, the button telling whether a second press blocks a mode.
+        /// A key of the quantity, which DoAction leaves to its caller, is the key pressed. A button
+        /// of a panel of objects brings the start panel back.
+        /// </summary>
         internal static bool DoActionGeneric(LoginView login, CashDeskWindowManager manager, ActionPad actionPad, ActionButton actionButton)
         {
             ActionInfoView actionInfo = actionButton.ActionInfo as ActionInfoView;
-            return actionInfo != null && (bool)Call(manager, "DoAction", actionInfo, false);
+            if (actionInfo == null)
+                return false;
+            Control panel = actionButton.Parent;
+            if (actionInfo.Action == ActionPadActionEnum.CloseApplication)
+            {
+                manager.OnCloseWindowRequired(EventArgs.Empty);
+                return true;
+            }
+            if (actionInfo.Action == ActionPadActionEnum.LoadFavorites)
+                actionPad.CurrentPanel = (Control)Call(manager, "GetActionPadFavoriteCustomPanel");
+            else if (actionInfo.Action == ActionPadActionEnum.SelectActionPad)
+                actionPad.CurrentPanel = actionPad.Controls[actionInfo.ReferenceIds[0]] ?? actionPad.CurrentPanel;
+            else if (!IsReturn(actionInfo.Action) && !(bool)Call(manager, "DoAction", actionInfo, actionInfo.UsesBlocked))
+            {
+                if (actionInfo.Action == ActionPadActionEnum.ChangeWithQuantity && actionInfo.ReferenceIds != null && actionInfo.ReferenceIds.Length > 0)
+                    manager.ProcessKeyPress(new KeyPressEventArgs(GetCharFromReferenceId(actionInfo.ReferenceIds[0])));
+                return false;
+            }
+            if (IsReturn(actionInfo.Action) || (panel != null && panel.Tag is ActionPadActionEnum && !panel.IsDisposed))
+            {
+                actionPad.CurrentPanel = (Control)Call(manager, "GetActionPadStartPanel");
+                if (panel != null && panel.Tag is ActionPadActionEnum)
+                    panel.Dispose();
+            }
+            return true;
         }
 
         internal static void UpdateActionPadButtonsGeneric(LoginView login, CashDeskWindowManager manager, ActionPad actionPad)
@@ -101,7 +138,7 @@ namespace Torvozo.CashDeskApplication
                 if ((aspects & UpdateActionPadButtonsEnum.Blocked) != 0)
                     button.Blocked = (bool)Call(manager, "GetActionInfoBlockedValue", actionInfo);
                 if ((aspects & UpdateActionPadButtonsEnum.Enabled) != 0)
-                    button.Enabled = (bool)Call(manager, "GetActionInfoEnabledValue", actionInfo);
+                    button.Enabled = IsReturn(actionInfo.Action) || actionInfo.Action == ActionPadActionEnum.CloseApplication ? actionPad.Enabled : (bool)Call(manager, "GetActionInfoEnabledValue", actionInfo);
             }
         }
 
@@ -134,10 +171,17 @@ namespace Torvozo.CashDeskApplication
             return panels;
         }
 
-        /// <summary>A panel of one button per object (its id the button's reference), for the action; shown when asked.</summary>
+        /// <summary>
+        /// A panel of one button per object (its id the button's reference) for the action, and a
+        /// button back; it replaces the panel of objects shown before, and is shown when asked.
+        /// </summary>
         internal static void ComputesActionPad(Torvozo.Services.LoginView login, ActionPadTypeToComputeEnum actionPadType, BaseView[] views, ActionPadActionEnum action, ActionPad actionPad, bool show)
         {
-            Control panel = Panel((views ?? new BaseView[0]).Select(v => new ActionInfoView(v.Id, v.StringRepresentation, action) { ReferenceIds = new[] { v.Id } }));
+            foreach (Control computed in actionPad.Controls.Cast<Control>().Where(c => c.Tag is ActionPadActionEnum).ToList())
+                computed.Dispose();
+            Control panel = Panel((views ?? new BaseView[0]).Select(v => new ActionInfoView(v.Id, v.StringRepresentation, action) { ReferenceIds = new[] { v.Id } })
+                .Concat(new[] { new ActionInfoView(string.Empty, FindMessage(LocalizationEnum.Back), ActionPadActionEnum.ReturnActionPad) }));
+            panel.Tag = action;
             actionPad.AddPanel(panel);
             if (show)
                 actionPad.CurrentPanel = panel;

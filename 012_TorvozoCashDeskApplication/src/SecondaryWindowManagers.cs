@@ -56,22 +56,34 @@ namespace Torvozo.CashDeskApplication
         public DateTime SelectedDateTime { get; private set; }
     }
 
-    /// <summary>The validity start of the operation: the one it has, or now.</summary>
-    public class ValidityStartDateWindowManager : CashDeskDialogWindowManager
+    /// <summary>
+    /// The validity start of the operation, a date or a time of day within the server's filter;
+    /// the one it has, or now, to start with.
+    /// </summary>
+    public class ValidityStartDateWindowManager : CashDeskDialogWindowManager, CashDeskPresentationLayer.IDateTimeWindowManager
     {
-        public ValidityStartDateWindowManager(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, bool timeOnly) : base(string.Empty)
+        private readonly bool _timeOnly;
+
+        public ValidityStartDateWindowManager(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, bool timeOnly) : base(productOperation == null ? string.Empty : productOperation.PrimaryShortStringRepresentation)
         {
+            _timeOnly = timeOnly;
+            DateAttributeTypeView filter = timeOnly ? ProductOperationServiceManager.MyInstance.GetValidityStartTimeFilter(login, shift, transaction, productOperation) : ProductOperationServiceManager.MyInstance.GetValidityStartDateFilter(login, shift, transaction, productOperation);
+            MinValue = filter == null ? DateTimePicker.MinimumDateTime : filter.MinValue;
+            MaxValue = filter == null ? DateTimePicker.MaximumDateTime : filter.MaxValue;
             SelectedDateTime = productOperation != null && productOperation.ValidityStartDate != DateTime.MinValue ? productOperation.ValidityStartDate : DateTime.Now;
         }
 
         public DateTimeTypeEnum DateTimeType { get; set; }
-        public DateTime SelectedDateTime { get; private set; }
+        public bool TimeOnly { get { return _timeOnly || DateTimeType == DateTimeTypeEnum.TimeOnly; } }
+        public DateTime MinValue { get; private set; }
+        public DateTime MaxValue { get; private set; }
+        public DateTime SelectedDateTime { get; set; }
     }
 
     /// <summary>
     /// The additional data of operations: attributes to enter, then the operations are added to
     /// the transaction of the context (FinishProcess). The operations here ask for none, so no
-    /// window is needed.
+    /// window is needed; attributes asked (a text) are entered in the window.
     /// </summary>
     public class AdditionalDataWindowManager : CashDeskDialogWindowManager, CashDeskPresentationLayer.IAdditionalDataWindowManager
     {
@@ -82,8 +94,10 @@ namespace Torvozo.CashDeskApplication
         public AdditionalDataWindowManager(Context context, AttributeTypeView[] attributeTypes, string caption, string header, Icon icon, string definitionText, bool flag) : base(header)
         {
             _context = context;
-            _attributeTypes = attributeTypes;
+            _attributeTypes = attributeTypes ?? new AttributeTypeView[0];
             _productOperations = new ProductOperationView[0];
+            Values = _attributeTypes.Select(t => Convert.ToString(t.DefaultValue)).ToArray();
+            CancelEnabled = true;
             TitleText = caption;
             TitleIcon = icon;
             DefinitionText = definitionText;
@@ -104,11 +118,13 @@ namespace Torvozo.CashDeskApplication
 
         public bool CancelEnabled { get; set; }
         public bool ForceIssuing { get; set; }
+        public string[] Prompts { get { return _attributeTypes.Select(t => t.StringRepresentation).ToArray(); } }
+        public string[] Values { get; set; }
 
-        /// <summary>The values entered: the default value of each attribute.</summary>
+        /// <summary>The values entered, an attribute each.</summary>
         public AttributeView[] AttributeViewResult
         {
-            get { return (_attributeTypes ?? new AttributeTypeView[0]).Select((t, i) => new AttributeView(t.Id, t.StringRepresentation, t.Id, t.DefaultValue, i)).ToArray(); }
+            get { return _attributeTypes.Select((t, i) => new AttributeView(t.Id, t.StringRepresentation, t.Id, Values[i], i)).ToArray(); }
         }
 
         public bool ShowTheWindow()
@@ -116,9 +132,21 @@ namespace Torvozo.CashDeskApplication
             return _attributeTypes != null && _attributeTypes.Length > 0;
         }
 
-        /// <summary>Adds the operations (not yet in a transaction) to the transaction; a refusal is shown.</summary>
+        /// <summary>
+        /// Checks the texts entered against their lengths, then adds the operations (not yet in a
+        /// transaction) to the transaction; a refusal is shown.
+        /// </summary>
         public bool FinishProcess(bool showWindow)
         {
+            for (int i = 0; i < _attributeTypes.Length; i++)
+            {
+                StringAttributeTypeView text = _attributeTypes[i] as StringAttributeTypeView;
+                if (text != null && ((Values[i] ?? string.Empty).Length < text.MinLength || (text.MaxLength > 0 && Values[i].Length > text.MaxLength)))
+                {
+                    OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs(text.StringRepresentation + ": " + text.MinLength + " - " + text.MaxLength, TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+                    return false;
+                }
+            }
             foreach (ProductOperationView productOperation in _productOperations.Where(o => o != null && string.IsNullOrEmpty(o.TransactionId)))
             {
                 ValidationView validation = TransactionServiceManager.MyInstance.AddProductOperation(_context.Login, _context.Shift, _context.Transaction, productOperation);
@@ -132,41 +160,130 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
-    /// <summary>The payment of the transaction of the context: with a payment type given, the amount due is paid at once.</summary>
-    internal class PaymentsWindowManager : CashDeskDialogWindowManager
+    /// <summary>
+    /// The payment of the transaction of the context: the mandatory payments first; with a payment
+    /// type given, the amount due is paid at once, else in the window, payment by payment. What is
+    /// paid is kept once the transaction is paid (OK), else undone.
+    /// </summary>
+    internal class PaymentsWindowManager : CashDeskDialogWindowManager, CashDeskPresentationLayer.IPaymentsWindowManager
     {
         private Context _context;
         private PaymentTypeView _paymentType;
+        private OneToOneRelationStruct _choice;
+        private decimal _amount;
 
         public PaymentsWindowManager() : base(string.Empty)
         {
         }
 
         public CashDeskWindowManager CashDeskWindowManager { get; set; }
+        public OneToOneRelationStruct[] PaymentTypes { get; private set; }
+        public OneToOneRelationStruct PaymentType { get { return _choice; } set { Set(ref _choice, value, "PaymentType"); } }
+        public decimal Amount { get { return _amount; } set { Set(ref _amount, value, "Amount"); } }
+
+        private decimal Due
+        {
+            get { return TransactionServiceManager.MyInstance.GetTransaction(_context.Login, _context.Transaction.Id).Amount - TransactionServiceManager.MyInstance.GetPaymentOperations(_context.Login, _context.Shift, _context.Transaction).Sum(p => p.AmountInMainCurrency); }
+        }
+
+        public string AmountDue
+        {
+            get { return CurrencyServiceManager.MyInstance.Format(Due, CurrencyServiceManager.MyInstance.GetMainCurrency(_context.Login)); }
+        }
+
+        public string[] Payments
+        {
+            get { return TransactionServiceManager.MyInstance.GetPaymentOperations(_context.Login, _context.Shift, _context.Transaction).Select(p => p.StringRepresentation + "    " + CurrencyServiceManager.MyInstance.Format(p.AmountInMainCurrency, CurrencyServiceManager.MyInstance.GetMainCurrency(_context.Login))).ToArray(); }
+        }
 
         public void InitializePaymentManagerFromContext(Context context, PaymentTypeView paymentType)
         {
             _context = context;
             _paymentType = paymentType;
-            TransactionView transaction = TransactionServiceManager.MyInstance.GetTransaction(context.Login, context.Transaction.Id);
-            DefinitionText = CurrencyServiceManager.MyInstance.Format(transaction == null ? 0 : transaction.Amount, CurrencyServiceManager.MyInstance.GetMainCurrency(context.Login));
+            TransactionServiceManager.MyInstance.BeginPersistence(context.Login, context.Shift, context.Transaction);
+            PaymentTypes = PaymentOperationServiceManager.MyInstance.GetPaymentTypes(context.Login, context.Shift, context.Transaction).Select(t => new OneToOneRelationStruct(t.Id, t.StringRepresentation)).ToArray();
+            PaymentType = PaymentTypes.FirstOrDefault();
+            foreach (PaymentOperationView mandatory in PaymentOperationServiceManager.MyInstance.GetMandatoryPaymentOperations(context.Login, context.Shift, context.Transaction) ?? new PaymentOperationView[0])
+                Pay(mandatory);
+            Amount = Due;
+            if (paymentType != null && (Due == 0 || Pay(new PaymentOperationView { PaymentTypeId = paymentType.Id, AmountInMainCurrency = Due })))
+                DialogResult = DialogResult.OK;
+        }
+
+        private bool Pay(PaymentOperationView payment)
+        {
+            ValidationView validation = PaymentOperationServiceManager.MyInstance.AddPaymentOperation(_context.Login, _context.Shift, _context.Transaction, payment);
+            if (!validation.Value)
+                OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs(validation.Message, TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+            else if (payment.AmountDifferenceInMainCurrency != 0)
+                OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs(payment.StringRepresentation + ": " + CurrencyServiceManager.MyInstance.Format(payment.AmountDifferenceInMainCurrency, CurrencyServiceManager.MyInstance.GetMainCurrency(_context.Login)), TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Information));
+            return validation.Value;
+        }
+
+        /// <summary>Pays the amount in the payment type chosen; true once all is paid.</summary>
+        public bool AddPayment()
+        {
+            if (Pay(new PaymentOperationView { PaymentTypeId = (string)PaymentType.RelatedObject, AmountInMainCurrency = Amount }))
+            {
+                OnPropertyChanged(new System.ComponentModel.PropertyChangedEventArgs("Payments"));
+                OnPropertyChanged(new System.ComponentModel.PropertyChangedEventArgs("AmountDue"));
+                Amount = Due;
+            }
+            return Due == 0;
         }
 
         public bool ShowTheWindow()
         {
-            return _paymentType == null;
+            return _paymentType == null && DialogResult != DialogResult.OK;
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (_context != null && !Disposed)
+                TransactionServiceManager.MyInstance.EndPersistence(DialogResult == DialogResult.OK);
+            base.Dispose(disposing);
         }
     }
 
-    /// <summary>The addressee of an invoice: the attributes entered (none asked here).</summary>
-    public class InvoiceAddresseeWindowManager : CashDeskDialogWindowManager
+    /// <summary>The addressee of an invoice: the attributes the invoice asks, entered.</summary>
+    public class InvoiceAddresseeWindowManager : CashDeskDialogWindowManager, CashDeskPresentationLayer.IAdditionalDataWindowManager
     {
+        private readonly LoginView _login;
+        private readonly ShiftView _shift;
+        private readonly TransactionView _transaction;
+        private readonly AttributeTypeView[] _attributeTypes;
+
         public InvoiceAddresseeWindowManager(LoginView login, ShiftView shift, TransactionView transaction, InvoiceReportView invoiceReport, string b2bCustomerId, bool flag) : base(invoiceReport == null ? string.Empty : invoiceReport.StringRepresentation)
         {
+            _login = login;
+            _shift = shift;
+            _transaction = transaction;
+            _attributeTypes = TransactionServiceManager.MyInstance.GetInvoiceAttributeTypes(login, shift, transaction, invoiceReport);
+            Values = _attributeTypes.Select(t => Convert.ToString(t.DefaultValue)).ToArray();
             Attributes = new AttributeView[0];
         }
 
         public AttributeView[] Attributes { get; private set; }
+        public string[] Prompts { get { return _attributeTypes.Select(t => t.StringRepresentation).ToArray(); } }
+        public string[] Values { get; set; }
+        public bool CancelEnabled { get { return true; } }
+
+        /// <summary>Each attribute must have its value; the first refused is shown.</summary>
+        public bool FinishProcess(bool showWindow)
+        {
+            AttributeView[] attributes = _attributeTypes.Select((t, i) => new AttributeView(t.Id, t.StringRepresentation, t.Id, Values[i], i)).ToArray();
+            foreach (AttributeView attribute in attributes)
+            {
+                ValidationView validation = TransactionAdditionalDataServiceManager.MyInstance.ValidateTransactionAttribute(_login, _shift, _transaction, attribute);
+                if (!validation.Value)
+                {
+                    OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs(attribute.StringRepresentation + ": " + validation.Message, TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+                    return false;
+                }
+            }
+            Attributes = attributes;
+            return true;
+        }
     }
 
     /// <summary>A new B2C customer registered quickly (none here: the customer and family stay unset).</summary>
@@ -231,15 +348,33 @@ namespace Torvozo.CashDeskApplication
         public ProductOperationView[] OperationsToAdd { get; private set; }
     }
 
-    /// <summary>The pad of the shift's transactions.</summary>
+    /// <summary>The pad of the shift's ended transactions: the one chosen is cancelled into the current transaction.</summary>
     internal class TransactionObjectPadWindowManager : ObjectPadWindowManager
     {
+        private readonly Context _context;
+        private readonly CashDeskWindowManager _cashDeskWindowManager;
+
         public TransactionObjectPadWindowManager(Context context, CashDeskWindowManager cashDeskWindowManager)
-            : base(ApplicationServiceManager.MyInstance.GetApplicationTitle(), TransactionServiceManager.MyInstance.GetTransactions(context.Login, context.Shift))
+            : base(ApplicationServiceManager.MyInstance.GetApplicationTitle(), TransactionServiceManager.MyInstance.GetTransactions(context.Login, context.Shift).Where(t => t.Closed)
+                .Select(t => new TransactionView { Id = t.Id, StringRepresentation = t.StringRepresentation + "  " + CurrencyServiceManager.MyInstance.Format(t.Amount, CurrencyServiceManager.MyInstance.GetMainCurrency(context.Login)) }))
         {
+            _context = context;
+            _cashDeskWindowManager = cashDeskWindowManager;
         }
 
         public ProductOperationView[] CancelProductOperations { get; private set; }
+
+        public override object[] SelectedIds
+        {
+            get { return base.SelectedIds; }
+            set
+            {
+                base.SelectedIds = value;
+                bool cancelled;
+                _cashDeskWindowManager.CancelTransactionView(TransactionServiceManager.MyInstance.GetTransaction(_context.Login, (string)value[0]), true, out cancelled);
+                CancelProductOperations = cancelled ? null : TransactionServiceManager.MyInstance.GetProductOperations(_context.Login, _context.Shift, _context.Transaction);
+            }
+        }
     }
 
     /// <summary>The display of the recycling of cards.</summary>

@@ -139,13 +139,34 @@ namespace Torvozo.CRMApplication
         }
     }
 
+    /// <summary>
+    /// The pad of the orders and order payments not closed, several chosen: a pending order chosen
+    /// alone is captured into the transaction (to be changed at the desk), else those chosen are
+    /// closed one by one.
+    /// </summary>
     public class OrderObjectPadWindowManager : ObjectPadWindowManager
     {
-        public OrderObjectPadWindowManager(LoginView login) : base("Orders", OrderServiceManager.MyInstance.GetOrders(login, null)) { }
+        public OrderObjectPadWindowManager(LoginView login)
+            : base("Orders", OrderServiceManager.MyInstance.GetOrders(login, null).Cast<BaseView>().Concat(OrderServiceManager.MyInstance.GetOrderPayments(login)))
+        {
+            base.SelectedIds = new object[0];
+        }
 
         /// <summary>An order to capture into the transaction (none: the orders chosen are closed).</summary>
         public object CapturingOrderId { get; protected set; }
         public object[] MassOrderIds { get; protected set; }
+
+        public override object[] SelectedIds
+        {
+            get { return base.SelectedIds; }
+            set
+            {
+                base.SelectedIds = value;
+                OrderView order = value.Length == 1 ? OrderServiceManager.MyInstance.GetOrder(null, (string)value[0]) : null;
+                CapturingOrderId = order != null && order.State == "Pending" ? order.Id : null;
+                MassOrderIds = CapturingOrderId == null ? value : null;
+            }
+        }
     }
 
     public class PendingOrderObjectPadWindowManager : ObjectPadWindowManager

@@ -160,8 +160,44 @@ namespace Torvozo.CashDeskPresentationLayer
         public DataCarrierLoadingMediumEnum Medium { get; private set; }
     }
 
+    /// <summary>The model of values to enter (attributes of an operation, an addressee, a text).</summary>
     public interface IAdditionalDataWindowManager : ISecondaryWindowManager
     {
+        /// <summary>The caption of each value asked.</summary>
+        string[] Prompts { get; }
+
+        /// <summary>The values, one a prompt.</summary>
+        string[] Values { get; set; }
+
+        bool CancelEnabled { get; }
+
+        /// <summary>Checks and keeps the values entered; false keeps the window open.</summary>
+        bool FinishProcess(bool showWindow);
+    }
+
+    /// <summary>The model of the choice of a date, or of a time of day, within limits.</summary>
+    public interface IDateTimeWindowManager : ISecondaryWindowManager
+    {
+        bool TimeOnly { get; }
+        DateTime MinValue { get; }
+        DateTime MaxValue { get; }
+        DateTime SelectedDateTime { get; set; }
+    }
+
+    /// <summary>
+    /// The model of the payment of a transaction: the amount due, the payments made, a payment
+    /// type and an amount to pay with it.
+    /// </summary>
+    public interface IPaymentsWindowManager : ISecondaryWindowManager
+    {
+        string AmountDue { get; }
+        string[] Payments { get; }
+        OneToOneRelationStruct[] PaymentTypes { get; }
+        OneToOneRelationStruct PaymentType { get; set; }
+        decimal Amount { get; set; }
+
+        /// <summary>Pays the amount with the payment type; true once the transaction is paid.</summary>
+        bool AddPayment();
     }
 
     public enum Controls4IssuingConfigurationWindowEnum { ConnectionProtocol, RegionId, RegionPassword, ReaderId, ReaderPassword }

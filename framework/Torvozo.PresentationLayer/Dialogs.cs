@@ -104,4 +104,77 @@ namespace Torvozo.CashDeskPresentationLayer
 
         public ReportsWindowManager Manager { get; private set; }
     }
+
+    /// <summary>Values to enter, a field a prompt; OK hands them to the manager, which may keep the window open.</summary>
+    public class FormAdditionalData : WindowManagerForm
+    {
+        public FormAdditionalData(IAdditionalDataWindowManager manager) : base((WindowManager)manager)
+        {
+            TableLayoutPanel fields = AddFields();
+            string[] prompts = manager.Prompts ?? new string[0];
+            string[] values = manager.Values ?? new string[0];
+            TextBox[] boxes = prompts.Select((prompt, i) => (TextBox)AddField(fields, prompt, new TextBox { Width = 300, Text = i < values.Length ? values[i] : string.Empty })).ToArray();
+            AcceptButton = AddButton("OK", delegate
+            {
+                manager.Values = boxes.Select(b => b.Text).ToArray();
+                if (manager.FinishProcess(true))
+                    CloseWith(DialogResult.OK);
+            });
+            Button cancel = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+            cancel.Enabled = manager.CancelEnabled;
+            CancelButton = cancel;
+        }
+    }
+
+    /// <summary>The choice of a date, or of a time of day, within the manager's limits.</summary>
+    public class FormDateTime : WindowManagerForm
+    {
+        public FormDateTime(IDateTimeWindowManager manager) : base((WindowManager)manager)
+        {
+            ClientSize = new Size(420, 220);
+            DateTimePicker picker = new DateTimePicker { Width = 260, Format = manager.TimeOnly ? DateTimePickerFormat.Time : DateTimePickerFormat.Long, ShowUpDown = manager.TimeOnly };
+            picker.MinDate = manager.MinValue;
+            picker.MaxDate = manager.MaxValue;
+            picker.Value = manager.SelectedDateTime < manager.MinValue ? manager.MinValue : manager.SelectedDateTime > manager.MaxValue ? manager.MaxValue : manager.SelectedDateTime;
+            AddField(AddFields(), manager.TimeOnly ? "Time" : "Date", picker);
+            AcceptButton = AddButton("OK", delegate
+            {
+                manager.SelectedDateTime = picker.Value;
+                CloseWith(DialogResult.OK);
+            });
+            CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+        }
+    }
+
+    /// <summary>The payment of a transaction: the amount due, the payments made, a payment type and an amount; closes once paid.</summary>
+    public class FormPayments : WindowManagerForm
+    {
+        public FormPayments(IPaymentsWindowManager manager) : base((WindowManager)manager)
+        {
+            ClientSize = new Size(520, 420);
+            TableLayoutPanel fields = AddFields();
+            Label due = (Label)AddField(fields, "Amount due", new Label { AutoSize = true, Font = new Font(Font.FontFamily, 14, FontStyle.Bold) });
+            OnRefresh("AmountDue", delegate { due.Text = manager.AmountDue; });
+            AddField(fields, "Payment type", BindChoice("PaymentTypes", "PaymentType"));
+            TextBox amount = (TextBox)AddField(fields, "Amount", new TextBox { Width = 140 });
+            OnRefresh("Amount", delegate { amount.Text = manager.Amount.ToString("0.00"); });
+            ListBox payments = new ListBox { Dock = DockStyle.Fill, IntegralHeight = false };
+            OnRefresh("Payments", delegate
+            {
+                payments.Items.Clear();
+                payments.Items.AddRange(manager.Payments ?? new string[0]);
+            });
+            Controls.Add(payments);
+            payments.BringToFront();
+            AcceptButton = AddButton("Pay", delegate
+            {
+                decimal value;
+                if (decimal.TryParse(amount.Text, out value))
+                    SetProperty("Amount", value);
+                if (manager.AddPayment())
+                    CloseWith(DialogResult.OK);
+            });
+            CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+        }
+    }
 }

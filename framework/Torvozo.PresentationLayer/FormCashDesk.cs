@@ -64,6 +64,14 @@ namespace Torvozo.CashDeskPresentationLayer
             OnRefresh("Operations", delegate { operations.DataSource = manager.Operations; });
             operations.SelectedIndexChanged += delegate { manager.SelectedOperation = operations.SelectedItem as Operation; };
             operations.DoubleClick += delegate { if (manager.SelectedOperation != null) manager.EditOperation(manager.SelectedOperation.Identifier); };
+            operations.MouseDown += delegate(object sender, MouseEventArgs e) { if (e.Button == MouseButtons.Right) operations.SelectedIndex = operations.IndexFromPoint(e.Location); };
+            operations.ContextMenu = new ContextMenu(new[]
+            {
+                new MenuItem("Edit", delegate { if (manager.SelectedOperation != null) manager.EditOperation(manager.SelectedOperation.Identifier); }),
+                new MenuItem("Delete", delegate { if (manager.SelectedOperation != null) manager.DeleteOperation(manager.SelectedOperation.Identifier); }),
+                new MenuItem("Details", delegate { if (manager.SelectedOperation != null) manager.ShowOperationDetails(manager.SelectedOperation.Identifier); }),
+                new MenuItem("Transaction details", delegate { if (manager.SelectedOperation != null) manager.ShowTransactionDetails(manager.SelectedOperation.TransactionIdentifier); }),
+            });
 
             Panel totals = new Panel { Dock = DockStyle.Bottom, Height = 90 };
             PictureBox transactionImage = new PictureBox { Dock = DockStyle.Right, Width = 90, SizeMode = PictureBoxSizeMode.Zoom };

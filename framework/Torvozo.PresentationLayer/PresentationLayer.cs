@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
@@ -35,6 +36,8 @@ namespace Torvozo.PresentationLayer
         /// <summary>The window of a manager: its own form by the manager's type, else a window around the control.</summary>
         public static Form CreateForm(ISecondaryWindowManager manager, Control control)
         {
+            if (control != null)
+                return new SecondaryWindowForm((SecondaryWindowManager)manager, control);
             if (manager is OnLineConfigurationWindowManager)
                 return new FormOnLineConfiguration((OnLineConfigurationWindowManager)manager);
             if (manager is LoginWindowManager)
@@ -45,6 +48,12 @@ namespace Torvozo.PresentationLayer
                 return new FormSelectShift((SelectShiftWindowManager)manager);
             if (manager is ReportsWindowManager)
                 return new FormReports((ReportsWindowManager)manager);
+            if (manager is IAdditionalDataWindowManager)
+                return new FormAdditionalData((IAdditionalDataWindowManager)manager);
+            if (manager is IDateTimeWindowManager)
+                return new FormDateTime((IDateTimeWindowManager)manager);
+            if (manager is IPaymentsWindowManager)
+                return new FormPayments((IPaymentsWindowManager)manager);
             if (manager is IObjectPadWindowManager)
                 return new ObjectPadForm(manager);
             if (manager is IListWindowManager)
@@ -101,19 +110,31 @@ namespace Torvozo.PresentationLayer
         }
     }
 
-    /// <summary>The pad of an object pad manager: a big button per object; a button chooses its object.</summary>
+    /// <summary>
+    /// The pad of an object pad manager: a big button per object; a button chooses its object. A
+    /// manager that starts with a selection (SelectedIds set) takes several: the buttons toggle
+    /// and OK chooses them.
+    /// </summary>
     public class ObjectPadForm : WindowManagerForm
     {
         public ObjectPadForm(object manager) : base((WindowManager)manager)
         {
             IObjectPadWindowManager pad = (IObjectPadWindowManager)manager;
+            List<object> selected = pad.SelectedIds == null ? null : pad.SelectedIds.ToList();
             FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true, Padding = new Padding(8) };
             foreach (OneToOneRelationStruct padObject in pad.PadObjects ?? new OneToOneRelationStruct[0])
             {
                 object id = padObject.RelatedObject;
-                Button button = new Button { Text = padObject.Text, Size = new Size(160, 64) };
+                CheckBox button = new CheckBox { Text = padObject.Text, Size = new Size(160, 64), Appearance = Appearance.Button, TextAlign = ContentAlignment.MiddleCenter, AutoCheck = selected != null, Checked = selected != null && selected.Contains(id) };
                 button.Click += delegate
                 {
+                    if (selected != null)
+                    {
+                        selected.Remove(id);
+                        if (button.Checked)
+                            selected.Add(id);
+                        return;
+                    }
                     pad.SelectedIds = new[] { id };
                     CloseWith(DialogResult.OK);
                 };
@@ -121,6 +142,12 @@ namespace Torvozo.PresentationLayer
             }
             Controls.Add(buttons);
             buttons.BringToFront();
+            if (selected != null)
+                AcceptButton = AddButton("OK", delegate
+                {
+                    pad.SelectedIds = selected.ToArray();
+                    CloseWith(selected.Count > 0 ? DialogResult.OK : DialogResult.Cancel);
+                });
             CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
         }
     }
@@ -140,7 +167,7 @@ namespace Torvozo.PresentationLayer
         }
 
         public OneToOneRelationStruct[] PadObjects { get; private set; }
-        public object[] SelectedIds { get; set; }
+        public virtual object[] SelectedIds { get; set; }
     }
 
     /// <summary>A pick list of objects.</summary>

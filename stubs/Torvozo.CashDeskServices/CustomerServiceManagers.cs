@@ -82,12 +82,14 @@ namespace Torvozo.CashDeskServices
             return b2cCustomer == null ? null : Model.View<FamilyView>(Model.Row("Family", Model.Value(Model.Row("B2CCustomer", b2cCustomer.Id), "FamilyId")));
         }
 
+        /// <summary>The family of a customer; without a customer, the family of the one chosen, which must be known.</summary>
         public ValidationView SetPreferredFamily(LoginView login, B2CCustomerView b2cCustomer, string familyId)
         {
             XElement row = Model.Row("B2CCustomer", b2cCustomer == null ? null : b2cCustomer.Id);
-            if (row == null || (familyId != null && Model.Row("Family", familyId) == null))
+            if ((b2cCustomer != null && row == null) || (familyId != null && Model.Row("Family", familyId) == null))
                 return Model.Refused("The customer or the family is unknown.");
-            Model.Set(row, "FamilyId", familyId);
+            if (row != null)
+                Model.Set(row, "FamilyId", familyId);
             return new ValidationView(true);
         }
 

@@ -233,11 +233,15 @@ namespace Torvozo.CashDeskServices
             return new ValidationView(true);
         }
 
-        /// <summary>Without a coder nothing is issued here: every operation is issued when it is sold.</summary>
+        /// <summary>
+        /// Without a coder nothing is issued here: every operation is issued when it is sold. The
+        /// coder issues the tickets of a transaction once it is paid.
+        /// </summary>
         public ProductOperationIssuingStatusView GetProductOperationIssuingStatus(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
         {
             XElement row = Model.Row("ProductOperation", productOperation == null ? null : productOperation.Id);
-            IssuingStatusEnum status = (IssuingStatusEnum)Model.Parse(Model.Value(row, "IssuingStatus") ?? (Coder == null ? "Issued" : "NotIssued"), typeof(IssuingStatusEnum));
+            bool issued = Coder == null || (row != null && Transactions.IsPaid(Model.Value(row, "TransactionId")));
+            IssuingStatusEnum status = (IssuingStatusEnum)Model.Parse(Model.Value(row, "IssuingStatus") ?? (issued ? "Issued" : "NotIssued"), typeof(IssuingStatusEnum));
             return new ProductOperationIssuingStatusView { Status = status, IssuingQuantity = status == IssuingStatusEnum.Issued && productOperation != null ? productOperation.Quantity : 0 };
         }
     }

@@ -33,7 +33,7 @@ namespace Torvozo.CashDeskServices
 
     public enum LoginFunctionEnum { Add, CancelTransaction, IsPauseCashierAllowed, Lock, ShowPriceCategoryPrices }
 
-    public enum LoginModeEnum { Normal, Adjustment, SemiPayment, Supervisor, Cashier, AutoLogon, ActionPad, CollectKeycards, OrderCustomization, SelfService, Service, H }
+    public enum LoginModeEnum { Normal, Cashier = Normal, Adjustment, SemiPayment, Supervisor, AutoLogon, ActionPad, CollectKeycards, OrderCustomization, SelfService, Service, H }
 
     /// <summary>The numeric suffix is the value; Valid is Ok_0.</summary>
     public enum LoginValidationValueEnum { Ok_0, Valid = Ok_0, WrongOnLineCashUser_1, WrongOnLineCashMifareBadgeCode_2, WrongOnLineCashKeyConf_3, WrongOnLineCashPassword_4, WrongOnLineCashBarcode_5 }

@@ -138,13 +138,14 @@ namespace Torvozo.CashDeskServices
         public DateAttributeTypeView GetValidityStartDateFilter(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
         {
             int days = (int)Model.Parse(Model.Value(QuantityFilter, "ValidityStartDays") ?? "365", typeof(int));
-            return new DateAttributeTypeView { DateType = DateAttributeTypeEnum.Date, MinValue = DateTime.Today, MaxValue = DateTime.Today.AddDays(days), DefaultValue = DateTime.Today };
+            return new DateAttributeTypeView { DateType = DateAttributeTypeEnum.Date, AttributeValueRestrictions = days > 0 ? AttributeValueRestrictionsEnum.NoRestrictions : AttributeValueRestrictionsEnum.None, MinValue = DateTime.Today, MaxValue = DateTime.Today.AddDays(days), DefaultValue = DateTime.Today };
         }
 
         public DateAttributeTypeView GetValidityStartTimeFilter(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
         {
             ValidityCategoryView validity = GetValidityCategory(login, productOperation == null ? null : productOperation.ValidityCategoryId);
-            return new DateAttributeTypeView { DateType = validity != null && validity.IsTimeBased ? DateAttributeTypeEnum.BeginningTime : DateAttributeTypeEnum.None, MinValue = DateTime.Today, MaxValue = DateTime.Today.AddDays(1).AddTicks(-1), DefaultValue = DateTime.Now };
+            bool timeBased = validity != null && validity.IsTimeBased;
+            return new DateAttributeTypeView { DateType = timeBased ? DateAttributeTypeEnum.BeginningTime : DateAttributeTypeEnum.None, AttributeValueRestrictions = timeBased ? AttributeValueRestrictionsEnum.NoRestrictions : AttributeValueRestrictionsEnum.None, MinValue = DateTime.Today, MaxValue = DateTime.Today.AddDays(1).AddTicks(-1), DefaultValue = DateTime.Now };
         }
 
         public IssuingMediaTypeEnum? GetPreferredIssuingMediaType(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
@@ -153,10 +154,15 @@ namespace Torvozo.CashDeskServices
             return medium == null ? (IssuingMediaTypeEnum?)null : (IssuingMediaTypeEnum)Model.Parse(medium, typeof(IssuingMediaTypeEnum));
         }
 
+        /// <summary>
+        /// A medium of the cash desk's IssuingMediaTypes; a card reference is one on a keycard, a paper
+        /// reference one on a barcode ticket, All any of them.
+        /// </summary>
         public ValidationView ValidatePreferredIssuingMediaType(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, IssuingMediaTypeEnum issuingMediaType)
         {
-            string media = Model.Value(Model.CashDesk, "IssuingMediaTypes") ?? string.Empty;
-            return media.Split(',').Contains(issuingMediaType.ToString()) ? new ValidationView(true) : Model.Refused("This cash desk does not issue on " + issuingMediaType + ".");
+            string[] media = (Model.Value(Model.CashDesk, "IssuingMediaTypes") ?? string.Empty).Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries);
+            IssuingMediaTypeEnum medium = issuingMediaType == IssuingMediaTypeEnum.CardReference ? IssuingMediaTypeEnum.Keycard : issuingMediaType == IssuingMediaTypeEnum.PaperReference ? IssuingMediaTypeEnum.Barcode : issuingMediaType;
+            return (medium == IssuingMediaTypeEnum.All && media.Length > 0) || media.Contains(medium.ToString()) ? new ValidationView(true) : Model.Refused("This cash desk does not issue on " + issuingMediaType + ".");
         }
 
         /// <summary>The operation's texts: its product, then its categories.</summary>

@@ -159,14 +159,17 @@ namespace Torvozo.Services
         public string Text { get; set; }
         public ActionPadActionEnum Action { get; set; }
         public string[] ReferenceIds { get; set; }
+
+        /// <summary>A second press of the button blocks the mode it chose (a toggle's third state).</summary>
+        public bool UsesBlocked { get; set; }
     }
 
     public enum ApplicationFunctionEnum { EmptyListOfData }
 
     public enum AttributeEditionModeEnum { AllAttributes }
 
-    /// <summary>None and NoRestrictions are one value.</summary>
-    public enum AttributeValueRestrictionsEnum { None, NoRestrictions = None, MultiChoice, ReadOnly }
+    /// <summary>None: no value can be given; NoRestrictions: any value.</summary>
+    public enum AttributeValueRestrictionsEnum { None, NoRestrictions, MultiChoice, ReadOnly }
 
     public enum CharacterCasingEnum { Undefined }
 

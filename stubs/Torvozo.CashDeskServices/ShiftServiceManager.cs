@@ -134,14 +134,22 @@ namespace Torvozo.CashDeskServices
         public ValidationView ValidateCancelTransaction(LoginView login, ShiftView shift, TransactionView currentTransaction, TransactionView transactionToCancel)
         {
             XElement row = Model.Row("Transaction", transactionToCancel == null ? null : transactionToCancel.Id);
-            if (row == null || !Model.Flag(row, "Closed"))
-                return Model.Refused("Only an ended transaction can be cancelled.");
+            if (row == null || !Model.Flag(row, "Closed") || Model.Flag(row, "Cancelled"))
+                return Model.Refused("Only an ended transaction can be cancelled, once.");
             return new ValidationView(true);
         }
 
-        /// <summary>Cancels an ended transaction: a refund line for each of its operations.</summary>
+        /// <summary>
+        /// Cancels an ended transaction into the current one: a refund line for each of its
+        /// operations, and with its payments (CancelProductAndPayment...) each payment given back.
+        /// </summary>
         public ProductOperationView[] CancelTransaction(LoginView login, ShiftView shift, TransactionView currentTransaction, TransactionView transactionToCancel, TransactionCancellationModeEnum mode)
         {
+            Model.Set(Model.Row("Transaction", transactionToCancel.Id), "Cancelled", true);
+            if (mode == TransactionCancellationModeEnum.CancelProductAndPayment || mode == TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales)
+                foreach (XElement payment in Transactions.Lines("PaymentOperation", transactionToCancel.Id))
+                    Model.Add("PaymentOperation", new XAttribute("TransactionId", currentTransaction.Id), new XAttribute("PaymentTypeId", Model.Value(payment, "PaymentTypeId") ?? string.Empty),
+                        new XAttribute("AmountInMainCurrency", -Model.Amount(payment, "AmountInMainCurrency")), new XAttribute("StringRepresentation", Model.Value(payment, "StringRepresentation")));
             return Model.Views<ProductOperationView>("ProductOperation", e => (string)e.Attribute("TransactionId") == transactionToCancel.Id)
                 .Select(o => Transactions.Refund(o, currentTransaction.Id)).ToArray();
         }

@@ -134,13 +134,13 @@ namespace Torvozo.CashDeskServices
             return validation;
         }
 
-        /// <summary>A line of the open transaction is deleted; one of an ended transaction is cancelled.</summary>
+        /// <summary>A line of an ended transaction is cancelled at once; one of the open transaction with the deletion right.</summary>
         public ProductOperationDeletionModeEnum? GetProductOperationDeletionMode(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
         {
             XElement row = Model.Row("ProductOperation", productOperation == null ? null : productOperation.Id);
             if (row == null)
                 return null;
-            return Model.Flag(Model.Row("Transaction", Model.Value(row, "TransactionId")), "Closed") ? ProductOperationDeletionModeEnum.Realtime : ProductOperationDeletionModeEnum.Deletion;
+            return Model.Flag(Model.Row("Transaction", Model.Value(row, "TransactionId")), "Closed") ? ProductOperationDeletionModeEnum.Realtime : ProductOperationDeletionModeEnum.Asynchronous;
         }
 
         public ValidationView ValidateCancelProductOperation(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, ProductCancellationModeEnum mode)
@@ -148,9 +148,14 @@ namespace Torvozo.CashDeskServices
             return Model.Row("ProductOperation", productOperation == null ? null : productOperation.Id) != null ? new ValidationView(true) : Model.Refused("This line is unknown.");
         }
 
+        /// <summary>A line of the open transaction is taken out of it; one of an ended transaction is refunded in this one.</summary>
         public ProductOperationView[] CancelProductOperation(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, ProductCancellationModeEnum mode)
         {
-            return new[] { Transactions.Refund(productOperation, transaction.Id) };
+            XElement row = Model.Row("ProductOperation", productOperation.Id);
+            if (Model.Flag(Model.Row("Transaction", Model.Value(row, "TransactionId")), "Closed"))
+                return new[] { Transactions.Refund(productOperation, transaction.Id) };
+            row.Remove();
+            return new ProductOperationView[0];
         }
 
         /// <summary>The transaction ends when its payments equal its amount.</summary>
@@ -253,9 +258,16 @@ namespace Torvozo.CashDeskServices
             return new ValidationView(true);
         }
 
+        /// <summary>An invoice that captures its addressee needs a known customer, else the addressee's attributes.</summary>
         public ValidationView ValidateInvoiceAttribute(LoginView login, ShiftView shift, TransactionView transaction, string b2bCustomerId, InvoiceReportView invoiceReport)
         {
-            return string.IsNullOrEmpty(b2bCustomerId) || Model.Row("B2BCustomer", b2bCustomerId) != null ? new ValidationView(true) : Model.Refused("The customer is unknown.");
+            return Model.Row("B2BCustomer", b2bCustomerId) != null || Model.Row("B2CCustomer", b2bCustomerId) != null ? new ValidationView(true) : Model.Refused("The invoice needs its addressee.");
+        }
+
+        /// <summary>The attributes of an invoice's addressee (InvoiceAttribute elements).</summary>
+        public AttributeTypeView[] GetInvoiceAttributeTypes(LoginView login, ShiftView shift, TransactionView transaction, InvoiceReportView invoiceReport)
+        {
+            return Model.Views<AttributeTypeView>("InvoiceAttribute");
         }
 
         public ReportDocument GetTransactionReport(LoginView login, ShiftView shift, TransactionView transaction)
@@ -290,6 +302,35 @@ namespace Torvozo.CashDeskServices
         private static PaymentTypeView OfKind(string kind, string referenceId)
         {
             return Model.View<PaymentTypeView>(Model.Row("PaymentType", referenceId)) ?? Model.View<PaymentTypeView>(Model.Rows("PaymentType").FirstOrDefault(e => (string)e.Attribute("Kind") == kind));
+        }
+
+        public PaymentTypeView[] GetPaymentTypes(LoginView login, ShiftView shift, TransactionView transaction)
+        {
+            return Model.Views<PaymentTypeView>("PaymentType");
+        }
+
+        /// <summary>
+        /// A payment of the transaction: of the sign of the amount due and not above it, but for
+        /// cash, of which what is above is given back as change (AmountDifferenceInMainCurrency).
+        /// </summary>
+        public ValidationView AddPaymentOperation(LoginView login, ShiftView shift, TransactionView transaction, PaymentOperationView paymentOperation)
+        {
+            XElement type = Model.Row("PaymentType", paymentOperation.PaymentTypeId);
+            decimal due = Transactions.Amount(transaction.Id) - Transactions.Paid(transaction.Id);
+            decimal amount = paymentOperation.AmountInMainCurrency;
+            if (type == null)
+                return Model.Refused("Choose a payment type.");
+            if (amount == 0 || Math.Sign(amount) != Math.Sign(due))
+                return Model.Refused("The amount due is " + due.ToString("0.00") + ".");
+            if (Math.Abs(amount) > Math.Abs(due) && Model.Value(type, "Kind") != "Cash")
+                return Model.Refused("The amount is above the amount due.");
+            paymentOperation.AmountDifferenceInMainCurrency = Math.Abs(amount) > Math.Abs(due) ? amount - due : 0;
+            paymentOperation.AmountInMainCurrency = amount - paymentOperation.AmountDifferenceInMainCurrency;
+            paymentOperation.Id = Model.NewId("PaymentOperation");
+            paymentOperation.TransactionId = transaction.Id;
+            paymentOperation.StringRepresentation = Model.Value(type, "StringRepresentation");
+            Model.Insert(Model.Element("PaymentOperation", paymentOperation));
+            return new ValidationView(true);
         }
 
         public PaymentTypeView GetPaymentTypeForCash(LoginView login, ShiftView shift, TransactionView transaction, string referenceId)
@@ -358,26 +399,83 @@ namespace Torvozo.CashDeskServices
 
         public OrderView GetOrder(LoginView login, string id) { return Model.View<OrderView>(Model.Row("Order", id)); }
 
-        /// <summary>The orders in a state (Pending, Produced; null: all).</summary>
+        /// <summary>The orders in a state (Pending, Produced; null: all those not closed).</summary>
         public OrderView[] GetOrders(Torvozo.Services.LoginView login, string state)
         {
-            return Model.Views<OrderView>("Order", e => state == null || (string)e.Attribute("State") == state);
+            return Model.Views<OrderView>("Order", e => state == null ? (string)e.Attribute("State") != "Closed" : (string)e.Attribute("State") == state);
+        }
+
+        public OrderPaymentView[] GetOrderPayments(Torvozo.Services.LoginView login)
+        {
+            return Model.Views<OrderPaymentView>("OrderPayment", e => (string)e.Attribute("State") != "Closed");
         }
         public OrderPaymentView GetOrderPayment(LoginView login, string id) { return Model.View<OrderPaymentView>(Model.Row("OrderPayment", id)); }
         public ShortView GetOrderShortView(LoginView login, string id) { return Model.View<ShortView>(Model.Row("Order", id)); }
         public ShortView GetOrderPaymentShortView(LoginView login, string id) { return Model.View<ShortView>(Model.Row("OrderPayment", id)); }
 
-        private static ValidationView Book(string name, BaseView view, TransactionView transaction)
+        /// <summary>A line (ProductOperation element) copied into a transaction or an order.</summary>
+        private static void Copy(XElement line, string attribute, string id)
         {
-            XElement row = Model.Row(name, view == null ? null : view.Id);
-            if (row == null)
-                return Model.Refused("The order is unknown.");
-            Model.Set(row, "TransactionId", transaction.Id);
+            XElement copy = new XElement(line);
+            copy.Name = "ProductOperation";
+            copy.SetAttributeValue("Id", Model.NewId("ProductOperation"));
+            copy.SetAttributeValue("TransactionId", null);
+            copy.SetAttributeValue("OrderId", null);
+            copy.SetAttributeValue(attribute, id);
+            Model.Insert(copy);
+        }
+
+        private static void Pay(TransactionView transaction, XElement paid)
+        {
+            decimal amount = Model.Amount(paid, "Paid");
+            if (amount != 0)
+                Model.Add("PaymentOperation", new XAttribute("TransactionId", transaction.Id), new XAttribute("PaymentTypeId", Model.Value(paid, "PaymentTypeId") ?? string.Empty),
+                    new XAttribute("AmountInMainCurrency", amount), new XAttribute("StringRepresentation", Model.Value(paid, "StringRepresentation")));
+            Model.Set(paid, "State", "Closed");
+            Model.Set(paid, "TransactionId", transaction.Id);
+        }
+
+        /// <summary>
+        /// The order's lines (its ProductOperation elements) into the transaction: to be changed
+        /// when the transaction captures the order (its OrderId), else to be closed with what the
+        /// order was paid.
+        /// </summary>
+        public ValidationView UpdateShiftFromOrder(LoginView login, ShiftView shift, TransactionView transaction, OrderView order)
+        {
+            XElement row = Model.Row("Order", order == null ? null : order.Id);
+            if (row == null || Model.Value(row, "State") == "Closed")
+                return Model.Refused("The order is unknown or closed.");
+            foreach (XElement line in Model.Rows("ProductOperation").Where(e => (string)e.Attribute("OrderId") == order.Id))
+                Copy(line, "TransactionId", transaction.Id);
+            if (transaction.OrderId != order.Id)
+                Pay(transaction, row);
             return new ValidationView(true);
         }
 
-        public ValidationView UpdateShiftFromOrder(LoginView login, ShiftView shift, TransactionView transaction, OrderView order) { return Book("Order", order, transaction); }
-        public ValidationView UpdateOrderFromShift(LoginView login, ShiftView shift, TransactionView transaction, OrderView order) { return Book("Order", order, transaction); }
-        public ValidationView UpdateShiftFromOrderPayment(LoginView login, ShiftView shift, TransactionView transaction, OrderPaymentView orderPayment) { return Book("OrderPayment", orderPayment, transaction); }
+        /// <summary>The end of a capture: the transaction's lines become the order's.</summary>
+        public ValidationView UpdateOrderFromShift(LoginView login, ShiftView shift, TransactionView transaction, OrderView order)
+        {
+            if (order == null || Model.Row("Order", order.Id) == null)
+                return Model.Refused("The order is unknown.");
+            Model.Rows("ProductOperation").Where(e => (string)e.Attribute("OrderId") == order.Id).Remove();
+            foreach (XElement line in Transactions.Lines("ProductOperation", transaction.Id))
+            {
+                Copy(line, "OrderId", order.Id);
+                line.Remove();
+            }
+            return new ValidationView(true);
+        }
+
+        /// <summary>An order payment closed at the desk: a line of its amount, paid as it was paid.</summary>
+        public ValidationView UpdateShiftFromOrderPayment(LoginView login, ShiftView shift, TransactionView transaction, OrderPaymentView orderPayment)
+        {
+            XElement row = Model.Row("OrderPayment", orderPayment == null ? null : orderPayment.Id);
+            if (row == null || Model.Value(row, "State") == "Closed")
+                return Model.Refused("The order payment is unknown or closed.");
+            Model.Add("ProductOperation", new XAttribute("TransactionId", transaction.Id), new XAttribute("Type", "Sale"), new XAttribute("Quantity", 1),
+                new XAttribute("UnitPrice", Model.Amount(row, "Paid")), new XAttribute("Amount", Model.Amount(row, "Paid")), new XAttribute("StringRepresentation", Model.Value(row, "StringRepresentation")));
+            Pay(transaction, row);
+            return new ValidationView(true);
+        }
     }
 }

@@ -11,6 +11,8 @@ INSERT INTO Message (Culture, Domain, Number, Text) VALUES
  ('fr', 1, 2, 'Caisse {0}'),
  ('', 1, 3, 'Invoice ({0} copies)'),
  ('fr', 1, 3, 'Facture ({0} exemplaires)'),
+ ('', 1, 4, 'Back'),
+ ('fr', 1, 4, 'Retour'),
  ('', 2, 0, 'Login'),
  ('fr', 2, 0, 'Connexion'),
  ('', 2, 1, 'Supervisor login'),
