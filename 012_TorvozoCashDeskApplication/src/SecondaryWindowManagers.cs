@@ -70,7 +70,7 @@ namespace Torvozo.CashDeskApplication
             DateAttributeTypeView filter = timeOnly ? ProductOperationServiceManager.MyInstance.GetValidityStartTimeFilter(login, shift, transaction, productOperation) : ProductOperationServiceManager.MyInstance.GetValidityStartDateFilter(login, shift, transaction, productOperation);
             MinValue = filter == null ? DateTimePicker.MinimumDateTime : filter.MinValue;
             MaxValue = filter == null ? DateTimePicker.MaximumDateTime : filter.MaxValue;
-            SelectedDateTime = productOperation != null && productOperation.ValidityStartDate != DateTime.MinValue ? productOperation.ValidityStartDate : DateTime.Now;
+            SelectedDateTime = productOperation != null && productOperation.ValidityStartDate != DateTime.MinValue ? productOperation.ValidityStartDate : DateTime.Today.AddMinutes((int)DateTime.Now.TimeOfDay.TotalMinutes);
         }
 
         public DateTimeTypeEnum DateTimeType { get; set; }
@@ -200,13 +200,14 @@ namespace Torvozo.CashDeskApplication
         {
             _context = context;
             _paymentType = paymentType;
+            ControlHeader = context.Transaction.StringRepresentation;
             TransactionServiceManager.MyInstance.BeginPersistence(context.Login, context.Shift, context.Transaction);
             PaymentTypes = PaymentOperationServiceManager.MyInstance.GetPaymentTypes(context.Login, context.Shift, context.Transaction).Select(t => new OneToOneRelationStruct(t.Id, t.StringRepresentation)).ToArray();
             PaymentType = PaymentTypes.FirstOrDefault();
             foreach (PaymentOperationView mandatory in PaymentOperationServiceManager.MyInstance.GetMandatoryPaymentOperations(context.Login, context.Shift, context.Transaction) ?? new PaymentOperationView[0])
                 Pay(mandatory);
             Amount = Due;
-            if (paymentType != null && (Due == 0 || Pay(new PaymentOperationView { PaymentTypeId = paymentType.Id, AmountInMainCurrency = Due })))
+            if (paymentType != null && ((Due == 0 && Payments.Length > 0) || Pay(new PaymentOperationView { PaymentTypeId = paymentType.Id, AmountInMainCurrency = Due })))
                 DialogResult = DialogResult.OK;
         }
 

@@ -220,8 +220,11 @@ namespace Torvozo.CashDeskServices
         }
 
         /// <summary>The notifications published after the given time.</summary>
+        /// <summary>The notifications published since; one without a date is published when first asked for.</summary>
         public ServerNotificationView[] GetServerNotifications(DateTime since)
         {
+            foreach (XElement notification in Model.Rows("ServerNotification").Where(e => e.Attribute("Published") == null))
+                Model.Set(notification, "Published", DateTime.Now);
             return Model.Views<ServerNotificationView>("ServerNotification", e => (DateTime)Model.Parse((string)e.Attribute("Published"), typeof(DateTime)) > since);
         }
     }

@@ -24,7 +24,7 @@ namespace Torvozo.CashDeskApplication.Tests
     /// </summary>
     public class CashDeskStartTests
     {
-        private static readonly bool Prepared = Prepare();
+        internal static readonly bool Prepared = Prepare();
         private static readonly string Root = Environment.GetEnvironmentVariable("G7ROOT");
 
         private static bool Prepare()
