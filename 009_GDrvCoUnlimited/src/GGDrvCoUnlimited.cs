@@ -23,6 +23,7 @@ using GKDLibCS;
 using GBasicCS;
 
 using GDeclaration = GDevice.GDeclaration;
+using Directory = System.IO.Directory;
 using TraceLevel = GBasicCS.TraceLevel;
 
 

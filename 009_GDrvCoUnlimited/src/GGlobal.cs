@@ -7,8 +7,8 @@ using GSDKeyD;
 namespace GDrvCoUnlimited
 {
 	/// <summary>
-	/// The driver's globals: the framework objects the host initialised, the driver's message
-	/// catalogue and its trace.
+	/// The driver's globals: the framework objects the host initialised and the driver's message
+	/// catalogue; its lines go to the print task's trace.
 	/// </summary>
 	internal static class GGlobal
 	{
@@ -18,11 +18,9 @@ namespace GDrvCoUnlimited
 		internal static readonly GGSDKeyD GSDKD = new GSDKDGlobal().GSDKD;
 		internal static readonly GMMessage MMessage = new GMMessage();
 
-		private static readonly GTrace _trace = new GTrace(TraceSourceEnum.GDrvCoUnlimited);
-
 		internal static void Trace(TraceLevel level, string format, params object[] args)
 		{
-			_trace.Print(level, format, args);
+			GGDevice.TracePrintEngine.Print(level, format, args);
 		}
 	}
 }

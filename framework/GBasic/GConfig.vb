@@ -8,6 +8,17 @@ Public Class GConfig
     Private m_Path As String = ""
     Private ReadOnly m_Sections As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Bound to the file at Path (Init), which is created empty when missing and bCreate is set.
+    ''' </summary>
+    Public Sub New(ByVal Path As String, ByVal bCreate As Boolean)
+        If bCreate AndAlso Not File.Exists(Path) Then File.WriteAllText(Path, "")
+        Init(Path)
+    End Sub
+
     Public Function Init(ByVal Path As String) As Boolean
         m_Path = Path
         m_Sections.Clear()
@@ -91,6 +102,10 @@ Public Class GConfig
         Keys = New List(Of String)(Entries.Keys).ToArray()
         Values = New List(Of String)(Entries.Values).ToArray()
         Return True
+    End Function
+
+    Public Function WriteBoolean(ByVal Section As String, ByVal Key As String, ByVal Value As Boolean) As Boolean
+        Return WriteString(Section, Key, If(Value, "True", "False"))
     End Function
 
     Public Function WriteString(ByVal Section As String, ByVal Key As String, ByVal Value As String) As Boolean

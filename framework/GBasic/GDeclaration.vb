@@ -6,6 +6,7 @@ Partial Public Module GDeclaration
 
     Public Enum EPictureFormat
         Bmp
+        BMP24Bits
     End Enum
 
 End Module

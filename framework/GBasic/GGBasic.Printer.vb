@@ -2,8 +2,8 @@ Partial Public Class GGBasic
 
     ''' <summary>
     ''' Writes the picture of the file Source into Destination, turned by Direction degrees
-    ''' clockwise (0, 90, 180 or 270) and then sized Width by Height pixels. False when the source
-    ''' cannot be read or the result not written.
+    ''' clockwise (0, 90, 180 or 270) and then sized Width by Height pixels, as a BMP (of 24-bit
+    ''' colours for BMP24Bits). False when the source cannot be read or the result not written.
     ''' </summary>
     Public Shared Function ConvertPicture(ByVal Source As String, ByVal Destination As String, ByVal Format As GDeclaration.EPictureFormat, ByVal Width As Integer, ByVal Height As Integer, ByVal Direction As Integer) As Boolean
         Try
@@ -13,7 +13,7 @@ Partial Public Class GGBasic
                     Case 180 : Picture.RotateFlip(System.Drawing.RotateFlipType.Rotate180FlipNone)
                     Case 270 : Picture.RotateFlip(System.Drawing.RotateFlipType.Rotate270FlipNone)
                 End Select
-                Using Result As New System.Drawing.Bitmap(Picture, Width, Height)
+                Using Sized As New System.Drawing.Bitmap(Picture, Width, Height), Result As System.Drawing.Bitmap = Sized.Clone(New System.Drawing.Rectangle(0, 0, Width, Height), If(Format = GDeclaration.EPictureFormat.BMP24Bits, System.Drawing.Imaging.PixelFormat.Format24bppRgb, Sized.PixelFormat))
                     Result.Save(Destination.Replace("\"c, Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
                 End Using
             End Using

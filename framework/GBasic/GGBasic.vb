@@ -11,6 +11,7 @@ Partial Public Class GGBasic
         EMessageInitFirst
         gbLoadConfig
         LanguageFileNotInstalled
+        DriverMessagesAccessError
     End Enum
 
     Private m_Init As Boolean
@@ -72,6 +73,17 @@ Partial Public Class GGBasic
         Key = New GBString(s)
     End Function
 
+    ''' <summary>
+    ''' The code of the active season ([Season] Active of Workstation.INI); "" when there is none.
+    ''' </summary>
+    Public ReadOnly Property ActiveSeasonCode() As String
+        Get
+            Dim s As String = ""
+            Settings.ReadString("Season", "Active", "", s, False)
+            Return s
+        End Get
+    End Property
+
     Public ReadOnly Property [Error]() As GError
         Get
             Return m_Error
@@ -101,6 +113,8 @@ Partial Public Class GGBasic
                 Return "Entry missing in"
             Case EInitMessages.gbLoadConfig
                 Return "Configuration could not be loaded for"
+            Case EInitMessages.DriverMessagesAccessError
+                Return "Driver message file could not be opened"
             Case Else
                 Return "Message file could not be opened for"
         End Select

@@ -8,6 +8,7 @@ namespace GBasicCS
     {
         Error = 1,
         Errors = Error,
+        Severe = 2,
         ExceptionCatch = 3,
         Warnings = 4,
         Init = 5,

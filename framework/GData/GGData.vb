@@ -16,7 +16,7 @@ Public Class GGData
 
     Public Const DSN_GDATA As String = "GData"
 
-    Private MDB As GMDB
+    Friend MDB As GMDB
     Private mCompanyCode As New GBString
 
     ' Opens the general database and loads the installation's company

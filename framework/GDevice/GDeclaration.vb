@@ -42,6 +42,14 @@ Public Module GDeclaration
         PrinterOutOfInk = 24
         CorrectPaperJamm = 25
         PrintingPaused = 26
+        DisconnectedPrinter = 30
+        DisabledPrinter = 31
+        DisableUnableRW = 32
+        PrintingInProcess = 33
+        JobInProcess = 34
+        JobCancelled = 35
+        PaperSourceNotPresent = 36
+        PaperMedium = 37
     End Enum
 
     Public Enum EFieldType
@@ -60,6 +68,14 @@ Public Module GDeclaration
         PermissionSerialNumber = 11
         SerialNumber3_7 = 13
         PaymentMethod = 15
+        Picture2 = Logo
+        SerialNumberColumn1 = SerialNumberMDKL2Of5
+        SerialNumberColumn2 = SerialNumberLuhnKey2Of5
+        SerialNumberColumn3 = SerialNumberMPLRandomKey
+        UPID = PermissionSerialNumber
+        SerialNumberWithLuhn = SerialNumber3_7
+        AccessControlBarCode = 14
+        TextRepeatable = 16
     End Enum
 
     ''' <summary>
@@ -74,6 +90,10 @@ Public Module GDeclaration
         Options_Top_To_Bottom = ETopBottom
         Options_Right_To_Left = ERightLeft
         Options_Bottom_To_Top = EBottomTop
+        ToRight = ELeftRight
+        ToDown = ETopBottom
+        ToLeft = ERightLeft
+        ToUp = EBottomTop
     End Enum
 
     ''' <summary>
@@ -104,6 +124,19 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EPrinterType
         PF4 = 4
+        CoderUnlimitedMaglineGhent = 21
+        CoderUnlimitedMasterGhent = 22
+        CoderUnlimitedSlavForGhent = 23
+    End Enum
+
+    ''' <summary>
+    ''' Where a printer takes the medium of a request from.
+    ''' </summary>
+    Public Enum EPaperSource
+        SourcePassive = 0
+        SourceMDP1 = 9
+        SourceMDP2 = 10
+        SASIMDP1 = 12
     End Enum
 
     Public Enum EConnectType

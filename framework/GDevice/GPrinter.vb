@@ -73,6 +73,12 @@ Public Class GPrinter
         End Get
     End Property
 
+    Public ReadOnly Property PrinterTypeCode() As GDeclaration.EPrinterType
+        Get
+            Return m_PrinterType.Code
+        End Get
+    End Property
+
     Public ReadOnly Property dx() As Short
         Get
             Return m_dx
@@ -96,8 +102,8 @@ End Class
 ''' <summary>
 ''' A kind of printer ([PrinterTypeN] of Printers.INI, N its code): the driver that runs it,
 ''' Assembly (file name without .dll) and Class (full class name), its Label, the size in dots of
-''' its photos (PictureWidth, PictureHeight) and, for a USB printer, its hexadecimal VendorId and
-''' ProductId.
+''' its photos (PictureWidth, PictureHeight), for a USB printer its hexadecimal VendorId and
+''' ProductId, and the folder of its firmware files (FirmwareUpdate, under GSharedPath).
 ''' </summary>
 Public Class GPrinterType
 
@@ -107,6 +113,7 @@ Public Class GPrinterType
     Private m_Label As String = ""
     Private m_PictureWidth, m_PictureHeight As Integer
     Private m_VendorId, m_ProductId As Integer
+    Private m_FirmwareUpdate As String = ""
 
     Friend Sub New(ByVal Config As GConfig, ByVal Code As Short)
         Dim s As String = ""
@@ -118,6 +125,7 @@ Public Class GPrinterType
         Config.ReadLong("PrinterType" & Code, "PictureHeight", 0, m_PictureHeight)
         Config.ReadString("PrinterType" & Code, "VendorId", "0", s, False) : m_VendorId = Convert.ToInt32(s, 16)
         Config.ReadString("PrinterType" & Code, "ProductId", "0", s, False) : m_ProductId = Convert.ToInt32(s, 16)
+        Config.ReadString("PrinterType" & Code, "FirmwareUpdate", "", m_FirmwareUpdate, False)
     End Sub
 
     Public ReadOnly Property Code() As GDeclaration.EPrinterType
@@ -125,6 +133,15 @@ Public Class GPrinterType
             Return CType(m_Code, GDeclaration.EPrinterType)
         End Get
     End Property
+
+    ''' <summary>
+    ''' The folder of this type's firmware files; "" when it has none.
+    ''' </summary>
+    Public Function GetFirmwareUpdateDirectory() As String
+        If m_FirmwareUpdate = "" Then Return ""
+        Dim GB As GGBasic = (New GBGlobal).GB
+        Return GB.ConcatDirectoryFile(GB.GSharedPath, m_FirmwareUpdate)
+    End Function
 
     Public ReadOnly Property Label() As String
         Get

@@ -45,6 +45,7 @@ End Class
 Public Interface IPrinterReadPermission
     Function ReadPermission(ByVal Request As GRequest) As Boolean
     Function GetSerialNumber(ByVal Request As GRequest) As Boolean
+    Function EjectCard(ByVal Request As GRequest) As Boolean
 End Interface
 
 Public Interface IPrinterRecycle

@@ -10,6 +10,11 @@ Public Class GAccessControl
             Return Nothing
         End Get
     End Property
+
+    ' Cancels the permissions created for the request: without a module none were created
+    Public Shared Function CancelAllPermissionsInRequest(ByVal Request As GDevice.GRequest) As Boolean
+        Return True
+    End Function
 End Class
 
 Public Interface IAccessControl
@@ -21,6 +26,8 @@ Public Enum CreateBarcodePermissionsStatusEnum
     NotEnoughTicketsToPrint
     NoPermissionBarCode
     BarCodePrintDataAvailable
+    [Error] = NotEnoughTicketsToPrint
+    NotUsed = NoPermissionBarCode
 End Enum
 
 Public Class CreateBarcodePermissionsView
