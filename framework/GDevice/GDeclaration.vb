@@ -139,6 +139,26 @@ Public Module GDeclaration
         SASIMDP1 = 12
     End Enum
 
+    ''' <summary>
+    ''' The medium of a request: paper, a keycard of the printer's sources, or a keycard presented
+    ''' from outside.
+    ''' </summary>
+    Public Enum EMedia
+        Paper = 0
+        Keycard = 1
+        KeycardExternal = 2
+    End Enum
+
+    ''' <summary>
+    ''' The electronic-purse operation of a request (Erase only puts the card out).
+    ''' </summary>
+    Public Enum ERTRequestMoneticType
+        None = 0
+        Read = 1
+        Write = 2
+        [Erase] = 3
+    End Enum
+
     Public Enum EConnectType
         NativeUSB
         ThroughCanalbox

@@ -135,12 +135,13 @@ Public Class GPrinterType
     End Property
 
     ''' <summary>
-    ''' The folder of this type's firmware files; "" when it has none.
+    ''' The folder of this type's firmware files; "" when it has none or the folder is missing.
     ''' </summary>
     Public Function GetFirmwareUpdateDirectory() As String
         If m_FirmwareUpdate = "" Then Return ""
         Dim GB As GGBasic = (New GBGlobal).GB
-        Return GB.ConcatDirectoryFile(GB.GSharedPath, m_FirmwareUpdate)
+        Dim Folder As String = GB.ConcatDirectoryFile(GB.GSharedPath, m_FirmwareUpdate)
+        Return If(Directory.Exists(Folder), Folder, "")
     End Function
 
     Public ReadOnly Property Label() As String

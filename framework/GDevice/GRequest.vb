@@ -26,6 +26,16 @@ Public Class GRequest
     Public PermissionsRawData As Object
     Public PermissionRental As Object
     Public TraceRequest As Boolean
+    Public Media As GDeclaration.EMedia
+    Public PaperSource As GDeclaration.EPaperSource
+    Public Support As New GCodeAndCompany
+    Public PrintingFormatCode As New GBString
+    Public SerialNumberToCheck As New GBString
+    Public NumberOfRecycledKeycard As Integer
+    Public MoneticFunction As GDeclaration.ERTRequestMoneticType
+    Public MoneticWithEject As Boolean
+    Public BarcodeData As String = ""
+    Public PersoClient As Object
 
     Private m_Specimen As Boolean
     Private ReadOnly m_Fields As New List(Of GRField)
@@ -55,6 +65,27 @@ Public Class GRequest
         If Not Digits.Success Then Return 0
         Return CInt(Digits.Value)
     End Function
+
+    Public Function IsPaper() As Boolean
+        Return Media = GDeclaration.EMedia.Paper
+    End Function
+
+    Public Function IsKeyCard() As Boolean
+        Return Media <> GDeclaration.EMedia.Paper
+    End Function
+
+    ''' <summary>
+    ''' A keycard presented from outside the coder, which stays where it is.
+    ''' </summary>
+    Public Function IsKeycardExternal() As Boolean
+        Return Media = GDeclaration.EMedia.KeycardExternal
+    End Function
+
+    Public ReadOnly Property NumberOfField() As Integer
+        Get
+            Return m_Fields.Count
+        End Get
+    End Property
 
     Public Function BuildFileName() As String
         Return CashDeskCode.Value & "_" & Code.Value & "_" & LocalPrinterCode & "_" & DistantPrinterCode & ".REQ"
@@ -115,11 +146,21 @@ Public Class GRequest
         Config.ReadString("Request", "SerialNumber", "", SerialNumber.Value, False)
         Config.ReadString("Request", "StatusText", "", StatusText, False)
         Config.ReadString("Request", "LogMessage", "", LogMessage, False)
+        Config.ReadString("Request", "SupportCode", "", s, False) : Support.Code = s
+        Config.ReadString("Request", "SupportCompanyCode", "", s, False) : Support.CompanyCode = s
+        Config.ReadString("Request", "PrintingFormatCode", "", PrintingFormatCode.Value, False)
+        Config.ReadString("Request", "SerialNumberToCheck", "", SerialNumberToCheck.Value, False)
+        Config.ReadString("Request", "BarcodeData", "", BarcodeData, False)
+        Config.ReadBoolean("Request", "MoneticWithEject", False, MoneticWithEject)
         Config.ReadInteger("Request", "LocalPrinterCode", 0, LocalPrinterCode)
         Config.ReadInteger("Request", "DistantPrinterCode", 0, DistantPrinterCode)
         Dim n As Integer
         Config.ReadLong("Request", "Type", 0, n) : RequestType = CType(n, GDeclaration.ERequestType)
         Config.ReadLong("Request", "Status", 0, n) : Status = CType(n, GDeclaration.ERequestStatus)
+        Config.ReadLong("Request", "Media", 0, n) : Media = CType(n, GDeclaration.EMedia)
+        Config.ReadLong("Request", "PaperSource", 0, n) : PaperSource = CType(n, GDeclaration.EPaperSource)
+        Config.ReadLong("Request", "MoneticFunction", 0, n) : MoneticFunction = CType(n, GDeclaration.ERTRequestMoneticType)
+        Config.ReadLong("Request", "NumberOfRecycledKeycard", 0, NumberOfRecycledKeycard)
         Config.ReadLong("Request", "Quantity", 0, Quantity)
         Config.ReadLong("Request", "NumberOfPrinted", 0, NumberOfPrinted)
         Config.ReadLong("Request", "BatchNumOrder", 0, BatchNumOrder)
@@ -173,6 +214,16 @@ Public Class GRequest
         Text.AppendLine("Status=" & CInt(Status))
         Text.AppendLine("StatusText=" & StatusText)
         Text.AppendLine("LogMessage=" & LogMessage)
+        Text.AppendLine("Media=" & CInt(Media))
+        Text.AppendLine("PaperSource=" & CInt(PaperSource))
+        Text.AppendLine("SupportCode=" & Support.Code)
+        Text.AppendLine("SupportCompanyCode=" & Support.CompanyCode)
+        Text.AppendLine("PrintingFormatCode=" & PrintingFormatCode.Value)
+        Text.AppendLine("SerialNumberToCheck=" & SerialNumberToCheck.Value)
+        Text.AppendLine("NumberOfRecycledKeycard=" & NumberOfRecycledKeycard)
+        Text.AppendLine("MoneticFunction=" & CInt(MoneticFunction))
+        Text.AppendLine("MoneticWithEject=" & MoneticWithEject)
+        Text.AppendLine("BarcodeData=" & BarcodeData)
         Text.AppendLine("MainTicketCode=" & MainTicketCode.Value)
         Text.AppendLine("SerialNumber=" & SerialNumber.Value)
         Text.AppendLine("Quantity=" & Quantity)
