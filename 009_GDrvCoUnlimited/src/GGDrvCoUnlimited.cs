@@ -1797,7 +1797,7 @@ namespace GDrvCoUnlimited
             // overwrite logic for Iris MDP
             if (ftype == FirmwareType.RfidScript)
             {
-                if (this.co460.Bll4Device.ApplicationVersionInfo.DeviceType == "SD805" &&
+                if (this.co460.Bll4Device.ApplicationVersionInfo?.DeviceType == "SD805" &&
                     this.co460.Bll4Device.BootloaderVersionInfo != null &&
                     this.co460.Bll4Device.BootloaderVersionInfo.FwVersion >= new Version(1, 0, 6))
                     return new FirmwarePattern("SD805 Script", "*.p70");

@@ -4,19 +4,20 @@ using System.IO;
 
 /// <summary>
 /// Runs the Co460 stand-in (stubs/Co460) on a free loopback port, with its own copy of the
-/// settings and its own folder; Param is the printer Param that names it.
+/// settings (changed by edit) and its own folder; Param is the printer Param that names it.
 /// </summary>
 internal sealed class Co460StandIn : IDisposable
 {
 	private readonly Process _process;
 
-	public Co460StandIn()
+	public Co460StandIn(Func<string, string> edit = null)
 	{
 		string exe = Path.Combine(Path.GetDirectoryName(typeof(Co460StandIn).Assembly.Location), "..", "Co460", "Co460.exe");
 		this.Folder = Path.Combine(Path.GetTempPath(), "co460-" + Guid.NewGuid().ToString("N"));
 		Directory.CreateDirectory(this.Folder);
 		this.Settings = Path.Combine(this.Folder, "Co460.ini");
-		File.Copy(Path.Combine(Path.GetDirectoryName(exe), "Co460.ini"), this.Settings);
+		string settings = File.ReadAllText(Path.Combine(Path.GetDirectoryName(exe), "Co460.ini"));
+		File.WriteAllText(this.Settings, edit == null ? settings : edit(settings));
 		ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + exe + "\" 0 \"" + this.Settings + "\" \"" + this.Folder + "\"");
 		start.UseShellExecute = false;
 		start.RedirectStandardOutput = true;
@@ -30,6 +31,22 @@ internal sealed class Co460StandIn : IDisposable
 	public string Settings { get; private set; }
 
 	public string Param { get; private set; }
+
+	/// <summary>
+	/// Sends one command on a link of its own and returns the device's answer.
+	/// </summary>
+	public string Ask(string command)
+	{
+		using (System.Net.Sockets.TcpClient client = new System.Net.Sockets.TcpClient("127.0.0.1", int.Parse(this.Param.Substring(this.Param.LastIndexOf(':') + 1))))
+		using (StreamReader reader = new StreamReader(client.GetStream()))
+		using (StreamWriter writer = new StreamWriter(client.GetStream()))
+		{
+			writer.Write("HELLO 1\n" + command + "\n");
+			writer.Flush();
+			reader.ReadLine();
+			return reader.ReadLine();
+		}
+	}
 
 	public void Dispose()
 	{
