@@ -4,9 +4,10 @@ using GDeclaration = GDevice.GDeclaration;
 namespace GDrvCoUnlimited
 {
 	/// <summary>
-	/// Brings the medium of a paper source into the coder for the next ticket: a card of
-	/// magazine 1 (also for its SAS source) or 2 goes to the source position; a card presented
-	/// at the passive slot waits there until the ticket job takes it in.
+	/// Brings the medium of a paper source into the coder for the next ticket: a ticket of paper
+	/// magazine 1 (also for its SAS source) or 2, or a keycard of tray 1 or 2, goes from the
+	/// magazine LCT1 or LCT2 to the source position; a card presented at the passive slot waits
+	/// there until the ticket job takes it in.
 	/// </summary>
 	internal class PaperSourceMgr
 	{
@@ -39,9 +40,11 @@ namespace GDrvCoUnlimited
 			{
 				case GDeclaration.EPaperSource.SourceMDP1:
 				case GDeclaration.EPaperSource.SASIMDP1:
+				case GDeclaration.EPaperSource.ePaperSourceLC1:
 					this.Feed(TransportPosition.TransportLct1);
 					break;
 				case GDeclaration.EPaperSource.SourceMDP2:
+				case GDeclaration.EPaperSource.ePaperSourceLC2:
 					this.Feed(TransportPosition.TransportLct2);
 					break;
 				default:

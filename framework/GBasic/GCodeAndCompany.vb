@@ -3,8 +3,8 @@
 ''' </summary>
 Public Class GCodeAndCompany
 
-    Public Property Code As String = ""
-    Public Property CompanyCode As String = ""
+    Public Code As String = ""
+    Public CompanyCode As String = ""
 
     Public Sub New()
     End Sub

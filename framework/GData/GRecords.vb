@@ -43,15 +43,7 @@ Public Class GTicket
     Public CustomerType_Code As New GBString
 End Class
 
-' A media support of a company (table Support) and its type (table SupportType), whose kind
-' tells a rewritable thermal card (ThermoRewrite) from the others
-Public Class GSupport
-    Public Property CompanyCode As New GBString
-    Public Property Code As New GBString
-    Public Property SupportType_CompanyCode As New GBString
-    Public Property SupportType_Code As New GBString
-End Class
-
+' The kind of a support type (table SupportType): a rewritable thermal card (ThermoRewrite) or not
 Public Class MediaKind
     Private ReadOnly mThermoRewrite As Boolean
 

@@ -33,6 +33,14 @@ Public Module GDeclaration
         CodeMainTicketCodeDuplicated = 9
         ReadingUPID = 10
         WritingUPID = 11
+        krPrinterNotOnLine = 12
+        krPlainPaper = 13
+        krUnsealedKeycard = 14
+        krHeadOverHeat = 15
+        krPaperSourceError = 16
+        krKeycardPresented = 17
+        krPaperSourceUnknown = 18
+        krReadingMediaError = 19
         Busy = InProgress
         EditError = PrintError
         PrinterUnknown = 20
@@ -42,14 +50,53 @@ Public Module GDeclaration
         PrinterOutOfInk = 24
         CorrectPaperJamm = 25
         PrintingPaused = 26
-        DisconnectedPrinter = 30
-        DisabledPrinter = 31
-        DisableUnableRW = 32
-        PrintingInProcess = 33
-        JobInProcess = 34
-        JobCancelled = 35
-        PaperSourceNotPresent = 36
-        PaperMedium = 37
+        krMoneticProtocol = 27
+        DisconnectedPrinter = krPrinterNotOnLine
+        DisabledPrinter = 28
+        DisableUnableRW = 29
+        PrintingInProcess = krPlainPaper
+        JobInProcess = krKeycardPresented
+        JobCancelled = Printed
+        PaperSourceNotPresent = 30
+        PaperMedium = krPaperSourceUnknown
+    End Enum
+
+    ''' <summary>
+    ''' Where the ticket or keycard comes from. Keycard sources: 2 back, 3 the card presented on
+    ''' the coder's reader (Up), 4 front, 9-11 tray 1-3, 20-23 trays 1/2, 1/3, 2/3 and 1/2/3 taken
+    ''' in turn. Paper sources: 1 and 32 back, 16 front, 12-14 tray 1-3, 15, 17, 18, 19 the tray
+    ''' pairs and all three. The Co460 names its paper magazines 1 and 2 (12, 13), magazine 1
+    ''' through the SAS (14) and the passive source, the card presented on the reader (Up).
+    ''' </summary>
+    Public Enum EPaperSource
+        ePaperSourceBW = 2
+        krPaperSourceUp = 3
+        ePaperSourceUP = krPaperSourceUp
+        ePaperSourceFR = 4
+        ePaperSourceLC1 = 9
+        ePaperSourceLC2 = 10
+        ePaperSourceLC3 = 11
+        ePaperSourceLC4 = 20
+        ePaperSourceLC6 = 22
+        ePaperSourceLC7 = 23
+        SourceMDP1 = 12
+        SourceMDP2 = 13
+        SASIMDP1 = 14
+        SourcePassive = krPaperSourceUp
+    End Enum
+
+    ''' <summary>
+    ''' Electronic-purse operation of a CashLoad request.
+    ''' </summary>
+    Public Enum ERTRequestMoneticType
+        krMoneticInsert = 1
+        krMoneticRead = 2
+        krMoneticWrite = 3
+        krMoneticEject = 4
+        None = 0
+        Read = krMoneticRead
+        Write = krMoneticWrite
+        [Erase] = krMoneticEject
     End Enum
 
     Public Enum EFieldType
@@ -127,36 +174,6 @@ Public Module GDeclaration
         CoderUnlimitedMaglineGhent = 21
         CoderUnlimitedMasterGhent = 22
         CoderUnlimitedSlavForGhent = 23
-    End Enum
-
-    ''' <summary>
-    ''' Where a printer takes the medium of a request from.
-    ''' </summary>
-    Public Enum EPaperSource
-        SourcePassive = 0
-        SourceMDP1 = 9
-        SourceMDP2 = 10
-        SASIMDP1 = 12
-    End Enum
-
-    ''' <summary>
-    ''' The medium of a request: paper, a keycard of the printer's sources, or a keycard presented
-    ''' from outside.
-    ''' </summary>
-    Public Enum EMedia
-        Paper = 0
-        Keycard = 1
-        KeycardExternal = 2
-    End Enum
-
-    ''' <summary>
-    ''' The electronic-purse operation of a request (Erase only puts the card out).
-    ''' </summary>
-    Public Enum ERTRequestMoneticType
-        None = 0
-        Read = 1
-        Write = 2
-        [Erase] = 3
     End Enum
 
     Public Enum EConnectType

@@ -11,9 +11,15 @@ Public Class GAccessControl
         End Get
     End Property
 
-    ' Cancels the permissions created for the request: without a module none were created
+    ' The permissions of a request are those the module created: without one there are none to
+    ' cancel
     Public Shared Function CancelAllPermissionsInRequest(ByVal Request As GDevice.GRequest) As Boolean
-        Return True
+        Return CurrentAccessControl Is Nothing
+    End Function
+
+    ' Keycards are read with their entries, the levels the permissions are written in
+    Public Shared Function GetBllReadFlags() As GKDLibCS.ReadDirectoryFlags
+        Return GKDLibCS.ReadDirectoryFlags.Entries
     End Function
 End Class
 
@@ -24,7 +30,9 @@ End Interface
 ' The outcome of CreateBarcodePermissions
 Public Enum CreateBarcodePermissionsStatusEnum
     NotEnoughTicketsToPrint
+    krError = NotEnoughTicketsToPrint
     NoPermissionBarCode
+    krNoBarcode = NoPermissionBarCode
     BarCodePrintDataAvailable
     [Error] = NotEnoughTicketsToPrint
     NotUsed = NoPermissionBarCode

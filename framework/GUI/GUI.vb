@@ -8,6 +8,9 @@ Public Module GDeclaration
         eglobalMessageDlgClose = EcmdClose
         eglobalMessageClear = 1
         eglobalMessageDlgPrint = 2
+        EGGClear = eglobalMessageClear
+        EGGOK = 3
+        EGGCancel = 4
     End Enum
 
 End Module

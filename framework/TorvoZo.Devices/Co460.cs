@@ -290,6 +290,14 @@ namespace TorvoZo.Devices
 		public event EventHandler<FirmwareUpdateChangedEventArgs> FirmwareUpdateChanged;
 
 		/// <summary>
+		/// Sends one command line to the module and returns its answer line.
+		/// </summary>
+		public string Exchange(string command)
+		{
+			return _co460.Execute("BLL " + command);
+		}
+
+		/// <summary>
 		/// Updates the module directly (main firmware before 3.2).
 		/// </summary>
 		public void UpdateFirmware(string file)

@@ -3,9 +3,10 @@
 // port (a pseudo-terminal made with socat can be put in front of it) and answers the line
 // protocol of TorvoZo.Communications: identity, firmware versions, modules from its settings,
 // configuration, card feed from the magazines or the passive slot, the graphics layer, printing
-// and erasing, barcode reading, firmware downloads with progress. Each card that leaves the
-// coder is written to <folder>/out/card-NNNN.txt (and .png); a card file copied to
-// <folder>/passive.txt is a card presented at the passive slot.
+// and erasing, barcode reading, firmware downloads with progress, and the commands of its RFID
+// module (the read/write unit of stubs/CO370/Keycards.cs) on the chip of the card in the coder or
+// of the one presented. Each card that leaves the coder is written to <folder>/out/card-NNNN.txt
+// (and .png); a card file copied to <folder>/passive.txt is a card presented at the passive slot.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -26,14 +27,14 @@ namespace Co460StandIn
 	}
 
 	/// <summary>
-	/// A card: where it came from, what is printed on it and what its chip holds.
+	/// A card: where it came from, what is printed on it and its chip.
 	/// </summary>
 	internal class Card
 	{
 		public string Source;
 		public string Position;
 		public List<string> Printed = new List<string>();
-		public List<string> Chip = new List<string>();
+		public CO370.Card Chip;
 
 		public IEnumerable<string> Barcodes
 		{
@@ -45,11 +46,14 @@ namespace Co460StandIn
 			Card card = new Card();
 			foreach (string line in File.ReadAllLines(file))
 			{
+				string[] v = line.Substring(line.IndexOf('=') + 1).Split(new char[] { ' ', ',' }, 2);
 				if (line.StartsWith("Chip="))
-					card.Chip.Add(line.Substring(5));
+					card.Chip = new CO370.Card(byte.Parse(v[0]), ulong.Parse(v[1].Split(' ')[0])) { Recycled = v[1].EndsWith(" 1") };
+				else if (line.StartsWith("Entry="))
+					card.Chip.Entries[int.Parse(v[0])] = v[1];
 				else if (line.StartsWith("Source="))
 					card.Source = line.Substring(7);
-				else if (line.Contains("="))
+				else if (line.Contains("=") && !line.StartsWith("Card="))
 					card.Printed.Add(line);
 			}
 			return card;
@@ -59,7 +63,11 @@ namespace Co460StandIn
 		{
 			List<string> lines = new List<string> { header, "Source=" + Source };
 			lines.AddRange(Printed);
-			lines.AddRange(Chip.Select(c => "Chip=" + c));
+			if (Chip != null)
+			{
+				lines.Add("Chip=" + Chip.Type + " " + Chip.Number + " " + (Chip.Recycled ? 1 : 0));
+				lines.AddRange(Chip.Entries.Select(e => "Entry=" + e.Key + "," + e.Value));
+			}
 			File.WriteAllLines(file, lines);
 		}
 	}
@@ -76,14 +84,15 @@ namespace Co460StandIn
 		private readonly List<string> _layer = new List<string>();
 		private readonly Dictionary<string, byte[]> _bitmaps = new Dictionary<string, byte[]>();
 		private Card _card;
-		private int _cardCount;
+		private int _cardCount, _issued;
+		private readonly CO370.ReadWriteUnit _unit = new CO370.ReadWriteUnit();
 
 		public Co460Device(string settingsFile, string folder)
 		{
 			_settingsFile = settingsFile;
 			_folder = folder;
 			Directory.CreateDirectory(Path.Combine(folder, "out"));
-			_cardCount = Directory.GetFiles(Path.Combine(folder, "out"), "card-*.txt").Length;
+			_cardCount = _issued = Directory.GetFiles(Path.Combine(folder, "out"), "card-*.txt").Length;
 			foreach (KeyValuePair<string, string> fw in ReadSection("Firmware"))
 				_firmware.Add((fw.Key.Replace('.', ' ') + " " + fw.Value).Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries));
 			_serial = ReadSection("Device").First(kv => kv.Key == "Serial").Value;
@@ -219,6 +228,8 @@ namespace Co460StandIn
 					return Write(int.Parse(args[1]));
 				case "READ":
 					return Read(args[1]);
+				case "BLL":
+					return Bll(args.Skip(1).ToArray());
 				case "CLEANOUT":
 					if (_card == null)
 						throw new DeviceError("No card in the coder");
@@ -241,7 +252,7 @@ namespace Co460StandIn
 					throw new DeviceError(module + " not present");
 				if (_card != null)
 					Output(true);
-				_card = new Card { Source = module };
+				_card = new Card { Source = module, Chip = new CO370.Card(1, (ulong)(460000 + ++_issued)) };
 			}
 			else if (from == "TransportPassive")
 			{
@@ -275,6 +286,25 @@ namespace Co460StandIn
 			File.Delete(PassiveFile);
 			card.Source = "Passive";
 			return card;
+		}
+
+		/// <summary>
+		/// A command of the RFID module, on the chip of the card in the coder or of the one
+		/// presented, which keeps what is written on it.
+		/// </summary>
+		private string Bll(string[] command)
+		{
+			if (!HasRfid)
+				throw new DeviceError("No RFID module");
+			Card presented = File.Exists(PassiveFile) ? Card.Load(PassiveFile) : null;
+			_unit.Inside = _card == null ? null : _card.Chip;
+			_unit.Presented = presented == null ? null : presented.Chip;
+			string answer = _unit.Execute(command);
+			if (answer == null)
+				throw new DeviceError("Unknown RFID command " + command[0]);
+			if (presented != null)
+				presented.Save(PassiveFile, "Card=passive");
+			return answer;
 		}
 
 		private string Write(int options)
@@ -313,12 +343,14 @@ namespace Co460StandIn
 		{
 			_cardCount++;
 			string file = Path.Combine(_folder, "out", String.Format("card-{0:D4}", _cardCount));
-			_card.Save(file + ".txt", "Card=" + _cardCount + (cut ? "" : " (not cut)"));
+			Card card = _card;
+			_card = null;
+			card.Save(file + ".txt", "Card=" + _cardCount + (cut ? "" : " (not cut)"));
 			using (Bitmap image = new Bitmap(640, 1024))
 			using (Graphics g = Graphics.FromImage(image))
 			{
 				g.Clear(Color.White);
-				foreach (string item in _card.Printed)
+				foreach (string item in card.Printed)
 				{
 					string[] v = item.Substring(item.IndexOf('=') + 1).Split(' ', '|');
 					if (item.StartsWith("Line="))
@@ -330,7 +362,6 @@ namespace Co460StandIn
 				}
 				image.Save(file + ".png", ImageFormat.Png);
 			}
-			_card = null;
 		}
 
 		private static void DrawBits(Bitmap image, int x, int y, int width, int height, byte[] bits)
@@ -339,7 +370,7 @@ namespace Co460StandIn
 			for (int row = 0; row < height; row++)
 				for (int col = 0; col < width; col++)
 					if (row * stride + col / 8 < bits.Length && (bits[row * stride + col / 8] & (0x80 >> (col % 8))) != 0
-						&& x + col < image.Width && y + row < image.Height)
+						&& x + col >= 0 && x + col < image.Width && y + row >= 0 && y + row < image.Height)
 						image.SetPixel(x + col, y + row, Color.Black);
 		}
 

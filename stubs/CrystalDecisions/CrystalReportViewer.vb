@@ -25,7 +25,7 @@ Namespace Windows.Forms
             End Get
             Set(ByVal Value As Object)
                 mReportSource = Value
-                Page.Text = CType(Value, CrystalReports.Engine.ReportDocument).ToText().Replace(vbTab, "   ")
+                Page.Text = If(Value Is Nothing, "", CType(Value, CrystalReports.Engine.ReportDocument).ToText().Replace(vbTab, "   "))
             End Set
         End Property
     End Class

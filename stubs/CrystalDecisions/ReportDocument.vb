@@ -1,5 +1,7 @@
 '----------------------------------------------------------------------------------------------
-' Stand-in for the report engine's ReportDocument. A report file here is plain text:
+' Stand-in for the report engine's ReportDocument. The rows of a report are those of the data
+' source given to SetDataSource (a DataSet: its first table; or a DataTable), or those its report
+' file selects. A report file here is plain text:
 '   [Report]
 '   Title=...            title written above the rows
 '   Table=...            table the rows come from
@@ -7,12 +9,14 @@
 ' The rows are read through the ODBC DSN given to SetDatabaseLogon (as server name), filtered by
 ' RecordSelectionFormula ({Table.Field} names, = <> AND OR and quoted texts) and ordered by the
 ' sort fields. The text form of a report is its title, each formula set (name: value), a header
-' line and one line per row.
+' line and one line per row; ExportToDisk writes it.
 '----------------------------------------------------------------------------------------------
 Namespace CrystalReports.Engine
 
     Public Class ReportDocument
+        Implements IDisposable
 
+        Private mDataSource As Object
         Private mFileName As String = ""
         Private mTitle As String = ""
         Private mTable As String = ""
@@ -50,10 +54,16 @@ Namespace CrystalReports.Engine
             mConnect = "DSN=" & Server & If(User = "", "", ";UID=" & User) & If(Password = "", "", ";PWD=" & Password)
         End Sub
 
+        Public Sub SetDataSource(ByVal DataSource As Object)
+            mDataSource = DataSource
+        End Sub
+
         ''' <summary>
         ''' The rows the report shows.
         ''' </summary>
         Friend Function ReadRows() As DataTable
+            If TypeOf mDataSource Is DataSet AndAlso CType(mDataSource, DataSet).Tables.Count > 0 Then Return CType(mDataSource, DataSet).Tables(0)
+            If TypeOf mDataSource Is DataTable Then Return CType(mDataSource, DataTable)
             Dim SQL As String = "SELECT " & mFields & " FROM " & mTable
             If RecordSelectionFormula <> "" Then SQL &= " WHERE " & Text.RegularExpressions.Regex.Replace(RecordSelectionFormula, "\{([^}]*)\}", "$1")
             Dim Order As New List(Of String)
@@ -89,6 +99,21 @@ Namespace CrystalReports.Engine
             Next
             Return Text.ToString()
         End Function
+
+        Public Sub ExportToDisk(ByVal FormatType As [Shared].ExportFormatType, ByVal FileName As String)
+            File.WriteAllText(FileName, ToText())
+        End Sub
+
+        ''' <summary>
+        ''' Releases the data source; the report can be closed and disposed more than once.
+        ''' </summary>
+        Public Sub Close()
+            mDataSource = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
+        End Sub
 
         ''' <summary>
         ''' Prints the text form on PrintOptions.PrinterName (the default printer when empty).
@@ -166,5 +191,13 @@ Namespace CrystalReports.Engine
     Public Class PrintOptions
         Public PrinterName As String = ""
     End Class
+
+End Namespace
+
+Namespace [Shared]
+
+    Public Enum ExportFormatType
+        CrystalReport = 1
+    End Enum
 
 End Namespace

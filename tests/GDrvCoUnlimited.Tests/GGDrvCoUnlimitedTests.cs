@@ -27,7 +27,6 @@ namespace GDrvCoUnlimited.Tests
 				File.Copy(f, f.Replace(source, target));
 			}
 			Directory.CreateDirectory(Path.Combine(target, "Shared", "Firmware"));
-			File.AppendAllText(Path.Combine(target, "Local", "LocalIni", "Workstation.INI"), "[Season]\nActive=S24\n");
 			Environment.SetEnvironmentVariable("G7ROOT", target);
 			new GBasic.GBGlobal().GB.Init(true);
 			return target;
@@ -35,28 +34,116 @@ namespace GDrvCoUnlimited.Tests
 
 		private static string Ini
 		{
-			get { return Path.Combine(Root, "Local", "LocalIni", "S24", "GDrvCOUnlimited.ini"); }
+			get { return Path.Combine(Root, "Local", "LocalIni", new GBasic.GBGlobal().GB.ActiveSeasonCode, "GDrvCOUnlimited.ini"); }
 		}
 
-		/// <summary>Makes printer 1 of this workstation a Co460 on Param, and loads its driver.</summary>
-		private static GPrinterDriver LoadDriver(string param)
+		/// <summary>Makes printer 1 of this workstation a Co460 on Param.</summary>
+		private static GPrinter SetPrinter(string param)
 		{
 			File.WriteAllText(Path.Combine(Root, "Shared", "Printers.INI"), "[Printers]\nCount=1\n[Printer1]\nWorkstation=WS1\nLocalPrinterCode=1\nName=Coder\nParam=" + param + "\nType=20\n" +
-				"[PrinterType20]\nAssembly=GDrvCoUnlimited\nClass=GDrvCoUnlimited.GGDrvCoUnlimited\nPictureWidth=240\nPictureHeight=300\nFirmwareUpdate=Firmware\n");
-			GPrinterDriver driver = new GGDrvCoUnlimited(GPrinter.GetAllPrinters().First());
+				"[PrinterType20]\nAssembly=GDrvCoUnlimited\nClass=GDrvCoUnlimited.GGDrvCoUnlimited\nPictureWidth=240\nPictureHeight=300\nFirmwareUpdateDirectory=Firmware\n");
+			return GPrinter.GetAllPrinters().First();
+		}
+
+		private static GPrinterDriver LoadDriver(string param)
+		{
+			GPrinterDriver driver = new GGDrvCoUnlimited(SetPrinter(param));
 			string message = null;
 			Assert.True(driver.Init(true, ref message), message);
 			return driver;
 		}
 
+		/// <summary>Writes a request of cash desk C1 for printer 1 into a PRINT folder; answers the file.</summary>
+		private static string WriteRequest(string folder, string code, int type, params string[] lines)
+		{
+			string file = Path.Combine(Root, "Local", "PRINT", folder, "C1_" + code + "_1_1.REQ");
+			Directory.CreateDirectory(Path.GetDirectoryName(file));
+			File.WriteAllText(file, "[Request]\nCode=" + code + "\nCashDeskCode=C1\nCompanyCode=59\nLocalPrinterCode=1\nDistantPrinterCode=1\nType=" + type + "\nQuantity=1\n" + string.Join("\n", lines) + "\n");
+			return file.Replace("WAIT", "INPROCESS");
+		}
+
+		private static GRequest ReadRequest(string file)
+		{
+			GRequest request = null;
+			return File.Exists(file) && new GDevGlobal().GDev.FindRequest(file, ref request) ? request : null;
+		}
+
 		private static GRequest Request(string code, int type, params string[] lines)
 		{
-			string file = Path.Combine(Root, "Local", "PRINT", "INPROCESS", "C1_" + code + "_1_1.REQ");
-			Directory.CreateDirectory(Path.GetDirectoryName(file));
-			File.WriteAllText(file, "[Request]\nCode=" + code + "\nCashDeskCode=C1\nLocalPrinterCode=1\nDistantPrinterCode=1\nType=" + type + "\nQuantity=1\n" + string.Join("\n", lines) + "\n");
-			GRequest request = null;
-			Assert.True(new GDevGlobal().GDev.FindRequest(file, ref request));
-			return request;
+			return ReadRequest(WriteRequest("INPROCESS", code, type, lines));
+		}
+
+		/// <summary>Runs the print task with -autorun until done holds or 30 s pass, then ends it.</summary>
+		private static void RunTask(Func<bool> done)
+		{
+			Process task = Process.Start(new ProcessStartInfo("mono", Path.Combine(Path.GetDirectoryName(typeof(GGDrvCoUnlimitedTests).Assembly.Location), "GTSKPrinting.exe") + " -autorun") { UseShellExecute = false });
+			DateTime limit = DateTime.Now.AddSeconds(30);
+			while (!task.HasExited && !done() && DateTime.Now < limit)
+				Thread.Sleep(200);
+			if (!task.HasExited)
+				task.Kill();
+			task.WaitForExit();
+		}
+
+		[Fact]
+		public void KeycardCodedByThePrintTaskIsReadBackOnTheReader()
+		{
+			using (Co460StandIn coder = new Co460StandIn())
+			{
+				SetPrinter(coder.Param);
+				File.Delete(Path.Combine(Root, "Local", "PRINT", "LastTicketNumber.INI"));
+				string edit = WriteRequest("WAIT", "K1", 1, "PaperSource=9", "SupportCode=KC1", "SupportCompanyCode=59", "MainTicketCode=T0001", "FieldCount=1", "TicketCount=1",
+					"[Field1]", "FieldType=1", "Info=Forfait", "XPos=5", "YPos=5", "XDim=3", "YDim=5", "[Ticket1]", "TicketCode=FA", "ValidTo=2026-04-30");
+				RunTask(() => ReadRequest(edit) != null && ReadRequest(edit).Status == GDeclaration.ERequestStatus.Printed);
+				GRequest coded = ReadRequest(edit);
+				Assert.Equal(1, coded.NumberOfPrinted);
+				Assert.Equal(coded.SerialNumber.Value + ".1", coded.RTicketsCodes[1].PermissionUPID);
+				File.Copy(Path.Combine(coder.Folder, "out", "card-0001.txt"), Path.Combine(coder.Folder, "passive.txt"));
+				string read = WriteRequest("WAIT", "R1", 3, "PaperSource=3");
+				RunTask(() => ReadRequest(read) != null && ReadRequest(read).PermissionsRawData != null);
+				GRequest back = ReadRequest(read);
+				Assert.Equal(coded.SerialNumber.Value, back.SerialNumber.Value);
+				Assert.Equal("1;FA;2026-04-30", back.PermissionsRawData);
+			}
+		}
+
+		[Fact]
+		public void PaperTicketBarcodeIsReadBackFromThePresentedTicket()
+		{
+			using (Co460StandIn coder = new Co460StandIn())
+			{
+				GPrinterDriver driver = LoadDriver(coder.Param);
+				GRequest ticket = Request("P1", 1, "PaperSource=12", "SupportCode=P1", "SupportCompanyCode=59", "SerialNumber=123456789042", "FieldCount=1",
+					"[Field1]", "FieldType=3", "Info=4006381333931", "XPos=5", "YPos=20", "YDim=10", "Format=5");
+				string text = null;
+				Assert.Equal(GDeclaration.ERequestStatus.DriverReady, driver.Edit(ticket, ref text));
+				Assert.Contains("Barcode=EAN13|399|60|", File.ReadAllText(Path.Combine(coder.Folder, "out", "card-0001.txt")));
+				File.Copy(Path.Combine(coder.Folder, "out", "card-0001.txt"), Path.Combine(coder.Folder, "passive.txt"));
+				GRequest read = Request("R2", 3, "PaperSource=12");
+				Assert.True(((IPrinterReadPermission)driver).ReadPermission(read));
+				Assert.Equal("4006381333931", read.BarcodeData);
+				Assert.True(File.Exists(Path.Combine(coder.Folder, "out", "card-0002.txt")));
+				driver.Dispose();
+			}
+		}
+
+		[Fact]
+		public void PurseWrittenOnACardLeftInTheCoderIsReadBackOnceEjectCardPutItOut()
+		{
+			using (Co460StandIn coder = new Co460StandIn())
+			{
+				GPrinterDriver driver = LoadDriver(coder.Param);
+				IPrinterMonetic purse = (IPrinterMonetic)driver;
+				string card = Path.Combine(coder.Folder, "out", "card-0001.txt");
+				Assert.Equal(GDeclaration.ERequestStatus.DriverReady, purse.TreatMonetic(Request("M1", 8, "PaperSource=9", "MoneticFunction=3", "MoneticData=PURSE 25.00")));
+				Assert.False(File.Exists(card));
+				Assert.True(((IPrinterReadPermission)driver).EjectCard(Request("E1", 3, "PaperSource=9")));
+				File.Copy(card, Path.Combine(coder.Folder, "passive.txt"));
+				GRequest read = Request("M2", 8, "PaperSource=3", "MoneticFunction=2");
+				Assert.Equal(GDeclaration.ERequestStatus.DriverReady, purse.TreatMonetic(read));
+				Assert.Equal("PURSE 25.00", read.MoneticData);
+				driver.Dispose();
+			}
 		}
 
 		[Fact]
@@ -82,11 +169,11 @@ namespace GDrvCoUnlimited.Tests
 			{
 				GPrinterDriver driver = LoadDriver(coder.Param);
 				IPrinterReadPermission reader = (IPrinterReadPermission)driver;
-				GRequest second = Request("S2", 4, "Media=1", "PaperSource=" + (int)GDeclaration.EPaperSource.SourceMDP2);
+				GRequest second = Request("S2", 4, "PaperSource=" + (int)GDeclaration.EPaperSource.SourceMDP2);
 				Assert.False(reader.GetSerialNumber(second));
 				Assert.Equal(GDeclaration.ERequestStatus.PaperSourceNotPresent, second.Status);
 				Assert.Equal("Paper2", second.StatusText);
-				GRequest first = Request("S1", 4, "Media=1", "PaperSource=" + (int)GDeclaration.EPaperSource.SourceMDP1);
+				GRequest first = Request("S1", 4, "PaperSource=" + (int)GDeclaration.EPaperSource.SourceMDP1);
 				Assert.True(reader.GetSerialNumber(first));
 				Assert.Equal(GDeclaration.ERequestStatus.DriverReady, first.Status);
 				Assert.Contains("Source=LCT1", File.ReadAllText(Path.Combine(coder.Folder, "out", "card-0001.txt")));

@@ -1,6 +1,6 @@
 -- General data of the installation: its company and settings, the users of the cash desks and
 -- their rights, payment types, contract customers, units, tickets and groups of tickets
-CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT);
+CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT, NewFontsCodingUnit INTEGER NOT NULL DEFAULT 1);
 INSERT INTO GDConfig (CompanyCode, TermPayment_Code) VALUES ('59', 'TERM');
 CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL);
 INSERT INTO Company (Code, Name) VALUES ('59', 'Station');
@@ -37,6 +37,24 @@ INSERT INTO GroupTicket (Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VA
  ('TYPE', 'JASS', 'FA', 'J'), ('TYPE', 'JASS', 'FE', 'J'),
  ('COMPT', 'ASSUR', 'AS', 'J'), ('COMPT', 'ASSUR', 'AE', 'J'),
  ('FACTU', 'DIV', 'FD', 'J');
--- Media supports and their types (ThermoRewrite 1: a rewritable thermal card)
-CREATE TABLE SupportType (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, ThermoRewrite INTEGER NOT NULL, PRIMARY KEY (CompanyCode, Code));
-CREATE TABLE Support (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, SupportType_CompanyCode TEXT NOT NULL, SupportType_Code TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
+-- Cash desks, and the workstation (lock key) each one runs on
+CREATE TABLE CashDesk (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, LockKey TEXT, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO CashDesk (CompanyCode, Code, LockKey) VALUES ('59', 'C1', 'WS1');
+-- Supports (ticket and keycard stocks), their types, and how a coder family prints and erases
+-- them (CashDeskCode '' for every cash desk)
+CREATE TABLE SupportType (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, ThermoRewrite INTEGER NOT NULL DEFAULT 0, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO SupportType (CompanyCode, Code, Label, ThermoRewrite) VALUES
+ ('59', 'KC', 'Keycard', 0),
+ ('59', 'TRW', 'Thermo-rewrite keycard', 1),
+ ('59', 'PT', 'Paper ticket', 0);
+CREATE TABLE Support (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, SupportType_CompanyCode TEXT, SupportType_Code TEXT, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO Support (CompanyCode, Code, Label, SupportType_CompanyCode, SupportType_Code) VALUES
+ ('59', 'KC1', 'Day keycard', '59', 'KC'),
+ ('59', 'TRW1', 'Season keycard', '59', 'TRW'),
+ ('59', 'P1', 'Paper ticket', '59', 'PT');
+CREATE TABLE SupportPrintParameters (SupportCompanyCode TEXT NOT NULL, SupportCode TEXT NOT NULL, CoderFamily TEXT NOT NULL,
+  CashDeskCompanyCode TEXT NOT NULL DEFAULT '', CashDeskCode TEXT NOT NULL DEFAULT '', UseMetamorphosis INTEGER NOT NULL,
+  HeatingTime INTEGER NOT NULL, EraseTime INTEGER NOT NULL, FastEraseTime INTEGER NOT NULL, Pressure INTEGER NOT NULL, EraseLength INTEGER NOT NULL);
+INSERT INTO SupportPrintParameters (SupportCompanyCode, SupportCode, CoderFamily, UseMetamorphosis, HeatingTime, EraseTime, FastEraseTime, Pressure, EraseLength) VALUES
+ ('59', 'TRW1', '370TX', 0, 50, 60, 25, 0, 40),
+ ('59', 'TRW1', 'Unlimited', 0, 40, 60, 30, 0, 40);

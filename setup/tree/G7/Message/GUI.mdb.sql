@@ -3,4 +3,6 @@ CREATE TABLE Message (Domain INTEGER NOT NULL, Number INTEGER NOT NULL, Text TEX
 INSERT INTO Message (Domain, Number, Text) VALUES
  (0, 0, 'Close'),
  (0, 1, 'Clear'),
- (0, 2, 'Print');
+ (0, 2, 'Print'),
+ (0, 3, 'OK'),
+ (0, 4, 'Cancel');
