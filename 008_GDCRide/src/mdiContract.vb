@@ -261,14 +261,14 @@ Friend Class mdiContract
             If GCreate Then
                 Contract.Code.Value = mskCode.Text
 			Contract.CompanyCode.Value = MyCompany.Code.Value
-			Res = Contract.AddNew
+			Res = Contract.AddNew(False)
 		Else 
-				Res = Contract.Update
+				Res = Contract.Update(False)
 			End If
 			If Res Then 
 				' The customer price group links are rebuilt from the list contents rather than
 				' diffed.
-				Res = Contract.DeleteAllPG
+				Res = Contract.DeleteAllPG(False)
 				If Res Then 
 					For Ind = 0 To lstPGCustomer.Items.Count - 1
 						LDPG = New GData.GPriceGroup
@@ -277,7 +277,7 @@ Friend Class mdiContract
 						LDCOmpany.Value = Co.Suffix
 						Res = GDataGDGlobal_definst.GD.FindPriceGroup(LDCOmpany, LDCode, LDPG)
 						If Res = True Then 
-							Res = Contract.AddLinkPG(LDPG.CompanyCode, LDPG.Code)
+							Res = Contract.AddLinkPG(LDPG.CompanyCode, LDPG.Code, False)
 						End If
 						' The first failure stops the loop, and Res stays False.
 						If Not Res Then Exit For

@@ -20,4 +20,18 @@ Public Class GBDate
         Return "'" & Value.ToString("yyyy-MM-dd HH:mm:ss") & "'"
     End Function
 
+    ''' <summary>
+    ''' Takes a value read from the database (a field, or its Value): NULL gives no date.
+    ''' </summary>
+    Public Sub SQLToVB(ByVal Field As Object)
+        If TypeOf Field Is GMDBColumn Then Field = CType(Field, GMDBColumn).Value
+        If Field Is Nothing OrElse IsDBNull(Field) Then
+            Value = Nothing
+        ElseIf TypeOf Field Is Date Then
+            Value = CDate(Field)
+        Else
+            Value = Date.Parse(CStr(Field), Globalization.CultureInfo.InvariantCulture)
+        End If
+    End Sub
+
 End Class

@@ -43,4 +43,33 @@ Public Class GBString
         Return "=" & VBtoSQL()
     End Function
 
+    ''' <summary>
+    ''' The opposite comparison: &lt;&gt;'x', or IS NOT NULL for an empty value.
+    ''' </summary>
+    Public Function VBtoSQLDiff() As String
+        If Value = "" Then Return " IS NOT NULL"
+        Return "<>" & VBtoSQL()
+    End Function
+
+    ''' <summary>
+    ''' Takes a value read from the database (a field, or its Value): NULL gives "".
+    ''' </summary>
+    Public Sub SQLToVB(ByVal Field As Object)
+        If TypeOf Field Is GMDBColumn Then Field = CType(Field, GMDBColumn).Value
+        Value = If(Field Is Nothing OrElse IsDBNull(Field), "", CStr(Field))
+    End Sub
+
+    ''' <summary>
+    ''' Value as a quoted like pattern: its wildcards * and ? stay for a report formula
+    ''' (bReport), or become SQL's % and _.
+    ''' </summary>
+    Public Function TranslateLikeCriteria(ByVal bReport As Boolean) As String
+        If bReport Then Return VBtoSQL()
+        Return VBtoSQL(Value.Replace("*", "%").Replace("?", "_"))
+    End Function
+
+    Public Function VBtoCR() As String
+        Return (New GBGlobal).GB.VBtoCR(Value)
+    End Function
+
 End Class

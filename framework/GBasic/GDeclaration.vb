@@ -1,7 +1,9 @@
 Partial Public Module GDeclaration
 
     Public Enum EErrorLevel
+        InfoError = 1
         [Error] = 2
+        ELError = [Error]
     End Enum
 
 End Module

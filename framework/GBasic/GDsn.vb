@@ -56,6 +56,11 @@ Public Class GDsn
         End Try
     End Function
 
+    ' Registers a new DSN (an entry of the same name is replaced, as Save does)
+    Public Function AddNew(Optional ByVal Flag As Boolean = False) As Boolean
+        Return Save(Flag)
+    End Function
+
     Private Shared Function IniPath() As String
         Dim Path As String = Environment.GetEnvironmentVariable("ODBCINI")
         If String.IsNullOrEmpty(Path) Then Path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), ".odbc.ini")

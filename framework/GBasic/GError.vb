@@ -34,6 +34,13 @@ Public Class GError
         Me.ErrNumber = ErrNumber
     End Sub
 
+    ''' <summary>
+    ''' An error whose text is message Number of Domain in the catalogue Messages.
+    ''' </summary>
+    Public Sub Init(ByVal Messages As GMMessage, ByVal Domain As Integer, ByVal Number As Integer, ByVal Level As GDeclaration.EErrorLevel, ByVal ClassName As String, ByVal MethodName As String, Optional ByVal Info As String = "")
+        InitWithString(Messages.FindMessage(Domain, Number), Level, ClassName, MethodName, Info, "", 0)
+    End Sub
+
     Public Overrides Function ToString() As String
         Return m_Message.Message & " <" & Info & "> " & System & " (" & ErrNumber & ") <" & [Class] & "." & Method & ">"
     End Function

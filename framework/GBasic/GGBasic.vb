@@ -10,9 +10,12 @@ Partial Public Class GGBasic
         EMessageNotFound
         EMessageInitFirst
         gbLoadConfig
+        EIMErrorIniFile = EMessageNotFound
+        EIMErrorMessageClass = EMessageInitFirst
     End Enum
 
     Private m_Init As Boolean
+    Private m_Batch As Boolean
     Private m_GPath As String = ""
     ' Workstation settings (Workstation.INI), open to the other parts of this class.
     Friend Settings As New GConfig
@@ -33,6 +36,7 @@ Partial Public Class GGBasic
             Return False
         End If
         m_GPath = Root
+        m_Batch = bBatch
         Settings.Init(ConcatDirectoryFile(GLocalPath, "LocalIni\Workstation.INI"))
         m_Init = True
         Return True
@@ -62,6 +66,43 @@ Partial Public Class GGBasic
         End Get
     End Property
 
+    Public ReadOnly Property GHelpPath() As String
+        Get
+            Return ConcatDirectoryFile(G7Path, "Help")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The active season's label ([Season] Label of Workstation.INI).
+    ''' </summary>
+    Public ReadOnly Property ActiveSeasonLabel() As String
+        Get
+            Return ReadSetting("Season", "Label")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The database user and password of the report connections ([Database] User, Password of
+    ''' Workstation.INI).
+    ''' </summary>
+    Public ReadOnly Property UserName() As String
+        Get
+            Return ReadSetting("Database", "User")
+        End Get
+    End Property
+
+    Public ReadOnly Property Password() As String
+        Get
+            Return ReadSetting("Database", "Password")
+        End Get
+    End Property
+
+    Private Function ReadSetting(ByVal Section As String, ByVal Key As String) As String
+        Dim s As String = ""
+        Settings.ReadString(Section, Key, "", s, False)
+        Return s
+    End Function
+
     ''' <summary>
     ''' The workstation key ([Workstation] Key); False when none is set.
     ''' </summary>
@@ -89,6 +130,22 @@ Partial Public Class GGBasic
     Public Function ConcatDirectoryFile(ByVal Dir As String, ByVal File As String) As String
         Dim Sep As Char = System.IO.Path.DirectorySeparatorChar
         Return System.IO.Path.Combine(Dir.Replace("\"c, Sep), File.Replace("\"c, Sep).TrimStart(Sep))
+    End Function
+
+    ''' <summary>
+    ''' Records a start-up error and shows it (on the error output only, in batch).
+    ''' </summary>
+    Public Sub ErrorInitMessage(ByVal Message As String, ByVal ClassName As String, ByVal MethodName As String)
+        m_Error.InitWithString(Message, GDeclaration.EErrorLevel.Error, ClassName, MethodName, "", "", 0)
+        Console.Error.WriteLine(m_Error.ToString())
+        If Not m_Batch Then MsgBox(Message, MsgBoxStyle.Critical, ClassName)
+    End Sub
+
+    ''' <summary>
+    ''' Text for a quoted string of a report formula: the quote doubled.
+    ''' </summary>
+    Public Function VBtoCR(ByVal Text As String) As String
+        Return Replace(If(Text, ""), "'", "''")
     End Function
 
     ''' <summary>

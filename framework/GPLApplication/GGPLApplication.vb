@@ -6,7 +6,8 @@ End Enum
 ''' <summary>
 ''' The product's applications: each one's display name, from G7Path\GPLApplication.INI
 ''' ([Applications] name of the ApplicationEnum value=display name), and its icon, embedded in
-''' this library as &lt;name of the value&gt;.ico.
+''' this library as &lt;name of the value&gt;.ico; the product's copyright line ([Product]
+''' Copyright).
 ''' </summary>
 Public Class GGPLApplication
 
@@ -21,6 +22,12 @@ Public Class GGPLApplication
         Dim Name As String = ""
         m_Config.ReadString("Applications", App.ToString(), App.ToString(), Name, False)
         Return Name
+    End Function
+
+    Public Function GetCopyright() As String
+        Dim Copyright As String = ""
+        m_Config.ReadString("Product", "Copyright", "", Copyright, False)
+        Return Copyright
     End Function
 
     Public Function GetApplicationIcon(ByVal App As ApplicationEnum) As System.Drawing.Icon

@@ -5,6 +5,30 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EcmdClose = 0
+        B_OK
+        B_CANCEL
+        B_HELP
+        L_CODE
+        L_LABEL
+        L_COMPANYCODE
+        L_GROUPID
+        TT_ADD_CODE
+        TT_REMOVE_CODE
+        EM_GRID_NEW_ROW
+        EM_GRID_COPY_ROW
+        EM_RIDE_READONLY
+        EGGUIDGMNow
+        EGGUIDGMCode
+        EGGUIDGMLabel
+        EGGUIDGMLetter
+    End Enum
+
+    ''' <summary>
+    ''' Questions of GMessageBox.Display, texts of domain 1 of GUI.mdb.
+    ''' </summary>
+    Public Enum ETypeMessageBox
+        EM_ASERASE = 0
+        EM_ASQUIT
     End Enum
 
 End Module
@@ -27,6 +51,7 @@ End Class
 Public Class GGUI
 
     Private ReadOnly m_Translator As New GTranslator
+    Private ReadOnly m_ExclusiveCheckList As New GExclusiveCheckList
 
     ''' <summary>
     ''' Loads the global texts; later calls change nothing.
@@ -40,6 +65,20 @@ Public Class GGUI
             Return m_Translator
         End Get
     End Property
+
+    Public ReadOnly Property ExclusiveCheckList() As GExclusiveCheckList
+        Get
+            Return m_ExclusiveCheckList
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shows the label of a field in red while the field is not valid; answers bValid.
+    ''' </summary>
+    Public Function IsFieldValid(ByVal bValid As Boolean, ByVal Label As System.Windows.Forms.Label) As Boolean
+        Label.ForeColor = If(bValid, System.Drawing.SystemColors.ControlText, System.Drawing.Color.Red)
+        Return bValid
+    End Function
 
     ''' <summary>
     ''' The icon embedded in Asm whose resource name is Name or ends with "." and Name.
@@ -74,13 +113,31 @@ Public Class GTranslator
     End Function
 
     Public Function GetGlobalMessage(ByVal Id As GDeclaration.EGGUIDglobalMessages) As String
+        Return GetMessage(0, Id)
+    End Function
+
+    Friend Function GetMessage(ByVal Domain As Integer, ByVal Number As Integer) As String
         If Not Init() Then Return ""
-        Return m_Messages.FindMessage(0, Id)
+        Return m_Messages.FindMessage(Domain, Number)
+    End Function
+
+    ''' <summary>
+    ''' The text without its accelerator marks (a single &amp;; &amp;&amp; stands for &amp;).
+    ''' </summary>
+    Public Function GetCleanMessage(ByVal Text As String) As String
+        Return Text.Replace("&&", vbNullChar).Replace("&", "").Replace(vbNullChar, "&")
     End Function
 
 End Class
 
 Public Class GMessageBox
+
+    ''' <summary>
+    ''' Asks the standard question of that kind, with Yes and No.
+    ''' </summary>
+    Public Shared Function Display(ByRef Kind As GDeclaration.ETypeMessageBox) As MsgBoxResult
+        Return MsgBox((New GUIGlobal).GU.Translator.GetMessage(1, Kind), MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
+    End Function
 
     Public Shared Function RetryCancel(ByVal Text As String, ByVal Title As String) As MsgBoxResult
         Return MsgBox(Text, MsgBoxStyle.RetryCancel Or MsgBoxStyle.Exclamation, Title)
@@ -95,6 +152,27 @@ Public Class GErrorMessage
     ''' </summary>
     Public Shared Sub Display(ByVal Err As GBasic.GError, ByVal bFlag As Boolean, ByVal Extra As String)
         MsgBox(Err.ToString() & If(Extra = "", "", vbNewLine & Extra), MsgBoxStyle.Exclamation)
+    End Sub
+
+End Class
+
+''' <summary>
+''' A checked list box in which at most one item is checked.
+''' </summary>
+Public Class GExclusiveCheckList
+
+    ' The index of the checked item; -1 when none is
+    Public Function FindSelectedItem(ByVal List As System.Windows.Forms.CheckedListBox) As Integer
+        If List.CheckedIndices.Count = 0 Then Return -1
+        Return List.CheckedIndices(0)
+    End Function
+
+    ' Called from ItemCheck: checking an item unchecks the others; unchecking leaves none checked
+    Public Sub MakeExclusiveNotMandatory(ByVal List As System.Windows.Forms.CheckedListBox, ByVal e As System.Windows.Forms.ItemCheckEventArgs)
+        If e.NewValue <> System.Windows.Forms.CheckState.Checked Then Exit Sub
+        For i As Integer = 0 To List.Items.Count - 1
+            If i <> e.Index AndAlso List.GetItemChecked(i) Then List.SetItemChecked(i, False)
+        Next
     End Sub
 
 End Class
