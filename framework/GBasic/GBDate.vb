@@ -21,17 +21,27 @@ Public Class GBDate
     End Function
 
     ''' <summary>
-    ''' Takes a value read from the database (a field, or its Value): NULL gives no date.
+    ''' Loads a database value, or the column that holds it (a date or its ISO text); NULL gives
+    ''' the empty date.
     ''' </summary>
-    Public Sub SQLToVB(ByVal Field As Object)
-        If TypeOf Field Is GMDBColumn Then Field = CType(Field, GMDBColumn).Value
-        If Field Is Nothing OrElse IsDBNull(Field) Then
+    Public Sub SQLToVB(ByVal Source As Object)
+        If TypeOf Source Is GMDBColumn Then Source = CType(Source, GMDBColumn).Value
+        If IsDBNull(Source) OrElse Source Is Nothing Then
             Value = Nothing
-        ElseIf TypeOf Field Is Date Then
-            Value = CDate(Field)
         Else
-            Value = Date.Parse(CStr(Field), Globalization.CultureInfo.InvariantCulture)
+            Value = Convert.ToDateTime(Source, Globalization.CultureInfo.InvariantCulture)
         End If
     End Sub
+
+    ''' <summary>
+    ''' True when this date comes strictly before Other.
+    ''' </summary>
+    Public Function IsInfTo(ByVal Other As GBDate) As Boolean
+        Return Value < Other.Value
+    End Function
+
+    Public Function IsDayEgalTo(ByVal Other As GBDate) As Boolean
+        Return Value.Date = Other.Value.Date
+    End Function
 
 End Class

@@ -44,7 +44,7 @@ Public Class GBString
     End Function
 
     ''' <summary>
-    ''' The opposite comparison: &lt;&gt;'x', or IS NOT NULL for an empty value.
+    ''' The comparison to append to a column name: &lt;&gt;'x', or IS NOT NULL for an empty value.
     ''' </summary>
     Public Function VBtoSQLDiff() As String
         If Value = "" Then Return " IS NOT NULL"
@@ -52,21 +52,21 @@ Public Class GBString
     End Function
 
     ''' <summary>
-    ''' Takes a value read from the database (a field, or its Value): NULL gives "".
+    ''' Value as a quoted LIKE pattern: the user's wildcards * and ? become SQL's % and _, or stay
+    ''' as they are for a report selection formula.
     ''' </summary>
-    Public Sub SQLToVB(ByVal Field As Object)
-        If TypeOf Field Is GMDBColumn Then Field = CType(Field, GMDBColumn).Value
-        Value = If(Field Is Nothing OrElse IsDBNull(Field), "", CStr(Field))
-    End Sub
-
-    ''' <summary>
-    ''' Value as a quoted like pattern: its wildcards * and ? stay for a report formula
-    ''' (bReport), or become SQL's % and _.
-    ''' </summary>
-    Public Function TranslateLikeCriteria(ByVal bReport As Boolean) As String
-        If bReport Then Return VBtoSQL()
+    Public Function TranslateLikeCriteria(ByVal bReportFormula As Boolean) As String
+        If bReportFormula Then Return VBtoSQL()
         Return VBtoSQL(Value.Replace("*", "%").Replace("?", "_"))
     End Function
+
+    ''' <summary>
+    ''' Loads a database value, or the column that holds it; NULL gives "".
+    ''' </summary>
+    Public Sub SQLToVB(ByVal Source As Object)
+        If TypeOf Source Is GMDBColumn Then Source = CType(Source, GMDBColumn).Value
+        Value = If(Source Is Nothing OrElse IsDBNull(Source), "", Convert.ToString(Source))
+    End Sub
 
     Public Function VBtoCR() As String
         Return (New GBGlobal).GB.VBtoCR(Value)

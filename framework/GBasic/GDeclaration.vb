@@ -6,4 +6,8 @@ Partial Public Module GDeclaration
         ELError = [Error]
     End Enum
 
+    Public Enum EPictureFormat
+        Bmp
+    End Enum
+
 End Module

@@ -10,6 +10,7 @@ Partial Public Class GGBasic
         EMessageNotFound
         EMessageInitFirst
         gbLoadConfig
+        LanguageFileNotInstalled
         EIMErrorIniFile = EMessageNotFound
         EIMErrorMessageClass = EMessageInitFirst
     End Enum
@@ -77,31 +78,11 @@ Partial Public Class GGBasic
     ''' </summary>
     Public ReadOnly Property ActiveSeasonLabel() As String
         Get
-            Return ReadSetting("Season", "Label")
+            Dim Value As String = ""
+            Settings.ReadString("Season", "Label", "", Value, False)
+            Return Value
         End Get
     End Property
-
-    ''' <summary>
-    ''' The database user and password of the report connections ([Database] User, Password of
-    ''' Workstation.INI).
-    ''' </summary>
-    Public ReadOnly Property UserName() As String
-        Get
-            Return ReadSetting("Database", "User")
-        End Get
-    End Property
-
-    Public ReadOnly Property Password() As String
-        Get
-            Return ReadSetting("Database", "Password")
-        End Get
-    End Property
-
-    Private Function ReadSetting(ByVal Section As String, ByVal Key As String) As String
-        Dim s As String = ""
-        Settings.ReadString(Section, Key, "", s, False)
-        Return s
-    End Function
 
     ''' <summary>
     ''' The workstation key ([Workstation] Key); False when none is set.
@@ -111,6 +92,26 @@ Partial Public Class GGBasic
         LockKey = Settings.ReadString("Workstation", "Key", "", s, False)
         Key = New GBString(s)
     End Function
+
+    ''' <summary>
+    ''' The database user and password of this workstation ([Database] UserName, Password), for
+    ''' the connect strings of the reports; "" when none is set.
+    ''' </summary>
+    Public ReadOnly Property UserName() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "UserName", "", Value, False)
+            Return Value
+        End Get
+    End Property
+
+    Public ReadOnly Property Password() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Database", "Password", "", Value, False)
+            Return Value
+        End Get
+    End Property
 
     Public ReadOnly Property [Error]() As GError
         Get

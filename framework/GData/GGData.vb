@@ -1,6 +1,7 @@
 '----------------------------------------------------------------------------------------------
-' GDGlobal / GGData : the general data of the installation (companies, cashiers, price groups,
-' shared folder), read from the general database <GPath>\DB\GData.mdb through the DSN "GData".
+' GDGlobal / GGData : the general data of the installation (companies, cashiers and their rights,
+' payment types, contract customers, units, tickets, price groups, shared folder), read from the
+' general database <GPath>\DB\GData.mdb through the DSN "GData".
 '----------------------------------------------------------------------------------------------
 Public Class GDGlobal
     Private Shared mGD As New GGData
@@ -16,27 +17,29 @@ Public Class GGData
 
     Public Const DSN_GDATA As String = "GData"
 
-    Private MDB As GMDB
+    Friend MDB As GMDB
     Private mCompanyCode As New GBString
-    Private mReservedPriceGroup As New GBString
+    Private mGDConfig As New GDConfig
 
-    ' Opens the general database and loads the installation's company
+    ' Starts the framework, opens the general database and loads the installation's settings
     Public Function Init() As Boolean
         If Not MDB Is Nothing Then Return True
         Dim GB As GGBasic = (New GBGlobal).GB
+        If Not GB.Init(True) Then Return False
         Dim Dsn As New GDsn
         Dsn.InitAccess(DSN_GDATA, GB.GPath & "\DB\GData.mdb")
         If Not Dsn.Save(False) Then Return False
 
         MDB = New GMDB
         Dim RS As GMDBResultSet = Nothing
-        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, ReservedPriceGroup FROM GDConfig", RS) Then
+        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code, ReservedPriceGroup FROM GDConfig", RS) Then
             MDB = Nothing
             Return False
         End If
         If Not RS.EOF Then
-            mCompanyCode.SQLToVB(RS.rdoColumns("CompanyCode"))
-            mReservedPriceGroup.SQLToVB(RS.rdoColumns("ReservedPriceGroup"))
+            mCompanyCode.Value = Convert.ToString(RS.rdoColumns("CompanyCode").Value)
+            mGDConfig.TermPayment_Code.SQLToVB(RS.rdoColumns("TermPayment_Code"))
+            mGDConfig.ReservedPriceGroup.SQLToVB(RS.rdoColumns("ReservedPriceGroup"))
         End If
         RS.Close()
         Return True
@@ -67,10 +70,16 @@ Public Class GGData
         End Get
     End Property
 
+    Public ReadOnly Property GDConfig() As GDConfig
+        Get
+            Return mGDConfig
+        End Get
+    End Property
+
     ' Price group of the configuration kept out of the lists
     Public ReadOnly Property ReservedPriceGroup() As GBString
         Get
-            Return mReservedPriceGroup
+            Return mGDConfig.ReservedPriceGroup
         End Get
     End Property
 
@@ -80,8 +89,17 @@ Public Class GGData
         End Get
     End Property
 
-    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef nbr As Integer) As Boolean
-        Return MDB.ExecuteQueryWithResult(SQL, RS, nbr)
+    Public ReadOnly Property NumberOfCompany() As Integer
+        Get
+            Dim RS As GMDBResultSet = Nothing
+            Dim Count As Integer = 0
+            MDB.ExecuteQueryWithResult("SELECT Code FROM Company", RS, Count)
+            Return Count
+        End Get
+    End Property
+
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef Result As GMDBResultSet, ByRef nbr As Integer) As Boolean
+        Return MDB.ExecuteQueryWithResult(SQL, Result, nbr)
     End Function
 
     ' Code and company list of a query on the general database
@@ -89,59 +107,92 @@ Public Class GGData
         Return GItemList.MakeListCodeAndCompany((New GDGlobal).GD.MDB, IsSortedByCodeAndCompanyCode, bDisplayCompanyCode, Query, CodeField, CompanyCodeField, LabelField)
     End Function
 
+    ' The first row that SQL selects with Values, or Nothing
+    Friend Function FindRow(ByVal SQL As String, ByVal ParamArray Values() As Object) As GMDBResultSet
+        Dim RS As GMDBResultSet = Nothing
+        If MDB Is Nothing OrElse Not MDB.ExecuteQueryWithResultNoNbr(SQL, RS, Values) OrElse RS.EOF Then Return Nothing
+        Return RS
+    End Function
+
     ' The company of that code, with the companies of its configuration
     Public Function FindCompany(ByVal Code As GBString, ByRef Company As GCompany) As Boolean
-        Dim RS As GMDBResultSet = Nothing
-        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Code, Name, ConfigCode, OtherConfigSuppliers FROM Company WHERE Code=?", RS, Code.Value) Then Return False
-        FindCompany = Not RS.EOF
-        If FindCompany Then
-            Company.Code.SQLToVB(RS.rdoColumns("Code"))
-            Company.Name.SQLToVB(RS.rdoColumns("Name"))
-            Company.mIsOtherConfigSuppliers = CInt(RS.rdoColumns("OtherConfigSuppliers").Value) <> 0
-            Dim Config As Object = RS.rdoColumns("ConfigCode").Value
-            RS.Close()
-            Company.mConfigCompanies.Clear()
-            If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Code FROM Company WHERE ConfigCode=? ORDER BY Code", RS, Config) Then Return False
-            Do Until RS.EOF
-                Company.mConfigCompanies.Add(Convert.ToString(RS.rdoColumns("Code").Value))
-                RS.MoveNext()
-            Loop
-        End If
-        RS.Close()
+        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name, ConfigCode, OtherConfigSuppliers FROM Company WHERE Code=?", Code.Value)
+        If RS Is Nothing Then Return False
+        Company.Code.SQLToVB(RS.rdoColumns("Code"))
+        Company.Name.SQLToVB(RS.rdoColumns("Name"))
+        Company.mIsOtherConfigSuppliers = CInt(RS.rdoColumns("OtherConfigSuppliers").Value) <> 0
+        Dim ConfigCode As Object = RS.rdoColumns("ConfigCode").Value
+        Company.mConfigCompanies.Clear()
+        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Code FROM Company WHERE ConfigCode=? ORDER BY Code", RS, ConfigCode) Then Return False
+        Do Until RS.EOF
+            Company.mConfigCompanies.Add(Convert.ToString(RS.rdoColumns("Code").Value))
+            RS.MoveNext()
+        Loop
+        Return True
     End Function
 
     ' The price group of that company and code
     Public Function FindPriceGroup(ByRef CompanyCode As GBString, ByRef Code As GBString, ByRef PriceGroup As GPriceGroup) As Boolean
-        Dim RS As GMDBResultSet = Nothing
-        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, Code, Label FROM PriceGroup WHERE CompanyCode=? AND Code=?", RS, CompanyCode.Value, Code.Value) Then Return False
-        FindPriceGroup = Not RS.EOF
-        If FindPriceGroup Then
-            PriceGroup.CompanyCode.SQLToVB(RS.rdoColumns("CompanyCode"))
-            PriceGroup.Code.SQLToVB(RS.rdoColumns("Code"))
-            PriceGroup.Label.SQLToVB(RS.rdoColumns("Label"))
-        Else
-            Me.Error.InitWithString("Price group not found", GBasic.GDeclaration.EErrorLevel.Error, "GGData", "FindPriceGroup", CompanyCode.Value & " " & Code.Value, "", 0)
-        End If
-        RS.Close()
-    End Function
-
-    ' Logs a cashier in with its password: fills Cashier with its rights
-    Public Function Connect(ByVal CompanyCode As GBString, ByVal UserCode As GBString, ByVal Password As GBString, ByVal bFlag As Boolean, ByRef Cashier As GCashier, ByRef CashDesk As GCashDesk) As Boolean
-        Dim RS As GMDBResultSet = Nothing
-        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Code FROM Cashier WHERE CompanyCode=? AND Code=? AND Password=?", RS, CompanyCode.Value, UserCode.Value, Password.Value) Then Return False
-        If RS.EOF Then
-            RS.Close()
-            Me.Error.InitWithString("Wrong user or password", GBasic.GDeclaration.EErrorLevel.Error, "GGData", "Connect", CompanyCode.Value & " " & UserCode.Value, "", 0)
+        Dim RS As GMDBResultSet = FindRow("SELECT Label FROM PriceGroup WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then
+            Me.Error.InitWithString("Price group not found", EErrorLevel.Error, "GGData", "FindPriceGroup", CompanyCode.Value & " " & Code.Value, "", 0)
             Return False
         End If
-        RS.Close()
-        Cashier.mRights.Clear()
-        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Service FROM CashierRight WHERE CompanyCode=? AND Cashier_Code=?", RS, CompanyCode.Value, UserCode.Value) Then Return False
-        Do Until RS.EOF
-            Cashier.mRights.Add(Convert.ToString(RS.rdoColumns("Service").Value))
-            RS.MoveNext()
-        Loop
-        RS.Close()
+        PriceGroup.CompanyCode.Value = CompanyCode.Value
+        PriceGroup.Code.Value = Code.Value
+        PriceGroup.Label.SQLToVB(RS.rdoColumns("Label"))
         Return True
     End Function
+
+    ''' <summary>
+    ''' Checks the user's code and password in the company and loads the cashier with its rights;
+    ''' the cash desk is left as it is (the caller works without one).
+    ''' </summary>
+    Public Function Connect(ByVal CompanyCode As GBString, ByVal UserCode As GBString, ByVal Password As GBString, ByVal bCashDesk As Boolean, ByRef Cashier As GCashier, ByRef CashDesk As GCashDesk) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name FROM Cashier WHERE CompanyCode=? AND Code=? AND Password=?", CompanyCode.Value, UserCode.Value, Password.Value)
+        If RS Is Nothing Then
+            Me.Error.InitWithString("Unknown user or wrong password", EErrorLevel.Error, "GGData", "Connect", UserCode.Value, "", 0)
+            Return False
+        End If
+        Cashier.Code.SQLToVB(RS.rdoColumns("Code"))
+        Cashier.Name.SQLToVB(RS.rdoColumns("Name"))
+        Cashier.Rights.Clear()
+        If MDB.ExecuteQueryWithResultNoNbr("SELECT RightCode FROM CashierRight WHERE CompanyCode=? AND CashierCode=?", RS, CompanyCode.Value, UserCode.Value) Then
+            Do Until RS.EOF
+                Cashier.Rights.Add(Convert.ToString(RS.rdoColumns("RightCode").Value))
+                RS.MoveNext()
+            Loop
+        End If
+        Return True
+    End Function
+
+    Public Function FindPaymentType(ByVal Code As GBString, ByRef PaymentType As GPaymentType) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Label FROM PaymentType WHERE Code=?", Code.Value)
+        If RS Is Nothing Then Return False
+        PaymentType.Code.Value = Code.Value
+        PaymentType.Label.SQLToVB(RS.rdoColumns("Label"))
+        Return True
+    End Function
+
+    Public Function FindContractCustomer(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Customer As GContractCustomer) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Name FROM ContractCustomer WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then Return False
+        Customer.Code.Value = Code.Value
+        Customer.Name.SQLToVB(RS.rdoColumns("Name"))
+        Return True
+    End Function
+
+    Public Function FindUnit(ByVal CompanyCode As GBString, ByVal Code As GBString, ByRef Unit As GUnit) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT NumberOfRefUnit FROM Unit WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then Return False
+        Unit.Code.Value = Code.Value
+        Unit.NumberOfRefUnit.Value = Convert.ToDouble(RS.rdoColumns("NumberOfRefUnit").Value)
+        Return True
+    End Function
+End Class
+
+' General settings of the installation (table GDConfig)
+Public Class GDConfig
+    Public ReadOnly TermPayment_Code As New GBString
+    Public ReadOnly ReservedPriceGroup As New GBString
 End Class

@@ -1,18 +1,8 @@
 '----------------------------------------------------------------------------------------------
-' GSGlobal / GGSafe : the services this installation is licensed for. The store is the section
+' GGSafe : the services this installation is licensed for. The store is the section
 ' [Services] of <G7Path>\GSafe.INI (service key=label); a service whose key is not there is not
 ' licensed.
 '----------------------------------------------------------------------------------------------
-Public Class GSGlobal
-    Private Shared mGSA As New GGSafe
-
-    Public ReadOnly Property GSA() As GGSafe
-        Get
-            Return mGSA
-        End Get
-    End Property
-End Class
-
 Public Class GGSafe
 
     ' Fills Service when the service key is in the store

@@ -1,107 +1,96 @@
 ''' <summary>
-''' A report run from its settings, on the report engine: its file, the ODBC connection of the
-''' report and of a subreport, record selection, formulas, parameters and titles. Setting Action
-''' to 1 runs it to its destination.
+''' A report to run, set up the way the report control of the forms was: file, ODBC connect string
+''' of the report and of a subreport (SubreportToChange), selection formula, titles, formulas
+''' ("Name='text'"), sort fields ("{Table.Field}+" or "-") and parameters ("name;value;TRUE") by
+''' slot, destination; setting Action to 1 runs it through the report engine, to a preview window
+''' or to the printer.
 ''' </summary>
 Public Class GReportDoc
 
-    Private m_Subreport As String = ""
-    Private m_Connects As New Dictionary(Of String, String)
-    Private m_Formulas As New SortedDictionary(Of Integer, String)
-    Private m_Parameters As New SortedDictionary(Of Integer, String)
+    Private mFormulas As New SortedDictionary(Of Integer, String)
+    Private mSortFields As New SortedDictionary(Of Integer, String)
+    Private mParameters As New SortedDictionary(Of Integer, String)
+    Private mConnects As New Dictionary(Of String, String)
+    Private mAction As Integer
 
-    Public Property ReportFileName As String = ""
-    Public Property SelectionFormula As String = ""
-    Public Property WindowTitle As String = ""
-    Public Property ReportTitle As String = ""
-    Public Property WindowState As System.Windows.Forms.FormWindowState
-    Public Property Destination As GReportViewer.DestinationEnum
+    Public ReportFileName As String = ""
+    ' The subreport that Connect applies to; "" for the report itself
+    Public SubreportToChange As String = ""
+    Public ReportTitle As String = ""
+    Public SelectionFormula As String = ""
+    Public WindowTitle As String = ""
+    Public WindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Normal
+    Public Destination As GReportViewer.DestinationEnum
 
     Public Sub Reset()
-        m_Subreport = ""
-        m_Connects.Clear()
-        m_Formulas.Clear()
-        m_Parameters.Clear()
+        mFormulas.Clear()
+        mSortFields.Clear()
+        mParameters.Clear()
+        mConnects.Clear()
         ReportFileName = ""
+        SubreportToChange = ""
+        ReportTitle = ""
         SelectionFormula = ""
         WindowTitle = ""
-        ReportTitle = ""
         WindowState = System.Windows.Forms.FormWindowState.Normal
-        Destination = GReportViewer.DestinationEnum.EWindow
+        Destination = GReportViewer.DestinationEnum.RptToWindow
     End Sub
 
-    ' The subreport that Connect applies to; "" for the report itself
-    Public Property SubreportToChange() As String
-        Get
-            Return m_Subreport
-        End Get
-        Set(ByVal Value As String)
-            m_Subreport = Value
-        End Set
-    End Property
-
-    ' DSN=...;UID=...;PWD=...; of the report or subreport
-    Public Property Connect() As String
+    Public Property FFormulas(ByVal Index As Integer) As String
         Get
             Dim Value As String = ""
-            m_Connects.TryGetValue(m_Subreport, Value)
+            mFormulas.TryGetValue(Index, Value)
             Return Value
         End Get
         Set(ByVal Value As String)
-            m_Connects(m_Subreport) = Value
+            mFormulas(Index) = Value
         End Set
     End Property
 
-    ' Name='text' of a formula field
-    Public Property FFormulas(ByVal Index As Integer) As String
+    Public Property Connect() As String
         Get
-            Return m_Formulas(Index)
+            Dim Value As String = ""
+            mConnects.TryGetValue(SubreportToChange, Value)
+            Return Value
         End Get
         Set(ByVal Value As String)
-            m_Formulas(Index) = Value
+            mConnects(SubreportToChange) = Value
         End Set
     End Property
 
-    ' name;value;TRUE of a parameter field
     Public Property ParameterFields(ByVal Index As Integer) As String
         Get
-            Return m_Parameters(Index)
+            Dim Value As String = ""
+            mParameters.TryGetValue(Index, Value)
+            Return Value
         End Get
         Set(ByVal Value As String)
-            m_Parameters(Index) = Value
+            mParameters(Index) = Value
         End Set
     End Property
 
-    Public WriteOnly Property Action() As Integer
+    Public Property SortFields(ByVal Index As Integer) As String
+        Get
+            Dim Value As String = ""
+            mSortFields.TryGetValue(Index, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As String)
+            mSortFields(Index) = Value
+        End Set
+    End Property
+
+    Public Property Action() As Integer
+        Get
+            Return mAction
+        End Get
         Set(ByVal Value As Integer)
+            mAction = Value
             If Value = 1 Then Run()
         End Set
     End Property
 
-    Private Sub Run()
-        Dim Report As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-        Report.Load(ReportFileName.Replace("\"c, System.IO.Path.DirectorySeparatorChar))
-        For Each Entry As KeyValuePair(Of String, String) In m_Connects
-            Dim Target As CrystalDecisions.CrystalReports.Engine.ReportDocument = If(Entry.Key = "", Report, Report.Subreports(Entry.Key))
-            Target.SetDatabaseLogon(ConnectValue(Entry.Value, "UID"), ConnectValue(Entry.Value, "PWD"), ConnectValue(Entry.Value, "DSN"), "")
-        Next
-        Report.RecordSelectionFormula = SelectionFormula
-        For Each Formula As String In m_Formulas.Values
-            Dim Pos As Integer = Formula.IndexOf("="c)
-            Report.DataDefinition.FormulaFields(Formula.Substring(0, Pos)).Text = Formula.Substring(Pos + 1)
-        Next
-        For Each Parameter As String In m_Parameters.Values
-            Dim Parts() As String = Parameter.Split(";"c)
-            Report.SetParameterValue(Parts(0), Parts(1))
-        Next
-        Report.SummaryInfo.ReportTitle = ReportTitle
-        Dim Viewer As New GReportViewer
-        Viewer.Text = WindowTitle
-        Viewer.WindowState = WindowState
-        Viewer.Viewer.ReportSource = Report
-        Viewer.Show()
-    End Sub
-
+    ' The value of Key in a connect string ("DSN=...;UID=...;PWD=...;")
     Private Shared Function ConnectValue(ByVal Connect As String, ByVal Key As String) As String
         For Each Part As String In Connect.Split(";"c)
             If Part.StartsWith(Key & "=", StringComparison.OrdinalIgnoreCase) Then Return Part.Substring(Key.Length + 1)
@@ -109,24 +98,61 @@ Public Class GReportDoc
         Return ""
     End Function
 
+    Private Sub Run()
+        Dim Report As New ReportDocument
+        Report.Load(ReportFileName)
+        For Each Logon As KeyValuePair(Of String, String) In mConnects
+            Dim Target As ReportDocument = If(Logon.Key = "", Report, Report.Subreports(Logon.Key))
+            Target.SetDatabaseLogon(ConnectValue(Logon.Value, "UID"), ConnectValue(Logon.Value, "PWD"), ConnectValue(Logon.Value, "DSN"), "")
+        Next
+        For Each Parameter As String In mParameters.Values
+            Dim Parts() As String = Parameter.Split(";"c)
+            Report.SetParameterValue(Parts(0), Parts(1))
+        Next
+        If ReportTitle <> "" Then Report.SummaryInfo.ReportTitle = ReportTitle
+        For Each Formula As String In mFormulas.Values
+            Dim Pos As Integer = Formula.IndexOf("="c)
+            If Pos > 0 Then Report.DataDefinition.FormulaFields(Formula.Substring(0, Pos).Trim()).Text = Formula.Substring(Pos + 1)
+        Next
+        Report.RecordSelectionFormula = SelectionFormula
+        For Each Sort As String In mSortFields.Values
+            Report.DataDefinition.SortFields.Add(New SortField With {.Field = Sort.TrimEnd("+"c, "-"c), .SortDirection = If(Sort.EndsWith("-"), SortDirection.DescendingOrder, SortDirection.AscendingOrder)})
+        Next
+        If Destination = GReportViewer.DestinationEnum.DestinationToPrinter Then
+            Report.PrintToPrinter(1, False, 0, 0)
+        Else
+            Dim Viewer As New GReportViewer
+            Viewer.Text = If(WindowTitle <> "", WindowTitle, IO.Path.GetFileNameWithoutExtension(ReportFileName.Replace("\"c, "/"c)))
+            Viewer.WindowState = WindowState
+            Viewer.CrystalReportViewer1.ReportSource = Report
+            Viewer.Show()
+        End If
+    End Sub
+
 End Class
 
 ''' <summary>
-''' The window that shows a report.
+''' Preview window of a report.
 ''' </summary>
 Public Class GReportViewer
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' Where a report goes: the preview window (under each name the forms use) or the printer.
+    ''' </summary>
     Public Enum DestinationEnum
-        EWindow = 0
+        RptToWindow = 0
+        GReportDestinationScreen = RptToWindow
+        EWindow = RptToWindow
+        DestinationToPrinter = 1
     End Enum
 
-    Public ReadOnly Viewer As New CrystalDecisions.Windows.Forms.CrystalReportViewer
+    Public ReadOnly CrystalReportViewer1 As New CrystalDecisions.Windows.Forms.CrystalReportViewer
 
     Public Sub New()
-        Viewer.Dock = System.Windows.Forms.DockStyle.Fill
-        Controls.Add(Viewer)
         Size = New System.Drawing.Size(800, 600)
+        CrystalReportViewer1.Dock = System.Windows.Forms.DockStyle.Fill
+        Controls.Add(CrystalReportViewer1)
     End Sub
 
 End Class

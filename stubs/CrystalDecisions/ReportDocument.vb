@@ -1,177 +1,195 @@
 '----------------------------------------------------------------------------------------------
-' Stand-in for the Crystal Reports engine (CrystalDecisions), a report renderer that cannot be had
-' here. A report file is text, one Key=Value a line (';' starts a comment):
-'   Source=   the FROM clause of the report's rows
-'   Fields=   the columns shown, comma-separated
-'   Sort=     the ORDER BY of the rows
-'   Formulas= the formula fields shown above the rows, in that order
-' The document takes the ODBC logon, the record selection formula ({Table.Field}, like with * and
-' ?), the formula values and parameters, and renders the title, the formulas and the rows as text.
+' Stand-in for the report engine's ReportDocument. A report file here is plain text:
+'   [Report]
+'   Title=...            title written above the rows
+'   Table=...            table the rows come from
+'   Fields=A,B,C         its columns shown
+' The rows are read through the ODBC DSN given to SetDatabaseLogon (as server name), filtered by
+' RecordSelectionFormula ({Table.Field} names, = <> AND OR IN, like with * and ?, and quoted
+' texts) and ordered by the sort fields. A subreport takes its own logon. The text form of a
+' report is its title (SummaryInfo's, else the file's), each formula set (name: value), each
+' parameter (name: value), a header line and one line per row.
 '----------------------------------------------------------------------------------------------
 Namespace CrystalReports.Engine
 
     Public Class ReportDocument
-        Implements IDisposable
 
-        Private ReadOnly m_Definition As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-        Private ReadOnly m_Subreports As New Dictionary(Of String, ReportDocument)(StringComparer.OrdinalIgnoreCase)
-        Private ReadOnly m_Parameters As New List(Of String)
-        Private m_Connect As String = ""
+        Private mFileName As String = ""
+        Private mTitle As String = ""
+        Private mTable As String = ""
+        Private mFields As String = ""
+        Private mConnect As String = ""
+        Private ReadOnly mSubreports As New Dictionary(Of String, ReportDocument)(StringComparer.OrdinalIgnoreCase)
+        Private ReadOnly mParameters As New List(Of String)
 
-        Public Property RecordSelectionFormula As String = ""
-        Public ReadOnly Property DataDefinition As New DataDefinition
-        Public ReadOnly Property SummaryInfo As New SummaryInfo
+        Public RecordSelectionFormula As String = ""
+        Public ReadOnly DataDefinition As New DataDefinition
+        Public ReadOnly PrintOptions As New PrintOptions
+        Public ReadOnly SummaryInfo As New SummaryInfo
+
+        Public ReadOnly Property FileName() As String
+            Get
+                Return mFileName
+            End Get
+        End Property
 
         Public Sub Load(ByVal FileName As String)
-            m_Definition.Clear()
-            For Each Line As String In System.IO.File.ReadAllLines(FileName)
+            mFileName = FileName
+            For Each Line As String In File.ReadAllLines(FileName.Replace("\"c, Path.DirectorySeparatorChar))
                 Dim Pos As Integer = Line.IndexOf("="c)
-                If Not Line.TrimStart().StartsWith(";") AndAlso Pos > 0 Then m_Definition(Line.Substring(0, Pos).Trim()) = Line.Substring(Pos + 1).Trim()
+                If Pos < 0 Then Continue For
+                Dim Value As String = Line.Substring(Pos + 1).Trim()
+                Select Case Line.Substring(0, Pos).Trim().ToLowerInvariant()
+                    Case "title" : mTitle = Value
+                    Case "table" : mTable = Value
+                    Case "fields" : mFields = Value
+                End Select
             Next
         End Sub
 
-        ' The ODBC data source (server) the rows are read from
+        ''' <summary>
+        ''' ODBC logon of the report's tables: Server is the DSN.
+        ''' </summary>
         Public Sub SetDatabaseLogon(ByVal User As String, ByVal Password As String, ByVal Server As String, ByVal Database As String)
-            m_Connect = "DSN=" & Server & ";UID=" & User & ";PWD=" & Password
+            mConnect = "DSN=" & Server & If(User = "", "", ";UID=" & User) & If(Password = "", "", ";PWD=" & Password)
         End Sub
 
         Public ReadOnly Property Subreports(ByVal Name As String) As ReportDocument
             Get
-                If Not m_Subreports.ContainsKey(Name) Then m_Subreports(Name) = New ReportDocument
-                Return m_Subreports(Name)
+                If Not mSubreports.ContainsKey(Name) Then mSubreports(Name) = New ReportDocument
+                Return mSubreports(Name)
             End Get
         End Property
 
         Public Sub SetParameterValue(ByVal Name As String, ByVal Value As Object)
-            m_Parameters.Add(Name & " = " & Convert.ToString(Value))
+            mParameters.Add(Name & ": " & Convert.ToString(Value))
         End Sub
 
         ''' <summary>
-        ''' The report as text: title, formula values, parameters, then one line per row.
+        ''' The rows the report shows.
         ''' </summary>
-        Friend Function Render() As String
-            Dim Text As New System.Text.StringBuilder
-            If SummaryInfo.ReportTitle <> "" Then Text.AppendLine(SummaryInfo.ReportTitle)
-            For Each Name As String In Definition("Formulas").Split(","c)
-                If Name.Trim() <> "" Then Text.AppendLine(StringValue(DataDefinition.FormulaFields(Name.Trim()).Text))
+        Friend Function ReadRows() As DataTable
+            Dim SQL As String = "SELECT " & mFields & " FROM " & mTable
+            If RecordSelectionFormula <> "" Then
+                Dim Condition As String = Text.RegularExpressions.Regex.Replace(RecordSelectionFormula, "\{([^}]*)\}", "$1")
+                SQL &= " WHERE " & Text.RegularExpressions.Regex.Replace(Condition, "(?i)\blike\s+'((?:[^']|'')*)'", Function(m) "LIKE '" & m.Groups(1).Value.Replace("*", "%").Replace("?", "_") & "'")
+            End If
+            Dim Order As New List(Of String)
+            For Each Sort As SortField In DataDefinition.SortFields
+                Order.Add(Sort.Field.Trim("{"c, "}"c) & If(Sort.SortDirection = SortDirection.DescendingOrder, " DESC", ""))
             Next
-            For Each Parameter As String In m_Parameters
+            If Order.Count > 0 Then SQL &= " ORDER BY " & String.Join(", ", Order.ToArray())
+            ReadRows = New DataTable
+            Using Adapter As New Odbc.OdbcDataAdapter(SQL, mConnect)
+                Adapter.Fill(ReadRows)
+            End Using
+        End Function
+
+        Friend Function ToText() As String
+            Dim Rows As DataTable = ReadRows()
+            Dim Text As New System.Text.StringBuilder
+            Text.AppendLine(If(SummaryInfo.ReportTitle <> "", SummaryInfo.ReportTitle, mTitle))
+            For Each Formula As FormulaFieldDefinition In DataDefinition.FormulaFields
+                Text.AppendLine(Formula.Name & ": " & Formula.Text.Trim("'"c, """"c))
+            Next
+            For Each Parameter As String In mParameters
                 Text.AppendLine(Parameter)
             Next
             Text.AppendLine()
-            Dim SQL As String = "SELECT " & Definition("Fields") & " FROM " & Definition("Source")
-            If RecordSelectionFormula <> "" Then SQL = SQL & " WHERE " & ToSQL(RecordSelectionFormula)
-            If Definition("Sort") <> "" Then SQL = SQL & " ORDER BY " & Definition("Sort")
-            Try
-                Using Connection As New OdbcConnection(m_Connect)
-                    Connection.Open()
-                    Using Reader As OdbcDataReader = New OdbcCommand(SQL, Connection).ExecuteReader()
-                        Dim Names As New List(Of String)
-                        For i As Integer = 0 To Reader.FieldCount - 1
-                            Names.Add(Reader.GetName(i))
-                        Next
-                        Text.AppendLine(String.Join(" | ", Names))
-                        While Reader.Read()
-                            Dim Values As New List(Of String)
-                            For i As Integer = 0 To Reader.FieldCount - 1
-                                Values.Add(Convert.ToString(Reader(i)))
-                            Next
-                            Text.AppendLine(String.Join(" | ", Values))
-                        End While
-                    End Using
-                End Using
-            Catch ex As Exception
-                Text.AppendLine(ex.Message)
-            End Try
+            Dim Cells As New List(Of String)
+            For Each Column As DataColumn In Rows.Columns
+                Cells.Add(Column.ColumnName)
+            Next
+            Text.AppendLine(String.Join(vbTab, Cells.ToArray()))
+            For Each Row As DataRow In Rows.Rows
+                Cells.Clear()
+                For Each Cell As Object In Row.ItemArray
+                    Cells.Add(Convert.ToString(Cell))
+                Next
+                Text.AppendLine(String.Join(vbTab, Cells.ToArray()))
+            Next
             Return Text.ToString()
         End Function
 
-        Private Function Definition(ByVal Key As String) As String
-            Dim Value As String = ""
-            m_Definition.TryGetValue(Key, Value)
-            Return Value
-        End Function
-
-        ' The text of a string formula ('...' or "...")
-        Private Shared Function StringValue(ByVal Formula As String) As String
-            Formula = Formula.Trim()
-            If Formula.Length >= 2 AndAlso (Formula.StartsWith("'") OrElse Formula.StartsWith("""")) Then
-                Return Formula.Substring(1, Formula.Length - 2).Replace(Formula(0) & Formula(0), Formula(0))
-            End If
-            Return Formula
-        End Function
-
-        ' A record selection formula as an SQL condition: fields without braces, like patterns
-        ' with SQL wildcards
-        Private Shared Function ToSQL(ByVal Formula As String) As String
-            Formula = Regex.Replace(Formula, "\{([^}]*)\}", "$1")
-            Return Regex.Replace(Formula, "(?i)\blike\s+'((?:[^']|'')*)'", Function(m) "LIKE '" & m.Groups(1).Value.Replace("*", "%").Replace("?", "_") & "'")
-        End Function
-
-        Public Sub Close()
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
+        ''' <summary>
+        ''' Prints the text form on PrintOptions.PrinterName (the default printer when empty).
+        ''' </summary>
+        Public Sub PrintToPrinter(ByVal nCopies As Integer, ByVal Collated As Boolean, ByVal StartPageN As Integer, ByVal EndPageN As Integer)
+            Dim Lines As String() = ToText().Replace(vbTab, "   ").Split({vbCrLf, vbLf}, StringSplitOptions.None)
+            Dim Line As Integer = 0
+            Using Document As New Drawing.Printing.PrintDocument, Font As New Drawing.Font(Drawing.FontFamily.GenericMonospace, 9)
+                If PrintOptions.PrinterName <> "" Then Document.PrinterSettings.PrinterName = PrintOptions.PrinterName
+                Document.PrinterSettings.Copies = CShort(nCopies)
+                Document.DocumentName = Path.GetFileNameWithoutExtension(mFileName)
+                AddHandler Document.PrintPage, Sub(sender As Object, e As Drawing.Printing.PrintPageEventArgs)
+                                                   Dim y As Single = e.MarginBounds.Top
+                                                   Do While Line < Lines.Length AndAlso y + Font.GetHeight(e.Graphics) <= e.MarginBounds.Bottom
+                                                       e.Graphics.DrawString(Lines(Line), Font, Drawing.Brushes.Black, e.MarginBounds.Left, y)
+                                                       y += Font.GetHeight(e.Graphics)
+                                                       Line += 1
+                                                   Loop
+                                                   e.HasMorePages = Line < Lines.Length
+                                               End Sub
+                Document.Print()
+            End Using
         End Sub
     End Class
 
     Public Class DataDefinition
-        Public ReadOnly Property FormulaFields As New FormulaFieldDefinitions
+        Public ReadOnly FormulaFields As New FormulaFieldDefinitions
+        Public ReadOnly SortFields As New List(Of SortField)
     End Class
 
+    ''' <summary>
+    ''' The formulas of a report by name; a name not set yet is added with an empty text.
+    ''' </summary>
     Public Class FormulaFieldDefinitions
+        Inherits ObjectModel.KeyedCollection(Of String, FormulaFieldDefinition)
 
-        Private ReadOnly m_Fields As New Dictionary(Of String, FormulaFieldDefinition)(StringComparer.OrdinalIgnoreCase)
+        Public Sub New()
+            MyBase.New(StringComparer.OrdinalIgnoreCase)
+        End Sub
 
-        Default Public ReadOnly Property Item(ByVal Name As String) As FormulaFieldDefinition
+        Default Public Overloads ReadOnly Property Item(ByVal Name As String) As FormulaFieldDefinition
             Get
-                If Not m_Fields.ContainsKey(Name) Then m_Fields(Name) = New FormulaFieldDefinition
-                Return m_Fields(Name)
+                If Not Contains(Name) Then Add(New FormulaFieldDefinition(Name))
+                Return MyBase.Item(Name)
             End Get
         End Property
+
+        Protected Overrides Function GetKeyForItem(ByVal Formula As FormulaFieldDefinition) As String
+            Return Formula.Name
+        End Function
     End Class
 
     Public Class FormulaFieldDefinition
-        Public Property Text As String = ""
+        Public ReadOnly Name As String
+        Public Text As String = ""
+
+        Friend Sub New(ByVal Name As String)
+            Me.Name = Name
+        End Sub
+    End Class
+
+    Public Enum SortDirection
+        AscendingOrder = 0
+        DescendingOrder = 1
+    End Enum
+
+    ''' <summary>
+    ''' A sort of the rows: Field is a {Table.Field} name.
+    ''' </summary>
+    Public Class SortField
+        Public Field As String
+        Public SortDirection As SortDirection
+    End Class
+
+    Public Class PrintOptions
+        Public PrinterName As String = ""
     End Class
 
     Public Class SummaryInfo
-        Public Property ReportTitle As String = ""
-    End Class
-
-End Namespace
-
-Namespace Windows.Forms
-
-    ''' <summary>
-    ''' Shows a report document as text.
-    ''' </summary>
-    Public Class CrystalReportViewer
-        Inherits System.Windows.Forms.UserControl
-
-        Private ReadOnly m_Text As New System.Windows.Forms.TextBox
-        Private m_ReportSource As Object
-
-        Public Sub New()
-            m_Text.Multiline = True
-            m_Text.ReadOnly = True
-            m_Text.ScrollBars = System.Windows.Forms.ScrollBars.Both
-            m_Text.WordWrap = False
-            m_Text.Font = New System.Drawing.Font(System.Drawing.FontFamily.GenericMonospace, 9)
-            m_Text.Dock = System.Windows.Forms.DockStyle.Fill
-            Controls.Add(m_Text)
-        End Sub
-
-        Public Property ReportSource() As Object
-            Get
-                Return m_ReportSource
-            End Get
-            Set(ByVal Value As Object)
-                m_ReportSource = Value
-                m_Text.Text = CType(Value, CrystalReports.Engine.ReportDocument).Render().Replace(vbLf, vbCrLf)
-            End Set
-        End Property
+        Public ReportTitle As String = ""
     End Class
 
 End Namespace

@@ -1,14 +1,48 @@
--- General data of the installation: its company and reserved price group, the companies (those of
--- one configuration share their price groups), cashiers and their rights, price groups
-CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, ReservedPriceGroup TEXT);
-INSERT INTO GDConfig (CompanyCode, ReservedPriceGroup) VALUES ('01', 'RES');
+-- General data of the installation: its company and settings, the companies (those of one
+-- configuration share their price groups), the users of the cash desks and their rights, payment
+-- types, contract customers, units, tickets and groups of tickets, price groups
+CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT, ReservedPriceGroup TEXT);
+INSERT INTO GDConfig (CompanyCode, TermPayment_Code, ReservedPriceGroup) VALUES ('59', 'TERM', 'RES');
 CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL, ConfigCode TEXT NOT NULL, OtherConfigSuppliers INTEGER NOT NULL);
-INSERT INTO Company VALUES ('01', 'Ride Company', 'C1', 0), ('02', 'Partner Company', 'C1', 0);
-CREATE TABLE Cashier (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT, Password TEXT, PRIMARY KEY (CompanyCode, Code));
-INSERT INTO Cashier VALUES ('01', 'MGR', 'Manager', 'MGR1'), ('01', 'VIEW', 'Viewer', 'VIEW1');
-CREATE TABLE CashierRight (CompanyCode TEXT NOT NULL, Cashier_Code TEXT NOT NULL, Service TEXT NOT NULL);
-INSERT INTO CashierRight VALUES ('01', 'MGR', 'SGDRideContract'), ('01', 'MGR', 'SGDRideContractUpd'), ('01', 'VIEW', 'SGDRideContract');
+INSERT INTO Company (Code, Name, ConfigCode, OtherConfigSuppliers) VALUES ('59', 'Station', 'C1', 0), ('60', 'Partner station', 'C1', 0);
+CREATE TABLE Cashier (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT, Password TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO Cashier (CompanyCode, Code, Name, Password) VALUES
+ ('59', 'CHEF1', 'Chef de caisse', 'chef'),
+ ('59', 'CAIS1', 'Caissier', 'caisse');
+CREATE TABLE CashierRight (CompanyCode TEXT NOT NULL, CashierCode TEXT NOT NULL, RightCode TEXT NOT NULL, PRIMARY KEY (CompanyCode, CashierCode, RightCode));
+INSERT INTO CashierRight (CompanyCode, CashierCode, RightCode) VALUES
+ ('59', 'CHEF1', 'SDeviceConfiguration'),
+ ('59', 'CHEF1', 'SSale'),
+ ('59', 'CHEF1', 'SGDRideContract'),
+ ('59', 'CHEF1', 'SGDRideContractUpd'),
+ ('59', 'CAIS1', 'SSale'),
+ ('59', 'CAIS1', 'SGDRideContract');
+CREATE TABLE PaymentType (Code TEXT PRIMARY KEY, Label TEXT NOT NULL);
+INSERT INTO PaymentType (Code, Label) VALUES ('ESP', 'Espèces'), ('CB', 'Carte bancaire'), ('TERM', 'A terme');
+CREATE TABLE ContractCustomer (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO ContractCustomer (CompanyCode, Code, Name) VALUES
+ ('59', 'CC001', 'Hotel du Lac'),
+ ('59', 'CC002', 'Ecole de ski'),
+ ('59', 'INT01', 'Personnel');
+CREATE TABLE Unit (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, NumberOfRefUnit INTEGER NOT NULL, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO Unit (CompanyCode, Code, Label, NumberOfRefUnit) VALUES ('59', 'J', 'Jour', 1), ('59', 'S', 'Semaine', 6);
+-- Tickets by code and usage (number of units); CustomerType_Code AD adult, EN child
+CREATE TABLE Ticket (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Usage INTEGER NOT NULL, Label TEXT, CustomerType_Code TEXT, PRIMARY KEY (CompanyCode, Code, Usage));
+INSERT INTO Ticket (CompanyCode, Code, Usage, Label, CustomerType_Code) VALUES
+ ('59', 'FA', 1, 'Forfait adulte', 'AD'), ('59', 'FA', 2, 'Forfait adulte', 'AD'), ('59', 'FA', 6, 'Forfait adulte', 'AD'),
+ ('59', 'FE', 1, 'Forfait enfant', 'EN'), ('59', 'FE', 6, 'Forfait enfant', 'EN'),
+ ('59', 'AS', 1, 'Assurance adulte', 'AD'), ('59', 'AS', 2, 'Assurance adulte', 'AD'), ('59', 'AS', 6, 'Assurance adulte', 'AD'),
+ ('59', 'AE', 1, 'Assurance enfant', 'EN'), ('59', 'AE', 6, 'Assurance enfant', 'EN'),
+ ('59', 'FD', 1, 'Facture diverse', 'AD');
+-- Groups of tickets: TYPE JASS main tickets of the insured days, COMPT ASSUR insurance tickets,
+-- FACTU DIV miscellaneous invoices
+CREATE TABLE GroupTicket (Group_Type TEXT NOT NULL, Group_Code TEXT NOT NULL, Ticket_Code TEXT NOT NULL, Ticket_MinUnit TEXT NOT NULL);
+INSERT INTO GroupTicket (Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES
+ ('TYPE', 'JASS', 'FA', 'J'), ('TYPE', 'JASS', 'FE', 'J'),
+ ('COMPT', 'ASSUR', 'AS', 'J'), ('COMPT', 'ASSUR', 'AE', 'J'),
+ ('FACTU', 'DIV', 'FD', 'J');
 CREATE TABLE PriceGroup (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, PRIMARY KEY (CompanyCode, Code));
-INSERT INTO PriceGroup VALUES ('01', 'AD', 'Adults'), ('01', 'CH', 'Children'), ('01', 'SE', 'Seniors'), ('01', 'ST', 'Students'),
- ('01', 'VA', 'Valuation adults'), ('01', 'VC', 'Valuation children'), ('01', 'RES', 'Reserved'),
- ('02', 'AD', 'Partner adults'), ('02', 'FA', 'Families');
+INSERT INTO PriceGroup (CompanyCode, Code, Label) VALUES
+ ('59', 'AD', 'Adults'), ('59', 'CH', 'Children'), ('59', 'SE', 'Seniors'), ('59', 'ST', 'Students'),
+ ('59', 'VA', 'Valuation adults'), ('59', 'VC', 'Valuation children'), ('59', 'RES', 'Reserved'),
+ ('60', 'AD', 'Partner adults'), ('60', 'FA', 'Families');
