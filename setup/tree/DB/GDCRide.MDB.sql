@@ -7,8 +7,6 @@ CREATE TABLE ContractPriceGroup (CompanyCode TEXT NOT NULL, Contract_Code TEXT N
 CREATE TABLE ContractPriceGroupLink (CompanyCode TEXT NOT NULL, Contract_Code TEXT NOT NULL, IPriceGroup_CompanyCode TEXT NOT NULL, IPriceGroup_Code TEXT NOT NULL,
  RPriceGroup_CompanyCode TEXT NOT NULL, RPriceGroup_Code TEXT NOT NULL,
  PRIMARY KEY (CompanyCode, Contract_Code, IPriceGroup_CompanyCode, IPriceGroup_Code));
-INSERT INTO Contract VALUES ('59', 'HOTEL', 'Hotel partners', '2025-11-01', '2025-11-01', '59', 'AD', 1, NULL),
- ('60', 'CLUB', 'Partner club', '2025-11-02', '2025-11-02', '60', 'FA', 0, NULL);
-INSERT INTO ContractPriceGroup VALUES ('59', 'HOTEL', '59', 'AD'), ('59', 'HOTEL', '59', 'CH'), ('60', 'CLUB', '60', 'FA');
-INSERT INTO ContractPriceGroupLink VALUES ('59', 'HOTEL', '59', 'AD', '59', 'VA'), ('59', 'HOTEL', '59', 'CH', '59', 'VC'),
- ('60', 'CLUB', '60', 'FA', '59', 'VA');
+INSERT INTO Contract VALUES ('59', 'HOTEL', 'Hotel partners', '2025-11-01', '2025-11-01', '59', 'AD', 1, NULL);
+INSERT INTO ContractPriceGroup VALUES ('59', 'HOTEL', '59', 'AD'), ('59', 'HOTEL', '59', 'CH');
+INSERT INTO ContractPriceGroupLink VALUES ('59', 'HOTEL', '59', 'AD', '59', 'VA'), ('59', 'HOTEL', '59', 'CH', '59', 'VC');

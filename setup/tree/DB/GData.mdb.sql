@@ -4,7 +4,7 @@
 CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT, ReservedPriceGroup TEXT);
 INSERT INTO GDConfig (CompanyCode, TermPayment_Code, ReservedPriceGroup) VALUES ('59', 'TERM', 'RES');
 CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL, ConfigCode TEXT NOT NULL, OtherConfigSuppliers INTEGER NOT NULL);
-INSERT INTO Company (Code, Name, ConfigCode, OtherConfigSuppliers) VALUES ('59', 'Station', 'C1', 0), ('60', 'Partner station', 'C1', 0);
+INSERT INTO Company (Code, Name, ConfigCode, OtherConfigSuppliers) VALUES ('59', 'Station', 'C1', 0);
 CREATE TABLE Cashier (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT, Password TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
 INSERT INTO Cashier (CompanyCode, Code, Name, Password) VALUES
  ('59', 'CHEF1', 'Chef de caisse', 'chef'),
@@ -44,5 +44,4 @@ INSERT INTO GroupTicket (Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VA
 CREATE TABLE PriceGroup (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, PRIMARY KEY (CompanyCode, Code));
 INSERT INTO PriceGroup (CompanyCode, Code, Label) VALUES
  ('59', 'AD', 'Adults'), ('59', 'CH', 'Children'), ('59', 'SE', 'Seniors'), ('59', 'ST', 'Students'),
- ('59', 'VA', 'Valuation adults'), ('59', 'VC', 'Valuation children'), ('59', 'RES', 'Reserved'),
- ('60', 'AD', 'Partner adults'), ('60', 'FA', 'Families');
+ ('59', 'VA', 'Valuation adults'), ('59', 'VC', 'Valuation children'), ('59', 'RES', 'Reserved');
