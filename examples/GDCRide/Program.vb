@@ -172,7 +172,8 @@ Public Class frmContractList
             Case "Print"
                 Component.PrintReport(Company, New GBasic.GCollectionGCodeAndCompany, txtCode.Text, "")
             Case "Quit"
-                Application.Exit()
+                DialogResult = DialogResult.Cancel
+                Main.BeginInvoke(New MethodInvoker(AddressOf Main.Close))
         End Select
     End Sub
 

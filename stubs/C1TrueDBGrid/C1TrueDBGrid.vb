@@ -3,7 +3,7 @@
 ' be had here: the members the contract window calls, over a DataGridView. Its columns come from
 ' PropBag (<Grid><Column Caption="..." Locked="True"/>...</Grid>); a DataTable set as DataSource
 ' fills them column by column; a column shows its values as text, check boxes, or a drop-down of
-' its value items.
+' its value items. A change made in a cell raises AfterColUpdate.
 '----------------------------------------------------------------------------------------------
 Public Enum PresentationEnum
     Normal
@@ -47,10 +47,8 @@ Public Class C1TrueDBGrid
         Grid.AllowUserToDeleteRows = False
         Grid.RowHeadersWidth = 24
         Controls.Add(Grid)
-        AddHandler Grid.CurrentCellDirtyStateChanged, AddressOf Grid_CurrentCellDirtyStateChanged
         AddHandler Grid.CellValueChanged, AddressOf Grid_CellValueChanged
         AddHandler Grid.CellFormatting, AddressOf Grid_CellFormatting
-        AddHandler Grid.DataError, AddressOf Grid_DataError
         AddHandler Grid.Resize, Sub() ExtendRight()
     End Sub
 
@@ -163,11 +161,6 @@ Public Class C1TrueDBGrid
         If ExtendRightColumn AndAlso Last IsNot Nothing Then Last.Width = Math.Max(Width, Last.MinimumWidth)
     End Sub
 
-    ' A choice in a drop-down takes effect at once
-    Private Sub Grid_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If Grid.IsCurrentCellDirty AndAlso TypeOf Grid.CurrentCell Is DataGridViewComboBoxCell Then Grid.CommitEdit(DataGridViewDataErrorContexts.Commit)
-    End Sub
-
     Private Sub Grid_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
         If m_Updating OrElse e.RowIndex < 0 OrElse e.RowIndex <> Bookmark Then Exit Sub
         m_Updating = True
@@ -188,11 +181,6 @@ Public Class C1TrueDBGrid
                 e.FormattingApplied = True
             End If
         Next
-    End Sub
-
-    ' A value that is not among a drop-down's items is shown empty
-    Private Sub Grid_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs)
-        e.ThrowException = False
     End Sub
 
 End Class
@@ -292,15 +280,10 @@ Public Class ValueItems
             Select Case Value
                 Case PresentationEnum.CheckBox
                     m_Column.Owner.ReplaceColumn(m_Column, New DataGridViewTextBoxColumn With {.CellTemplate = New CheckBoxCell})
-                    m_Column.GridColumn.ReadOnly = True
                 Case PresentationEnum.ComboBox
-                    Dim Combo As New DataGridViewComboBoxColumn
-                    Combo.DataSource = Values.ToArray()
-                    Combo.ValueMember = "Value"
-                    Combo.DisplayMember = If(Translate, "DisplayValue", "Value")
-                    Combo.MaxDropDownItems = MaxComboItems
-                    m_Column.Owner.ReplaceColumn(m_Column, Combo)
+                    m_Column.Owner.ReplaceColumn(m_Column, New DataGridViewTextBoxColumn With {.CellTemplate = New ComboBoxCell})
             End Select
+            m_Column.GridColumn.ReadOnly = True
         End Set
     End Property
 End Class
@@ -322,6 +305,28 @@ Friend Class CheckBoxCell
 
     Protected Overrides Sub OnMouseClick(ByVal e As DataGridViewCellMouseEventArgs)
         Value = If(IsChecked(Value), 0, 1)
+    End Sub
+End Class
+
+' A drop-down of the value items of its column: a click lists their display values, the one
+' chosen sets the cell's value
+Friend Class ComboBoxCell
+    Inherits DataGridViewTextBoxCell
+
+    Protected Overrides Sub Paint(ByVal Graphics As Graphics, ByVal ClipBounds As Rectangle, ByVal CellBounds As Rectangle, ByVal RowIndex As Integer, ByVal ElementState As DataGridViewElementStates, ByVal Value As Object, ByVal FormattedValue As Object, ByVal ErrorText As String, ByVal CellStyle As DataGridViewCellStyle, ByVal AdvancedBorderStyle As DataGridViewAdvancedBorderStyle, ByVal PaintParts As DataGridViewPaintParts)
+        MyBase.Paint(Graphics, ClipBounds, CellBounds, RowIndex, ElementState, Value, FormattedValue, ErrorText, CellStyle, AdvancedBorderStyle, PaintParts)
+        ControlPaint.DrawComboButton(Graphics, New Rectangle(CellBounds.Right - 18, CellBounds.Y + 1, 17, CellBounds.Height - 3), ButtonState.Normal)
+    End Sub
+
+    Protected Overrides Sub OnMouseClick(ByVal e As DataGridViewCellMouseEventArgs)
+        Dim Items As ValueItems = CType(DataGridView.Parent, C1TrueDBGrid).Columns(ColumnIndex).ValueItems
+        Dim Menu As New ContextMenuStrip
+        For Each Item As ValueItem In Items.Values
+            Dim Choice As ValueItem = Item
+            Menu.Items.Add(CStr(If(Items.Translate, Item.DisplayValue, Item.Value)), Nothing, Sub() Value = Choice.Value)
+        Next
+        Dim Bounds As Rectangle = DataGridView.GetCellDisplayRectangle(ColumnIndex, RowIndex, False)
+        Menu.Show(DataGridView, New Point(Bounds.Left, Bounds.Bottom))
     End Sub
 End Class
 
