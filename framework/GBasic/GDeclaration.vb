@@ -8,6 +8,7 @@ Partial Public Module GDeclaration
 
     Public Enum EPictureFormat
         Bmp
+        GBasic_BMPBinary = Bmp
     End Enum
 
 End Module

@@ -32,13 +32,14 @@ Public Class GGData
 
         MDB = New GMDB
         Dim RS As GMDBResultSet = Nothing
-        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code, ReservedPriceGroup FROM GDConfig", RS) Then
+        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code, NewFontsCodingUnit, ReservedPriceGroup FROM GDConfig", RS) Then
             MDB = Nothing
             Return False
         End If
         If Not RS.EOF Then
             mCompanyCode.Value = Convert.ToString(RS.rdoColumns("CompanyCode").Value)
             mGDConfig.TermPayment_Code.SQLToVB(RS.rdoColumns("TermPayment_Code"))
+            mGDConfig.NewFontsCodingUnit.Value = Convert.ToInt32(RS.rdoColumns("NewFontsCodingUnit").Value) <> 0
             mGDConfig.ReservedPriceGroup.SQLToVB(RS.rdoColumns("ReservedPriceGroup"))
         End If
         RS.Close()
@@ -82,6 +83,15 @@ Public Class GGData
             Return mGDConfig.ReservedPriceGroup
         End Get
     End Property
+
+    ' The cash desk of the company whose workstation lock key is LockKey (table CashDesk)
+    Public Function FindCashDeskWithLockKey(ByVal CompanyCode As GBString, ByVal LockKey As GBString, ByRef CashDesk As GCashDesk) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT CompanyCode, Code FROM CashDesk WHERE CompanyCode=? AND LockKey=?", CompanyCode.Value, LockKey.Value)
+        If RS Is Nothing Then Return False
+        CashDesk.CompanyCode.SQLToVB(RS.rdoColumns("CompanyCode"))
+        CashDesk.Code.SQLToVB(RS.rdoColumns("Code"))
+        Return True
+    End Function
 
     Public ReadOnly Property GSharedPath() As String
         Get
@@ -195,4 +205,12 @@ End Class
 Public Class GDConfig
     Public ReadOnly TermPayment_Code As New GBString
     Public ReadOnly ReservedPriceGroup As New GBString
+    ' True: the coders draw text with the new fonts, sizes in millimetres
+    Public ReadOnly NewFontsCodingUnit As New GBBoolean
+End Class
+
+' Media support record (a ticket or keycard stock)
+Public Class GSupport
+    Public Code As New GBString
+    Public CompanyCode As New GBString
 End Class

@@ -14,6 +14,8 @@ Public Class GRField
     Public WritingDirection As Short
     Public Style As Short
     Public Format As Short
+    ' Added to a numeric Info for each ticket of the request already printed
+    Public AutoIncr As Integer
 
     Public ReadOnly Property Location() As System.Drawing.PointF
         Get

@@ -10,6 +10,17 @@ Public Class GAccessControl
             Return Nothing
         End Get
     End Property
+
+    ' The permissions of a request are those the module created: without one there are none to
+    ' cancel
+    Public Shared Function CancelAllPermissionsInRequest(ByVal Request As GDevice.GRequest) As Boolean
+        Return CurrentAccessControl Is Nothing
+    End Function
+
+    ' Keycards are read with their entries, the levels the permissions are written in
+    Public Shared Function GetBllReadFlags() As GKDLibCS.ReadDirectoryFlags
+        Return GKDLibCS.ReadDirectoryFlags.Entries
+    End Function
 End Class
 
 Public Interface IAccessControl
@@ -19,7 +30,9 @@ End Interface
 ' The outcome of CreateBarcodePermissions
 Public Enum CreateBarcodePermissionsStatusEnum
     NotEnoughTicketsToPrint
+    krError = NotEnoughTicketsToPrint
     NoPermissionBarCode
+    krNoBarcode = NoPermissionBarCode
     BarCodePrintDataAvailable
 End Enum
 

@@ -8,8 +8,8 @@ Public Module GDeclaration
         eglobalMessageDlgClose = EcmdClose
         eglobalMessageClear = 1
         eglobalMessageDlgPrint = 2
-        B_OK
-        B_CANCEL
+        B_OK = 3
+        B_CANCEL = 4
         B_HELP
         L_CODE
         L_LABEL
@@ -24,6 +24,9 @@ Public Module GDeclaration
         EGGUIDGMCode
         EGGUIDGMLabel
         EGGUIDGMLetter
+        EGGOK = B_OK
+        EGGCancel = B_CANCEL
+        EGGClear = eglobalMessageClear
     End Enum
 
     ''' <summary>

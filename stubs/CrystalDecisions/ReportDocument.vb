@@ -1,5 +1,7 @@
 '----------------------------------------------------------------------------------------------
-' Stand-in for the report engine's ReportDocument. A report file here is plain text:
+' Stand-in for the report engine's ReportDocument. The rows of a report are those of the data
+' source given to SetDataSource (a DataSet: its first table; or a DataTable), or those its report
+' file selects. A report file here is plain text:
 '   [Report]
 '   Title=...            title written above the rows
 '   Table=...            table the rows come from
@@ -8,12 +10,14 @@
 ' RecordSelectionFormula ({Table.Field} names, = <> AND OR IN, like with * and ?, and quoted
 ' texts) and ordered by the sort fields. A subreport takes its own logon. The text form of a
 ' report is its title (SummaryInfo's, else the file's), each formula set (name: value), each
-' parameter (name: value), a header line and one line per row.
+' parameter (name: value), a header line and one line per row; ExportToDisk writes it.
 '----------------------------------------------------------------------------------------------
 Namespace CrystalReports.Engine
 
     Public Class ReportDocument
+        Implements IDisposable
 
+        Private mDataSource As Object
         Private mFileName As String = ""
         Private mTitle As String = ""
         Private mTable As String = ""
@@ -65,10 +69,16 @@ Namespace CrystalReports.Engine
             mParameters.Add(Name & ": " & Convert.ToString(Value))
         End Sub
 
+        Public Sub SetDataSource(ByVal DataSource As Object)
+            mDataSource = DataSource
+        End Sub
+
         ''' <summary>
         ''' The rows the report shows.
         ''' </summary>
         Friend Function ReadRows() As DataTable
+            If TypeOf mDataSource Is DataSet AndAlso CType(mDataSource, DataSet).Tables.Count > 0 Then Return CType(mDataSource, DataSet).Tables(0)
+            If TypeOf mDataSource Is DataTable Then Return CType(mDataSource, DataTable)
             Dim SQL As String = "SELECT " & mFields & " FROM " & mTable
             If RecordSelectionFormula <> "" Then
                 Dim Condition As String = Text.RegularExpressions.Regex.Replace(RecordSelectionFormula, "\{([^}]*)\}", "$1")
@@ -110,6 +120,21 @@ Namespace CrystalReports.Engine
             Next
             Return Text.ToString()
         End Function
+
+        Public Sub ExportToDisk(ByVal FormatType As [Shared].ExportFormatType, ByVal FileName As String)
+            File.WriteAllText(FileName, ToText())
+        End Sub
+
+        ''' <summary>
+        ''' Releases the data source; the report can be closed and disposed more than once.
+        ''' </summary>
+        Public Sub Close()
+            mDataSource = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
+        End Sub
 
         ''' <summary>
         ''' Prints the text form on PrintOptions.PrinterName (the default printer when empty).
@@ -191,5 +216,13 @@ Namespace CrystalReports.Engine
     Public Class SummaryInfo
         Public ReportTitle As String = ""
     End Class
+
+End Namespace
+
+Namespace [Shared]
+
+    Public Enum ExportFormatType
+        CrystalReport = 1
+    End Enum
 
 End Namespace
