@@ -12,6 +12,8 @@ Partial Public Class GGBasic
         gbLoadConfig
         LanguageFileNotInstalled
         DriverMessagesAccessError
+        EIMErrorIniFile = EMessageNotFound
+        EIMErrorMessageClass = EMessageInitFirst
     End Enum
 
     Private m_Init As Boolean
@@ -63,6 +65,23 @@ Partial Public Class GGBasic
     Public ReadOnly Property GSharedPath() As String
         Get
             Return ConcatDirectoryFile(m_GPath, "Shared")
+        End Get
+    End Property
+
+    Public ReadOnly Property GHelpPath() As String
+        Get
+            Return ConcatDirectoryFile(G7Path, "Help")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The active season's label ([Season] Label of Workstation.INI).
+    ''' </summary>
+    Public ReadOnly Property ActiveSeasonLabel() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Season", "Label", "", Value, False)
+            Return Value
         End Get
     End Property
 
@@ -126,6 +145,13 @@ Partial Public Class GGBasic
             Found = Name
         Next
         Return Found
+    End Function
+
+    ''' <summary>
+    ''' Text for a quoted string of a report formula: the quote doubled.
+    ''' </summary>
+    Public Function VBtoCR(ByVal Text As String) As String
+        Return Replace(If(Text, ""), "'", "''")
     End Function
 
     ''' <summary>

@@ -1,9 +1,28 @@
 '----------------------------------------------------------------------------------------------
 ' Records of the general database
 '----------------------------------------------------------------------------------------------
+' A company, with the companies that share its configuration (FindCompany)
 Public Class GCompany
     Public Code As New GBString
     Public Name As New GBString
+    Friend mIsOtherConfigSuppliers As Boolean
+    Friend ReadOnly mConfigCompanies As New List(Of String)
+
+    ' The company works with the suppliers of other configurations
+    Public ReadOnly Property IsOtherConfigSuppliers() As Boolean
+        Get
+            Return mIsOtherConfigSuppliers
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The condition to append to a company column: the companies of this company's
+    ''' configuration (bConfig), or this company alone.
+    ''' </summary>
+    Public Function ConfigCodeToSQLEgal(ByVal bConfig As Boolean) As String
+        If Not bConfig OrElse mConfigCompanies.Count = 0 Then Return Code.VBtoSQLEgal()
+        Return " IN (" & String.Join(",", mConfigCompanies.ConvertAll(Function(c) GBString.VBtoSQL(c))) & ")"
+    End Function
 End Class
 
 ' A user of the cash desks, with the rights (table CashierRight) that Connect loaded
@@ -20,6 +39,12 @@ End Class
 Public Class GCashDesk
     Public Code As New GBString
     Public CompanyCode As New GBString
+End Class
+
+Public Class GPriceGroup
+    Public CompanyCode As New GBString
+    Public Code As New GBString
+    Public Label As New GBString
 End Class
 
 Public Class GPaymentType

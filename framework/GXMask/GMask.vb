@@ -1,13 +1,17 @@
 '----------------------------------------------------------------------------------------------
 ' GMask : masked edit box (MaskedTextBox, whose mask characters # A > / match the VB6 masks the
 ' forms use; no mask: free text). With PromptInclude, Text keeps the prompt characters of the
-' positions left empty (as "__/__/____").
+' positions left empty (as "__/__/____"). Change is raised on every change of the content, but
+' not while the designer sets it up (between BeginInit and EndInit).
 '----------------------------------------------------------------------------------------------
 Public Class GMask
     Inherits MaskedTextBox
     Implements System.ComponentModel.ISupportInitialize
 
     Public UpperLower As Boolean
+    Private m_Initializing As Boolean
+
+    Public Event Change(ByVal sender As Object, ByVal e As EventArgs)
 
     Public Property PromptInclude() As Boolean
         Get
@@ -45,9 +49,16 @@ Public Class GMask
         End Set
     End Property
 
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        If Not m_Initializing Then RaiseEvent Change(Me, e)
+    End Sub
+
     Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        m_Initializing = True
     End Sub
 
     Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        m_Initializing = False
     End Sub
 End Class
