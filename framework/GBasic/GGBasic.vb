@@ -11,6 +11,9 @@ Partial Public Class GGBasic
         EMessageInitFirst
         gbLoadConfig
         LanguageFileNotInstalled
+        DriverMessagesAccessError
+        EIMErrorIniFile = EMessageNotFound
+        EIMErrorMessageClass = EMessageInitFirst
     End Enum
 
     Private m_Init As Boolean
@@ -62,6 +65,23 @@ Partial Public Class GGBasic
     Public ReadOnly Property GSharedPath() As String
         Get
             Return ConcatDirectoryFile(m_GPath, "Shared")
+        End Get
+    End Property
+
+    Public ReadOnly Property GHelpPath() As String
+        Get
+            Return ConcatDirectoryFile(G7Path, "Help")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The active season's label ([Season] Label of Workstation.INI).
+    ''' </summary>
+    Public ReadOnly Property ActiveSeasonLabel() As String
+        Get
+            Dim Value As String = ""
+            Settings.ReadString("Season", "Label", "", Value, False)
+            Return Value
         End Get
     End Property
 
@@ -128,6 +148,13 @@ Partial Public Class GGBasic
     End Function
 
     ''' <summary>
+    ''' Text for a quoted string of a report formula: the quote doubled.
+    ''' </summary>
+    Public Function VBtoCR(ByVal Text As String) As String
+        Return Replace(If(Text, ""), "'", "''")
+    End Function
+
+    ''' <summary>
     ''' Start-up texts for when no message file could be read yet.
     ''' </summary>
     Public Shared Function MessageForInit(ByVal Id As EInitMessages) As String
@@ -136,6 +163,8 @@ Partial Public Class GGBasic
                 Return "Entry missing in"
             Case EInitMessages.gbLoadConfig
                 Return "Configuration could not be loaded for"
+            Case EInitMessages.DriverMessagesAccessError
+                Return "Driver message file could not be opened"
             Case Else
                 Return "Message file could not be opened for"
         End Select

@@ -1,7 +1,7 @@
 '----------------------------------------------------------------------------------------------
 ' GDGlobal / GGData : the general data of the installation (companies, cashiers and their rights,
-' payment types, contract customers, units, tickets, shared folder), read from the general
-' database <GPath>\DB\GData.mdb through the DSN "GData".
+' payment types, contract customers, units, tickets, price groups, shared folder), read from the
+' general database <GPath>\DB\GData.mdb through the DSN "GData".
 '----------------------------------------------------------------------------------------------
 Public Class GDGlobal
     Private Shared mGD As New GGData
@@ -32,7 +32,7 @@ Public Class GGData
 
         MDB = New GMDB
         Dim RS As GMDBResultSet = Nothing
-        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code, NewFontsCodingUnit FROM GDConfig", RS) Then
+        If Not MDB.Init(DSN_GDATA) OrElse Not MDB.ExecuteQueryWithResultNoNbr("SELECT CompanyCode, TermPayment_Code, NewFontsCodingUnit, ReservedPriceGroup FROM GDConfig", RS) Then
             MDB = Nothing
             Return False
         End If
@@ -40,6 +40,7 @@ Public Class GGData
             mCompanyCode.Value = Convert.ToString(RS.rdoColumns("CompanyCode").Value)
             mGDConfig.TermPayment_Code.SQLToVB(RS.rdoColumns("TermPayment_Code"))
             mGDConfig.NewFontsCodingUnit.Value = Convert.ToInt32(RS.rdoColumns("NewFontsCodingUnit").Value) <> 0
+            mGDConfig.ReservedPriceGroup.SQLToVB(RS.rdoColumns("ReservedPriceGroup"))
         End If
         RS.Close()
         Return True
@@ -76,6 +77,13 @@ Public Class GGData
         End Get
     End Property
 
+    ' Price group of the configuration kept out of the lists
+    Public ReadOnly Property ReservedPriceGroup() As GBString
+        Get
+            Return mGDConfig.ReservedPriceGroup
+        End Get
+    End Property
+
     ' The cash desk of the company whose workstation lock key is LockKey (table CashDesk)
     Public Function FindCashDeskWithLockKey(ByVal CompanyCode As GBString, ByVal LockKey As GBString, ByRef CashDesk As GCashDesk) As Boolean
         Dim RS As GMDBResultSet = FindRow("SELECT CompanyCode, Code FROM CashDesk WHERE CompanyCode=? AND LockKey=?", CompanyCode.Value, LockKey.Value)
@@ -104,6 +112,11 @@ Public Class GGData
         Return MDB.ExecuteQueryWithResult(SQL, Result, nbr)
     End Function
 
+    ' Code and company list of a query on the general database
+    Public Shared Function MakeItemList(ByVal IsSortedByCodeAndCompanyCode As Boolean, ByVal bDisplayCompanyCode As Boolean, ByVal Query As String, ByVal CodeField As String, ByVal CompanyCodeField As String, ByVal LabelField As String) As GItemList
+        Return GItemList.MakeListCodeAndCompany((New GDGlobal).GD.MDB, IsSortedByCodeAndCompanyCode, bDisplayCompanyCode, Query, CodeField, CompanyCodeField, LabelField)
+    End Function
+
     ' The first row that SQL selects with Values, or Nothing
     Friend Function FindRow(ByVal SQL As String, ByVal ParamArray Values() As Object) As GMDBResultSet
         Dim RS As GMDBResultSet = Nothing
@@ -111,11 +124,33 @@ Public Class GGData
         Return RS
     End Function
 
+    ' The company of that code, with the companies of its configuration
     Public Function FindCompany(ByVal Code As GBString, ByRef Company As GCompany) As Boolean
-        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name FROM Company WHERE Code=?", Code.Value)
+        Dim RS As GMDBResultSet = FindRow("SELECT Code, Name, ConfigCode, OtherConfigSuppliers FROM Company WHERE Code=?", Code.Value)
         If RS Is Nothing Then Return False
         Company.Code.SQLToVB(RS.rdoColumns("Code"))
         Company.Name.SQLToVB(RS.rdoColumns("Name"))
+        Company.mIsOtherConfigSuppliers = CInt(RS.rdoColumns("OtherConfigSuppliers").Value) <> 0
+        Dim ConfigCode As Object = RS.rdoColumns("ConfigCode").Value
+        Company.mConfigCompanies.Clear()
+        If Not MDB.ExecuteQueryWithResultNoNbr("SELECT Code FROM Company WHERE ConfigCode=? ORDER BY Code", RS, ConfigCode) Then Return False
+        Do Until RS.EOF
+            Company.mConfigCompanies.Add(Convert.ToString(RS.rdoColumns("Code").Value))
+            RS.MoveNext()
+        Loop
+        Return True
+    End Function
+
+    ' The price group of that company and code
+    Public Function FindPriceGroup(ByRef CompanyCode As GBString, ByRef Code As GBString, ByRef PriceGroup As GPriceGroup) As Boolean
+        Dim RS As GMDBResultSet = FindRow("SELECT Label FROM PriceGroup WHERE CompanyCode=? AND Code=?", CompanyCode.Value, Code.Value)
+        If RS Is Nothing Then
+            Me.Error.InitWithString("Price group not found", EErrorLevel.Error, "GGData", "FindPriceGroup", CompanyCode.Value & " " & Code.Value, "", 0)
+            Return False
+        End If
+        PriceGroup.CompanyCode.Value = CompanyCode.Value
+        PriceGroup.Code.Value = Code.Value
+        PriceGroup.Label.SQLToVB(RS.rdoColumns("Label"))
         Return True
     End Function
 
@@ -169,12 +204,15 @@ End Class
 ' General settings of the installation (table GDConfig)
 Public Class GDConfig
     Public ReadOnly TermPayment_Code As New GBString
+    Public ReadOnly ReservedPriceGroup As New GBString
     ' True: the coders draw text with the new fonts, sizes in millimetres
     Public ReadOnly NewFontsCodingUnit As New GBBoolean
 End Class
 
-' Media support record (a ticket or keycard stock)
+' Media support record (a ticket or keycard stock) and its type (GSupportType)
 Public Class GSupport
     Public Code As New GBString
     Public CompanyCode As New GBString
+    Public SupportType_CompanyCode As New GBString
+    Public SupportType_Code As New GBString
 End Class

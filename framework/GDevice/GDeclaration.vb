@@ -51,13 +51,22 @@ Public Module GDeclaration
         CorrectPaperJamm = 25
         PrintingPaused = 26
         krMoneticProtocol = 27
+        DisconnectedPrinter = krPrinterNotOnLine
+        DisabledPrinter = 28
+        DisableUnableRW = 29
+        PrintingInProcess = krPlainPaper
+        JobInProcess = krKeycardPresented
+        JobCancelled = Printed
+        PaperSourceNotPresent = 30
+        PaperMedium = krPaperSourceUnknown
     End Enum
 
     ''' <summary>
     ''' Where the ticket or keycard comes from. Keycard sources: 2 back, 3 the card presented on
     ''' the coder's reader (Up), 4 front, 9-11 tray 1-3, 20-23 trays 1/2, 1/3, 2/3 and 1/2/3 taken
     ''' in turn. Paper sources: 1 and 32 back, 16 front, 12-14 tray 1-3, 15, 17, 18, 19 the tray
-    ''' pairs and all three.
+    ''' pairs and all three. The Co460 names its paper magazines 1 and 2 (12, 13), magazine 1
+    ''' through the SAS (14) and the passive source, the card presented on the reader (Up).
     ''' </summary>
     Public Enum EPaperSource
         ePaperSourceBW = 2
@@ -70,6 +79,10 @@ Public Module GDeclaration
         ePaperSourceLC4 = 20
         ePaperSourceLC6 = 22
         ePaperSourceLC7 = 23
+        SourceMDP1 = 12
+        SourceMDP2 = 13
+        SASIMDP1 = 14
+        SourcePassive = krPaperSourceUp
     End Enum
 
     ''' <summary>
@@ -80,6 +93,10 @@ Public Module GDeclaration
         krMoneticRead = 2
         krMoneticWrite = 3
         krMoneticEject = 4
+        None = 0
+        Read = krMoneticRead
+        Write = krMoneticWrite
+        [Erase] = krMoneticEject
     End Enum
 
     Public Enum EFieldType
@@ -98,6 +115,14 @@ Public Module GDeclaration
         PermissionSerialNumber = 11
         SerialNumber3_7 = 13
         PaymentMethod = 15
+        Picture2 = Logo
+        SerialNumberColumn1 = SerialNumberMDKL2Of5
+        SerialNumberColumn2 = SerialNumberLuhnKey2Of5
+        SerialNumberColumn3 = SerialNumberMPLRandomKey
+        UPID = PermissionSerialNumber
+        SerialNumberWithLuhn = SerialNumber3_7
+        AccessControlBarCode = 14
+        TextRepeatable = 16
     End Enum
 
     ''' <summary>
@@ -112,6 +137,10 @@ Public Module GDeclaration
         Options_Top_To_Bottom = ETopBottom
         Options_Right_To_Left = ERightLeft
         Options_Bottom_To_Top = EBottomTop
+        ToRight = ELeftRight
+        ToDown = ETopBottom
+        ToLeft = ERightLeft
+        ToUp = EBottomTop
     End Enum
 
     ''' <summary>
@@ -142,6 +171,9 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum EPrinterType
         PF4 = 4
+        CoderUnlimitedMaglineGhent = 21
+        CoderUnlimitedMasterGhent = 22
+        CoderUnlimitedSlavForGhent = 23
     End Enum
 
     Public Enum EConnectType

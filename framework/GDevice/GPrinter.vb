@@ -78,6 +78,12 @@ Public Class GPrinter
         End Get
     End Property
 
+    Public ReadOnly Property PrinterTypeCode() As GDeclaration.EPrinterType
+        Get
+            Return m_PrinterType.Code
+        End Get
+    End Property
+
     Public ReadOnly Property dx() As Short
         Get
             Return m_dx
@@ -176,12 +182,13 @@ Public Class GPrinterType
     End Property
 
     ''' <summary>
-    ''' The full path of the firmware folder; "" when the type has none.
+    ''' The full path of the firmware folder; "" when the type has none or the folder is missing.
     ''' </summary>
     Public Function GetFirmwareUpdateDirectory() As String
         If m_FirmwareUpdateDirectory = "" Then Return ""
         Dim GB As GGBasic = (New GBGlobal).GB
-        Return GB.ConcatDirectoryFile(GB.GSharedPath, m_FirmwareUpdateDirectory)
+        Dim Folder As String = GB.ConcatDirectoryFile(GB.GSharedPath, m_FirmwareUpdateDirectory)
+        Return If(Directory.Exists(Folder), Folder, "")
     End Function
 
 End Class

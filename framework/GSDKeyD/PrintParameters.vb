@@ -94,6 +94,7 @@ End Class
 Public Class CoderFamily
 
     Public Shared ReadOnly Coder370TX As New CoderFamily("370TX", New CoderSetting(50, 10, 90), New CoderSetting(30, 5, 60), New CoderSetting(60, 10, 90), New CoderSetting(25, 5, 60))
+    Public Shared ReadOnly CoderUnlimited As New CoderFamily("Unlimited", New CoderSetting(40, 10, 90), New CoderSetting(25, 5, 60), New CoderSetting(60, 10, 90), New CoderSetting(30, 5, 60))
 
     Public ReadOnly Name As String
     Private ReadOnly m_PrintStrobe, m_FastPrintStrobe, m_EraseStrobe, m_FastEraseStrobe As CoderSetting

@@ -1,17 +1,22 @@
 ''' <summary>
-''' A report to run, set up the way the report control of the forms was: file, ODBC connect string,
-''' selection formula, window title, formulas ("Name='text'") and sort fields ("{Table.Field}+" or "-") by slot,
-''' destination; setting Action to 1 runs it through the report engine, to a preview window or to
-''' the printer.
+''' A report to run, set up the way the report control of the forms was: file, ODBC connect string
+''' of the report and of a subreport (SubreportToChange), selection formula, titles, formulas
+''' ("Name='text'"), sort fields ("{Table.Field}+" or "-") and parameters ("name;value;TRUE") by
+''' slot, destination; setting Action to 1 runs it through the report engine, to a preview window
+''' or to the printer.
 ''' </summary>
 Public Class GReportDoc
 
     Private mFormulas As New SortedDictionary(Of Integer, String)
     Private mSortFields As New SortedDictionary(Of Integer, String)
+    Private mParameters As New SortedDictionary(Of Integer, String)
+    Private mConnects As New Dictionary(Of String, String)
     Private mAction As Integer
 
     Public ReportFileName As String = ""
-    Public Connect As String = ""
+    ' The subreport that Connect applies to; "" for the report itself
+    Public SubreportToChange As String = ""
+    Public ReportTitle As String = ""
     Public SelectionFormula As String = ""
     Public WindowTitle As String = ""
     Public WindowState As System.Windows.Forms.FormWindowState = System.Windows.Forms.FormWindowState.Normal
@@ -20,8 +25,11 @@ Public Class GReportDoc
     Public Sub Reset()
         mFormulas.Clear()
         mSortFields.Clear()
+        mParameters.Clear()
+        mConnects.Clear()
         ReportFileName = ""
-        Connect = ""
+        SubreportToChange = ""
+        ReportTitle = ""
         SelectionFormula = ""
         WindowTitle = ""
         WindowState = System.Windows.Forms.FormWindowState.Normal
@@ -36,6 +44,28 @@ Public Class GReportDoc
         End Get
         Set(ByVal Value As String)
             mFormulas(Index) = Value
+        End Set
+    End Property
+
+    Public Property Connect() As String
+        Get
+            Dim Value As String = ""
+            mConnects.TryGetValue(SubreportToChange, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As String)
+            mConnects(SubreportToChange) = Value
+        End Set
+    End Property
+
+    Public Property ParameterFields(ByVal Index As Integer) As String
+        Get
+            Dim Value As String = ""
+            mParameters.TryGetValue(Index, Value)
+            Return Value
+        End Get
+        Set(ByVal Value As String)
+            mParameters(Index) = Value
         End Set
     End Property
 
@@ -60,8 +90,8 @@ Public Class GReportDoc
         End Set
     End Property
 
-    ' The value of Key in the connect string ("DSN=...;UID=...;PWD=...;")
-    Private Function ConnectValue(ByVal Key As String) As String
+    ' The value of Key in a connect string ("DSN=...;UID=...;PWD=...;")
+    Private Shared Function ConnectValue(ByVal Connect As String, ByVal Key As String) As String
         For Each Part As String In Connect.Split(";"c)
             If Part.StartsWith(Key & "=", StringComparison.OrdinalIgnoreCase) Then Return Part.Substring(Key.Length + 1)
         Next
@@ -71,7 +101,15 @@ Public Class GReportDoc
     Private Sub Run()
         Dim Report As New ReportDocument
         Report.Load(ReportFileName)
-        Report.SetDatabaseLogon(ConnectValue("UID"), ConnectValue("PWD"), ConnectValue("DSN"), "")
+        For Each Logon As KeyValuePair(Of String, String) In mConnects
+            Dim Target As ReportDocument = If(Logon.Key = "", Report, Report.Subreports(Logon.Key))
+            Target.SetDatabaseLogon(ConnectValue(Logon.Value, "UID"), ConnectValue(Logon.Value, "PWD"), ConnectValue(Logon.Value, "DSN"), "")
+        Next
+        For Each Parameter As String In mParameters.Values
+            Dim Parts() As String = Parameter.Split(";"c)
+            Report.SetParameterValue(Parts(0), Parts(1))
+        Next
+        If ReportTitle <> "" Then Report.SummaryInfo.ReportTitle = ReportTitle
         For Each Formula As String In mFormulas.Values
             Dim Pos As Integer = Formula.IndexOf("="c)
             If Pos > 0 Then Report.DataDefinition.FormulaFields(Formula.Substring(0, Pos).Trim()).Text = Formula.Substring(Pos + 1)
