@@ -823,6 +823,25 @@ namespace Torvozo.CashDeskApplication
                     case ActionPadActionEnum.SynchronousDisplay:
                     case ActionPadActionEnum.AutomaticEditing:
                     case ActionPadActionEnum.UpdateAllOnlineEntity:
+                    case ActionPadActionEnum.AboutForm:
+                    case ActionPadActionEnum.TraceWindow:
+                    case ActionPadActionEnum.SendMail:
+                    case ActionPadActionEnum.PrintVariableTextOnTicket:
+                    case ActionPadActionEnum.LaunchApplication:
+                    case ActionPadActionEnum.ConfigurationAutomaticLogin:
+                    case ActionPadActionEnum.ConnectDisconnect:
+                    case ActionPadActionEnum.ShiftHistory:
+                    case ActionPadActionEnum.ReportsOperationsWithRestrictions:
+                    case ActionPadActionEnum.CoderMainentance:
+                    case ActionPadActionEnum.DoMoneyTransferTransaction:
+                    case ActionPadActionEnum.DoMoneyTakeTransaction:
+                    case ActionPadActionEnum.GetOperationFromWristband:
+                    case ActionPadActionEnum.GetOperationFromRFID:
+                    case ActionPadActionEnum.GetOperationFromBarcode:
+                    case ActionPadActionEnum.SelectB2CCustomerCategoryAndPriceCategoryFromReadedDataCarrier:
+                    case ActionPadActionEnum.SelectB2CCustomerCategoryAndPriceCategoryFromReadInTransitDataCarrier:
+                    case ActionPadActionEnum.RecycleInSeries:
+                    case ActionPadActionEnum.RecycleDataCarriers:
                         {
                             return true;
                         }

@@ -795,7 +795,7 @@ namespace Torvozo.CashDeskApplication
             if (currentSupervisorLogin != null)
             {
                 // A supervisor must be a different user from the logged-in cashier.
-                if (currentSupervisorLogin.Id == _currentContext.Login.UserId)
+                if (currentSupervisorLogin.UserId == _currentContext.Login.UserId)
                 {
                     OnStandardMessageBoxRequired(
                         new StandardMessageBoxEventArgs(FindMessage(LocalizationEnum.InvalidSupervisor), ApplicationServiceManager.MyInstance.GetApplicationTitle(), StandardMessageBoxButtons.Ok, StandardMessageBoxIcon.Exclamation

@@ -253,9 +253,12 @@ namespace Torvozo.CashDeskApplication
             Torvozo.Application.HelperClass.ShowValidationViewMessage(owner, validationView, legend);
         }
 
+        /// <summary>A question answered Yes or Cancel.</summary>
         internal static StandardMessageBoxButtons ShowQuestionMessageBox(WindowManager owner, string text)
         {
-            return Torvozo.Application.HelperClass.ShowQuestionMessageBox(owner, text, owner.TitleText);
+            StandardMessageBoxEventArgs e = new StandardMessageBoxEventArgs(text, owner.TitleText, StandardMessageBoxButtons.Yes | StandardMessageBoxButtons.Cancel, StandardMessageBoxIcon.Question);
+            owner.OnStandardMessageBoxRequired(e);
+            return e.Result;
         }
 
         internal static void ShowWarningMessageBox(WindowManager owner, string text)

@@ -9,8 +9,9 @@ namespace Torvozo.CashDeskApplication
 {
     /// <summary>
     /// The login dialog, for a normal or supervisor login, the automatic logon or unlocking: the
-    /// user and password typed are checked by the login service; a refused login shows its
-    /// message and the dialog stays open on the field at fault.
+    /// user and password typed are checked by the login service (in the mode of the login to
+    /// fill); a refused login shows its message and the dialog stays open on the field at fault.
+    /// The automatic logon confirmed is stored.
     /// </summary>
     public class LoginWindowManager : CashDeskPresentationLayer.LoginWindowManager
     {
@@ -33,11 +34,13 @@ namespace Torvozo.CashDeskApplication
         }
 
         private readonly LoginView _loginToFill;
+        private readonly LoginWindowManagerUsageEnum _usage;
 
         /// <summary>currentLogin: the login working now (or none); loginToFill: the login whose user is proposed.</summary>
         public LoginWindowManager(LoginView currentLogin, LoginView loginToFill, LoginWindowManagerUsageEnum usage)
         {
             _loginToFill = loginToFill;
+            _usage = usage;
             TitleIcon = ApplicationServiceManager.MyInstance.GetApplicationIcon();
             TitleText = ApplicationServiceManager.MyInstance.GetApplicationTitle();
             ControlHeader = FindMessage((LocalizationEnum)usage);
@@ -52,7 +55,7 @@ namespace Torvozo.CashDeskApplication
 
         public override bool ConfirmLogin()
         {
-            LoginView login = new LoginView { Id = Key, SaleProfilePassword = Password };
+            LoginView login = new LoginView { Id = Key, SaleProfilePassword = Password, LoginMode = _loginToFill == null ? LoginModeEnum.Normal : _loginToFill.LoginMode };
             LoginValidationView validation = LoginServiceManager.MyInstance.ValidateLogin(login);
             if (validation.Value != LoginValidationValueEnum.Ok_0)
             {
@@ -61,6 +64,8 @@ namespace Torvozo.CashDeskApplication
                 return false;
             }
             ValidatedLogin = login;
+            if (_usage == LoginWindowManagerUsageEnum.UpdateAutoLogon)
+                HelperClass.ShowValidationViewMessage(this, LoginServiceManager.MyInstance.SetAutologon(login));
             DialogResult = DialogResult.OK;
             return true;
         }

@@ -1,9 +1,13 @@
 using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
 using System.Drawing;
+using System.IO;
 using System.Linq;
 using System.Net.Mail;
 using System.Windows.Forms;
 using Torvozo.CashDeskServices;
+using Torvozo.Helpers;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
 using TorvoZo.Windows.Forms;
@@ -44,16 +48,16 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
-    /// <summary>The accounting date of the shift being closed: its accounting date, or today.</summary>
+    /// <summary>The accounting date of the shift being closed, chosen from its accounting date (or today).</summary>
     public class AccountingDateSelectionWindowManager : CashDeskDialogWindowManager
     {
-        public AccountingDateSelectionWindowManager(LoginView login, ShiftView shift, bool setMainWindowLayout) : base(string.Empty)
+        public AccountingDateSelectionWindowManager(LoginView login, ShiftView shift, bool setMainWindowLayout) : base(shift == null ? string.Empty : shift.StringRepresentation)
         {
             SelectedDateTime = shift != null && shift.AccountingDate != DateTime.MinValue ? shift.AccountingDate : DateTime.Today;
-            DefinitionText = SelectedDateTime.ToShortDateString();
         }
 
-        public DateTime SelectedDateTime { get; private set; }
+        [DisplayName("Accounting date")]
+        public DateTime SelectedDateTime { get; set; }
     }
 
     /// <summary>The validity start of the operation: the one it has, or now.</summary>
@@ -185,25 +189,54 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
-    /// <summary>A cash movement: its kind, amount and comment.</summary>
+    /// <summary>A cash movement: its kind (first the one of the action: a take is a deposit or the opening float, an unload money paid out or the closing float), amount and comment.</summary>
     public class MoneyWindowManager : CashDeskDialogWindowManager
     {
         public MoneyWindowManager(Context context, MoneyActionEnum moneyAction) : base(moneyAction.ToString())
         {
+            if (moneyAction == MoneyActionEnum.TakeWithInitialStorage)
+                MoneyMovementType = CashDeskPresentationLayer.MoneyMovementTypeEnum.OpeningFloat;
+            else if (moneyAction == MoneyActionEnum.Unload)
+                MoneyMovementType = CashDeskPresentationLayer.MoneyMovementTypeEnum.Paid;
+            else if (moneyAction == MoneyActionEnum.UnloadWithCountedQuantities || moneyAction == MoneyActionEnum.UnloadWithVoidStorage)
+                MoneyMovementType = CashDeskPresentationLayer.MoneyMovementTypeEnum.ClosingFloat;
         }
 
+        [DisplayName("Movement")]
         public CashDeskPresentationLayer.MoneyMovementTypeEnum MoneyMovementType { get; set; }
+
+        [DisplayName("Amount")]
         public decimal Amount { get; set; }
+
+        [DisplayName("Comment")]
         public string Comment { get; set; }
     }
 
-    internal class ShiftHistoryWindowManager : CashDeskDialogWindowManager
+    /// <summary>The transactions of the shift with their amounts; the one chosen is shown in detail by the cash desk window.</summary>
+    internal class ShiftHistoryWindowManager : CashDeskDialogWindowManager, IListWindowManager
     {
+        private object _selectedObject;
+
         public ShiftHistoryWindowManager(Context context) : base(context.Shift == null ? string.Empty : context.Shift.StringRepresentation)
         {
+            CurrencyView currency = CurrencyServiceManager.MyInstance.GetMainCurrency(context.Login);
+            Objects = TransactionServiceManager.MyInstance.GetTransactions(context.Login, context.Shift)
+                .Select(t => new ListItem(t.Id, t.StringRepresentation + "    " + CurrencyServiceManager.MyInstance.Format(t.Amount, currency))).ToArray();
         }
 
         public CashDeskWindowManager CashDeskWindowManager { get; set; }
+        public object[] Objects { get; private set; }
+
+        public object SelectedObject
+        {
+            get { return _selectedObject; }
+            set
+            {
+                _selectedObject = value;
+                if (value != null && CashDeskWindowManager != null)
+                    CashDeskWindowManager.ShowTransactionDetails(((ListItem)value).Id);
+            }
+        }
     }
 
     public class PreferencePropertySheetWindowManager : CashDeskDialogWindowManager
@@ -213,22 +246,36 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
-    public class TraceWindowManager : CashDeskDialogWindowManager
+    /// <summary>The trace of the cash desk: its lines, the latest first.</summary>
+    public class TraceWindowManager : CashDeskDialogWindowManager, IListWindowManager
     {
-        public TraceWindowManager(LoginView login) : base(login.StringRepresentation)
+        public TraceWindowManager(LoginView login) : base(TraceHelper.TraceFileName)
         {
+            Objects = File.Exists(TraceHelper.TraceFileName) ? File.ReadAllLines(TraceHelper.TraceFileName).Reverse().Cast<object>().ToArray() : new object[0];
         }
+
+        public object[] Objects { get; private set; }
+        public object SelectedObject { get; set; }
     }
 
-    /// <summary>The card at the desk: its operations to add to the sale (all of them).</summary>
-    public class DataCarrierViewWindowManager : CashDeskDialogWindowManager
+    /// <summary>The card on the desk's reader: the products it holds; the one chosen is added to the sale.</summary>
+    public class DataCarrierViewWindowManager : CashDeskDialogWindowManager, IListWindowManager
     {
-        public DataCarrierViewWindowManager(Context context) : base(context.ProductOperation == null ? string.Empty : context.ProductOperation.DataCarrierId)
+        public DataCarrierViewWindowManager(Context context) : base(string.Empty)
         {
-            OperationsToAdd = DataCarrierServiceManager.MyInstance.GetProductOperationsFromDataCarrier(context.Login, context.Shift, context.Transaction, context.ProductOperation, context.ProductOperation == null ? null : new DataCarrierView(context.ProductOperation.DataCarrierId, context.ProductOperation.DataCarrierId));
+            bool alreadyNotified;
+            DataCarrierView dataCarrier = DataCarrierHelperClass.ReadDataCarrier(this, DataCarrierLoadingMediumEnum.Desk, context, out alreadyNotified);
+            ControlHeader = dataCarrier == null ? string.Empty : dataCarrier.StringRepresentation;
+            Objects = DataCarrierServiceManager.MyInstance.GetProductOperationsFromDataCarrier(context.Login, context.Shift, context.Transaction, context.ProductOperation, dataCarrier);
         }
 
-        public ProductOperationView[] OperationsToAdd { get; private set; }
+        public object[] Objects { get; private set; }
+        public object SelectedObject { get; set; }
+
+        public ProductOperationView[] OperationsToAdd
+        {
+            get { return SelectedObject == null ? new ProductOperationView[0] : new[] { (ProductOperationView)SelectedObject }; }
+        }
     }
 
     /// <summary>The pad of the shift's transactions.</summary>
@@ -264,14 +311,24 @@ namespace Torvozo.CashDeskApplication
         public static DataCarrierView ReadDataCarrier(WindowManager owner, DataCarrierLoadingMediumEnum medium, Context context, out bool alreadyNotified)
         {
             alreadyNotified = false;
-            return DataCarrierServiceManager.MyInstance.StartRecycleDataCarrier(context.Login, context.Shift, context.Transaction, context.ProductOperation, null);
+            return DataCarrierServiceManager.MyInstance.ReadDataCarrier();
         }
     }
 
-    /// <summary>The message of a feedback mail.</summary>
+    /// <summary>The message of a feedback mail and the server that sends it.</summary>
     public class EMail
     {
         private readonly MailMessage _message = new MailMessage();
+
+        public EMail()
+        {
+            SmtpClient = new SmtpClient();
+        }
+
+        public MailMessage Message
+        {
+            get { return _message; }
+        }
 
         public SmtpClient SmtpClient { get; set; }
         public bool AddressFromEnabled { get; set; }
@@ -297,14 +354,79 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
+    /// <summary>A feedback mail: sender and recipient (editable when the configuration does not give them), subject and text; OK sends it.</summary>
     public class EMailWindowManager : CashDeskDialogWindowManager
     {
+        private string _addressFrom;
+        private string _addressTo;
+
         public EMailWindowManager() : base(string.Empty)
         {
             EMail = new EMail();
         }
 
         public EMail EMail { get; private set; }
+
+        [DisplayName("From")]
+        public string AddressFrom
+        {
+            get { return _addressFrom ?? (EMail.Message.From == null ? string.Empty : EMail.Message.From.Address); }
+            set { _addressFrom = value; }
+        }
+
+        public bool AddressFromEnabled
+        {
+            get { return EMail.AddressFromEnabled; }
+        }
+
+        [DisplayName("To")]
+        public string AddressTo
+        {
+            get { return _addressTo ?? EMail.Message.To.ToString(); }
+            set { _addressTo = value; }
+        }
+
+        public bool AddressToEnabled
+        {
+            get { return EMail.AddressesToEnabled; }
+        }
+
+        [DisplayName("Subject")]
+        public string Subject
+        {
+            get { return EMail.Message.Subject; }
+            set { EMail.Subject = value; }
+        }
+
+        [DisplayName("Message"), DataType(DataType.MultilineText)]
+        public string Body
+        {
+            get { return EMail.Message.Body; }
+            set { EMail.Message.Body = value; }
+        }
+
+        public override bool Confirm()
+        {
+            try
+            {
+                if (AddressFromEnabled)
+                    EMail.AddressFrom = AddressFrom;
+                if (AddressToEnabled)
+                {
+                    EMail.Message.To.Clear();
+                    EMail.AddAddressTo(AddressTo);
+                }
+                EMail.SmtpClient.Send(EMail.Message);
+                return true;
+            }
+            catch (Exception exception)
+            {
+                if (!(exception is FormatException || exception is SmtpException || exception is ArgumentException || exception is InvalidOperationException))
+                    throw;
+                OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs(exception.Message, TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+                return false;
+            }
+        }
     }
 
     /// <summary>A configuration dialog; the parameterless one is the window of the choice of the level.</summary>
@@ -315,16 +437,33 @@ namespace Torvozo.CashDeskApplication
         }
     }
 
+    /// <summary>The configuration of a device: its channel ("host:port" or a device path) and id, written into the configuration on OK.</summary>
     public class DeviceConfigurationWindowManager : ConfigurationWindowManager
     {
+        private readonly DeviceConfigurationView _configuration;
+
         public DeviceConfigurationWindowManager(DeviceConfigurationView configuration, string header) : base(header)
         {
-            CommunicationChannel = configuration == null ? null : configuration.CommunicationChannel;
+            _configuration = configuration;
+            CommunicationChannel = configuration == null ? null : Convert.ToString(configuration.CommunicationChannel);
             DeviceId = configuration == null ? null : configuration.DeviceId;
         }
 
-        public object CommunicationChannel { get; set; }
+        [DisplayName("Communication channel")]
+        public string CommunicationChannel { get; set; }
+
+        [DisplayName("Device")]
         public string DeviceId { get; set; }
+
+        public override bool Confirm()
+        {
+            if (_configuration != null)
+            {
+                _configuration.CommunicationChannel = CommunicationChannel;
+                _configuration.DeviceId = DeviceId;
+            }
+            return true;
+        }
     }
 
     public class FiscalDeviceConfigurationWindowManager : DeviceConfigurationWindowManager
@@ -357,7 +496,9 @@ namespace Torvozo.CashDeskApplication
             Comment = configuration == null ? null : configuration.Comment;
         }
 
+        [DisplayName("Comment")]
         public string Comment { get; set; }
+
         public object GetAutomaticConfigurations() { return _configuration == null ? null : _configuration.AutomaticReceipts; }
         public object GetOnDemandConfigurations() { return _configuration == null ? null : _configuration.OnDemandReceipts; }
     }
@@ -379,12 +520,25 @@ namespace Torvozo.CashDeskApplication
             FeedbackEMailAddress = configuration.FeedbackEMailAddress;
         }
 
+        [DisplayName("Sender address")]
         public string ShipperAddress { get; set; }
+
+        [DisplayName("Mail server")]
         public string SMTPServerAddress { get; set; }
+
+        [DisplayName("Port (0: default)")]
         public int SMTPPortNumber { get; set; }
+
+        [DisplayName("Login")]
         public string Login { get; set; }
+
+        [DisplayName("Password"), PasswordPropertyText(true)]
         public string Password { get; set; }
+
+        [DisplayName("SSL encryption")]
         public bool UseSSLEncryption { get; set; }
+
+        [DisplayName("Feedback address")]
         public string FeedbackEMailAddress { get; set; }
     }
 
@@ -399,18 +553,32 @@ namespace Torvozo.CashDeskApplication
             IsDynamicPricing = preferences.IsDynamicPricing;
         }
 
+        [DisplayName("Server check (minutes)")]
         public int CheckOnLineStatusInMinutes { get; set; }
+
+        [DisplayName("Deadline before production (minutes)")]
         public int DeadlineBeforeProductionInMinutes { get; set; }
+
+        [DisplayName("Dynamic pricing")]
         public bool IsDynamicPricing { get; set; }
     }
 
+    /// <summary>The trace level: exceptions only, or the calls of the methods too (from the next start).</summary>
     public class TraceConfigurationWindowManager : ConfigurationWindowManager
     {
+        public enum TraceLevelEnum { Exceptions, MethodCalls }
+
         public TraceConfigurationWindowManager(TraceConfigurationView configuration) : base(string.Empty)
         {
-            TraceLevel = configuration == null ? null : configuration.TraceLevel;
+            Level = configuration != null && Convert.ToString(configuration.TraceLevel) == TraceLevelEnum.MethodCalls.ToString() ? TraceLevelEnum.MethodCalls : TraceLevelEnum.Exceptions;
         }
 
-        public object TraceLevel { get; set; }
+        [DisplayName("Trace level")]
+        public TraceLevelEnum Level { get; set; }
+
+        public object TraceLevel
+        {
+            get { return Level.ToString(); }
+        }
     }
 }

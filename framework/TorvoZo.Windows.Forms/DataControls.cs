@@ -73,7 +73,7 @@ namespace TorvoZo.Windows.Forms
     {
         public ControlMultilineStringData(IMultilineStringDataControlManager manager)
         {
-            TextBox text = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Vertical, Text = Convert.ToString(manager.Value) };
+            TextBox text = new TextBox { Multiline = true, ScrollBars = ScrollBars.Vertical, Dock = DockStyle.Fill, Text = Convert.ToString(manager.Value) };
             text.TextChanged += delegate { manager.Value = text.Text; };
             Controls.Add(text);
         }

@@ -101,6 +101,11 @@ namespace TorvoZo.Windows.Forms
     /// <summary>The manager of a dialog; on its own, a window around a content control.</summary>
     public class SecondaryWindowManager : WindowManager, ISecondaryWindowManager
     {
+        /// <summary>The window calls it on OK: false keeps the window open.</summary>
+        public virtual bool Confirm()
+        {
+            return true;
+        }
     }
 
     /// <summary>A request to show the window of a manager, around an optional content control.</summary>

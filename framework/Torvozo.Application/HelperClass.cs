@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Net.Mail;
 using Torvozo.CashDeskServices;
 using Torvozo.Services;
 using TorvoZo.Windows.Forms;
@@ -25,6 +24,14 @@ namespace Torvozo.Application
             return new StandardMessageBoxParameter { Text = text, Caption = caption ?? string.Empty, StandardMessageBoxButtons = buttons, StandardMessageBoxIcon = icon };
         }
 
+        /// <summary>A box of the owner: its title, the text and the detail below it.</summary>
+        private static StandardMessageBoxParameter Parameters(WindowManager owner, string text, string detailText, StandardMessageBoxButtons buttons, StandardMessageBoxIcon icon)
+        {
+            StandardMessageBoxParameter parameters = Parameters(text, owner.TitleText, buttons, icon);
+            parameters.DetailText = detailText ?? string.Empty;
+            return parameters;
+        }
+
         /// <summary>Shows the message of a refusal (or of an information when Value is true); nothing without a message.</summary>
         public static void ShowValidationViewMessage(ValidationView validationView)
         {
@@ -47,48 +54,38 @@ namespace Torvozo.Application
             Ask(owner, parameters);
         }
 
-        public static StandardMessageBoxButtons ShowQuestionMessageBox(WindowManager owner, string text, string caption)
+        public static StandardMessageBoxButtons ShowQuestionMessageBox(WindowManager owner, string text, string detailText)
         {
-            return Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.YesNo, StandardMessageBoxIcon.Question));
+            return Ask(owner, Parameters(owner, text, detailText, StandardMessageBoxButtons.YesNo, StandardMessageBoxIcon.Question));
         }
 
         /// <summary>A question answered by buttons of its own; returns the one chosen.</summary>
-        public static OneToOneRelationStruct ShowQuestionMessageBox(WindowManager owner, string text, string caption, List<OneToOneRelationStruct> buttons, OneToOneRelationStruct defaultButton)
+        public static OneToOneRelationStruct ShowQuestionMessageBox(WindowManager owner, string text, string detailText, List<OneToOneRelationStruct> buttons, OneToOneRelationStruct defaultButton)
         {
-            StandardMessageBoxParameter parameters = Parameters(text, caption, StandardMessageBoxButtons.None, StandardMessageBoxIcon.Question);
+            StandardMessageBoxParameter parameters = Parameters(owner, text, detailText, StandardMessageBoxButtons.None, StandardMessageBoxIcon.Question);
             parameters.CustomButtons = buttons;
             parameters.DefaultCustomButton = defaultButton;
             Ask(owner, parameters);
             return parameters.CustomResult;
         }
 
-        public static void ShowWarningMessageBox(WindowManager owner, string text, string caption)
+        public static void ShowWarningMessageBox(WindowManager owner, string text, string detailText)
         {
-            Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Warning));
+            Ask(owner, Parameters(owner, text, detailText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Warning));
         }
 
-        public static void ShowInformationMessageBox(WindowManager owner, string text, string caption)
+        public static void ShowInformationMessageBox(WindowManager owner, string text, string detailText)
         {
-            Ask(owner, Parameters(text, caption, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Information));
+            Ask(owner, Parameters(owner, text, detailText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Information));
         }
 
-        /// <summary>The server must be named, the port 0 (default) or a port, the sender and feedback addresses well formed.</summary>
+        /// <summary>The server must be named and the port 0 (default) or a port; a malformed address is typed in the mail window.</summary>
         public static ValidationView ValidateEMailConfiguration(EMailConfigurationView configuration)
         {
             if (configuration == null || string.IsNullOrEmpty(configuration.SMTPServerAddress))
                 return new ValidationView(false, "The mail server is not configured.");
             if (configuration.SMTPPortNumber < 0 || configuration.SMTPPortNumber > 65535)
                 return new ValidationView(false, "The port of the mail server is wrong.");
-            try
-            {
-                foreach (string address in new[] { configuration.ShipperAddress, configuration.FeedbackEMailAddress })
-                    if (!string.IsNullOrEmpty(address))
-                        new MailAddress(address);
-            }
-            catch (FormatException)
-            {
-                return new ValidationView(false, "An address of the mail configuration is malformed.");
-            }
             return new ValidationView(true);
         }
 

@@ -1,6 +1,9 @@
 using System;
+using System.ComponentModel;
 using System.IO;
 using System.Linq;
+using System.Windows.Forms;
+using System.Xml.Linq;
 using Torvozo.CashDeskServices;
 using Torvozo.PresentationLayer;
 using Torvozo.Services;
@@ -12,8 +15,9 @@ namespace Torvozo.CRMApplication
 {
     /// <summary>
     /// The customer side of the cash desk: rights, customers by card, and the letters of the
-    /// orders: a letter is the order's text written into Shared/Letters when the letter
-    /// configuration (LetterConfiguration of the server's data) asks for it.
+    /// orders: a letter is the order's text written into the folder of the letter configuration
+    /// (LetterConfiguration Folder of Local/LocalIni/Letters.xml, relative to the installation;
+    /// Shared/Letters when none is set).
     /// </summary>
     public static class CRMApplicationHelper
     {
@@ -52,24 +56,66 @@ namespace Torvozo.CRMApplication
             return OrderServiceManager.MyInstance.GetOrder(null, orderId) == null ? new ValidationView(false, "The order is unknown.") : new ValidationView(true);
         }
 
+        private static string Root
+        {
+            get { return Environment.GetEnvironmentVariable("G7ROOT") ?? string.Empty; }
+        }
+
+        private static string LetterConfigurationFile
+        {
+            get { return Path.Combine(Path.Combine(Path.Combine(Root, "Local"), "LocalIni"), "Letters.xml"); }
+        }
+
+        private static string LettersFolder
+        {
+            get { return File.Exists(LetterConfigurationFile) ? (string)XElement.Load(LetterConfigurationFile).Attribute("Folder") : Path.Combine("Shared", "Letters"); }
+        }
+
         private static string Letters
         {
-            get { return Path.Combine(Path.Combine(Environment.GetEnvironmentVariable("G7ROOT") ?? string.Empty, "Shared"), "Letters"); }
+            get { return Path.Combine(Root, LettersFolder ?? string.Empty); }
+        }
+
+        /// <summary>The letters can be written: their folder is set and can be made.</summary>
+        private static ValidationView ValidateLetterConfiguration()
+        {
+            try
+            {
+                if (string.IsNullOrEmpty(LettersFolder))
+                    return new ValidationView(false, "The folder of the letters is not configured.");
+                Directory.CreateDirectory(Letters);
+                return new ValidationView(true);
+            }
+            catch (Exception exception)
+            {
+                if (!(exception is IOException || exception is UnauthorizedAccessException || exception is ArgumentException || exception is NotSupportedException))
+                    throw;
+                return new ValidationView(false, "The letters cannot be written into " + Letters + ": " + exception.Message);
+            }
         }
 
         public static ValidationView ValidateManualLetterConfiguration()
         {
-            return new ValidationView(true);
+            return ValidateLetterConfiguration();
         }
 
         public static ValidationView ValidateAutomaticLetterConfiguration()
         {
-            return new ValidationView(true);
+            return ValidateLetterConfiguration();
         }
 
+        /// <summary>The letter configuration dialog: its folder is stored when confirmed, then checked.</summary>
         public static void ShowLetterConfiguration(WindowManager owner)
         {
-            Torvozo.Application.HelperClass.ShowInformationMessageBox(owner, "The letters are written into " + Letters + ".", owner.TitleText);
+            using (LetterConfigurationWindowManager manager = new LetterConfigurationWindowManager(owner.TitleText, LettersFolder))
+            {
+                owner.OnSecondaryWindowRequired(new SecondaryWindowEventArgs(manager, null));
+                if (manager.DialogResult != DialogResult.OK)
+                    return;
+                Directory.CreateDirectory(Path.GetDirectoryName(LetterConfigurationFile));
+                new XElement("LetterConfiguration", new XAttribute("Folder", manager.Folder ?? string.Empty)).Save(LetterConfigurationFile);
+                Torvozo.Application.HelperClass.ShowValidationViewMessage(owner, ValidateLetterConfiguration());
+            }
         }
 
         public static void ProduceLettersAfterEachProducedOrder(WindowManager owner, LoginView login, string orderId)
@@ -87,6 +133,21 @@ namespace Torvozo.CRMApplication
                     File.WriteAllText(Path.Combine(Letters, order.Id + ".txt"), order.StringRepresentation + Environment.NewLine);
             }
         }
+    }
+
+    /// <summary>The letter configuration: the folder the letters are written into, relative to the installation.</summary>
+    public class LetterConfigurationWindowManager : SecondaryWindowManager
+    {
+        public LetterConfigurationWindowManager(string title, string folder)
+        {
+            TitleText = title;
+            ControlHeader = "Letters";
+            Folder = folder;
+            DialogResult = DialogResult.Cancel;
+        }
+
+        [DisplayName("Letters folder")]
+        public string Folder { get; set; }
     }
 
     public class B2CCustomerListWindowManager : ListWindowManager

@@ -21,6 +21,12 @@ namespace Torvozo.Helpers
             get { return Environment.GetEnvironmentVariable("G7ROOT") ?? string.Empty; }
         }
 
+        /// <summary>The file of the trace.</summary>
+        public static string TraceFileName
+        {
+            get { return Path.Combine(Path.Combine(Path.Combine(Root, "Local"), "Trace"), "Torvozo.log"); }
+        }
+
         public static bool UseMethodCallTracking
         {
             get { return _useMethodCallTracking; }
@@ -67,13 +73,12 @@ namespace Torvozo.Helpers
 
         private static void Write(string text)
         {
-            string folder = Path.Combine(Path.Combine(Root, "Local"), "Trace");
             lock (_lock)
             {
                 try
                 {
-                    Directory.CreateDirectory(folder);
-                    File.AppendAllText(Path.Combine(folder, "Torvozo.log"), DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff") + " " + text + Environment.NewLine);
+                    Directory.CreateDirectory(Path.GetDirectoryName(TraceFileName));
+                    File.AppendAllText(TraceFileName, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff") + " " + text + Environment.NewLine);
                 }
                 catch (IOException)
                 {

@@ -1,6 +1,9 @@
 using System;
+using System.ComponentModel;
+using System.ComponentModel.DataAnnotations;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Torvozo.CashDeskPresentationLayer;
 using TorvoZo.Windows.Forms;
@@ -35,6 +38,10 @@ namespace Torvozo.PresentationLayer
         /// <summary>The window of a manager: its own form by the manager's type, else a window around the control.</summary>
         public static Form CreateForm(ISecondaryWindowManager manager, Control control)
         {
+            if (control != null)
+                return new SecondaryWindowForm((SecondaryWindowManager)manager, control);
+            if (manager is CoderMaintenanceWindowManager)
+                return new FormCoderMaintenance((CoderMaintenanceWindowManager)manager);
             if (manager is OnLineConfigurationWindowManager)
                 return new FormOnLineConfiguration((OnLineConfigurationWindowManager)manager);
             if (manager is LoginWindowManager)
@@ -64,7 +71,11 @@ namespace Torvozo.PresentationLayer
         }
     }
 
-    /// <summary>A dialog around a content control (or the manager's texts alone), OK and Cancel.</summary>
+    /// <summary>
+    /// A dialog around a content control, or else showing the fields of the manager: each property
+    /// with a DisplayName (its label) in a plain control of its type, editable unless the manager's
+    /// property of its name and "Enabled" is false. OK asks the manager to confirm.
+    /// </summary>
     public class SecondaryWindowForm : WindowManagerForm
     {
         public SecondaryWindowForm(SecondaryWindowManager manager, Control control) : base(manager)
@@ -75,8 +86,68 @@ namespace Torvozo.PresentationLayer
                 Controls.Add(control);
                 control.BringToFront();
             }
-            AcceptButton = AddButton("OK", delegate { CloseWith(DialogResult.OK); });
+            else
+            {
+                TableLayoutPanel fields = null;
+                foreach (PropertyInfo property in manager.GetType().GetProperties())
+                {
+                    DisplayNameAttribute name = (DisplayNameAttribute)Attribute.GetCustomAttribute(property, typeof(DisplayNameAttribute));
+                    if (name == null)
+                        continue;
+                    Control field = AddField(fields ?? (fields = AddFields()), name.DisplayName, Bind(property));
+                    PropertyInfo enabled = manager.GetType().GetProperty(property.Name + "Enabled");
+                    if (enabled != null)
+                        field.Enabled = (bool)enabled.GetValue(manager, null);
+                }
+            }
+            AcceptButton = AddButton("OK", delegate
+            {
+                if (manager.Confirm())
+                    CloseWith(DialogResult.OK);
+            });
             CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
+        }
+
+        private Control Bind(PropertyInfo property)
+        {
+            string name = property.Name;
+            Type type = property.PropertyType;
+            if (type == typeof(bool))
+                return BindCheck(name, string.Empty);
+            if (type == typeof(int))
+                return BindNumber(name, 0, 999999);
+            if (type == typeof(decimal))
+            {
+                NumericUpDown number = new NumericUpDown { DecimalPlaces = 2, Minimum = -9999999, Maximum = 9999999, Width = 140 };
+                OnRefresh(name, delegate { number.Value = Property<decimal>(name); });
+                number.ValueChanged += delegate { SetProperty(name, number.Value); };
+                return number;
+            }
+            if (type == typeof(DateTime))
+            {
+                DateTimePicker date = new DateTimePicker { Format = DateTimePickerFormat.Short, Width = 140 };
+                OnRefresh(name, delegate { date.Value = Property<DateTime>(name); });
+                date.ValueChanged += delegate { SetProperty(name, date.Value.Date); };
+                return date;
+            }
+            if (type.IsEnum)
+            {
+                ComboBox choice = new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList, Width = 240 };
+                choice.Items.AddRange(Enum.GetValues(type).Cast<object>().ToArray());
+                OnRefresh(name, delegate { choice.SelectedItem = Property<object>(name); });
+                choice.SelectedIndexChanged += delegate { SetProperty(name, choice.SelectedItem); };
+                return choice;
+            }
+            PasswordPropertyTextAttribute password = (PasswordPropertyTextAttribute)Attribute.GetCustomAttribute(property, typeof(PasswordPropertyTextAttribute));
+            TextBox text = BindText(name, password != null && password.Password);
+            DataTypeAttribute dataType = (DataTypeAttribute)Attribute.GetCustomAttribute(property, typeof(DataTypeAttribute));
+            if (dataType != null && dataType.DataType == DataType.MultilineText)
+            {
+                text.Multiline = true;
+                text.ScrollBars = ScrollBars.Vertical;
+                text.Size = new Size(420, 160);
+            }
+            return text;
         }
     }
 

@@ -1,6 +1,7 @@
 // Stand-in for the cash desk back end: the configurations of the cash desk's devices and their
 // initialisation. A configuration is stored at the cash desk (Local/LocalIni/CashDesk.xml) or for
-// all cash desks (the server's element of the same name); the cash desk's own one applies first.
+// all cash desks (the server's element of the same name); the cash desk's own one applies first,
+// and an empty one when none is stored.
 // A device is reached on its communication channel: "host:port" must accept a TCP connection, any
 // other channel is a device path (a serial device, or a file standing in for one) that must exist.
 using System;
@@ -16,12 +17,19 @@ namespace Torvozo.CashDeskServices
 {
     internal static class Settings
     {
-        internal static T Get<T>(string name) where T : ConfigurationView
+        /// <summary>The cash desk's configuration, else the general one, else an empty one of the cash desk.</summary>
+        internal static T Get<T>(string name) where T : ConfigurationView, new()
         {
-            return Get<T>(name, SettingsLevelEnum.CashDesk) ?? Get<T>(name, SettingsLevelEnum.General);
+            return Stored<T>(name, SettingsLevelEnum.CashDesk) ?? Stored<T>(name, SettingsLevelEnum.General) ?? new T { Level = SettingsLevelEnum.CashDesk };
         }
 
-        internal static T Get<T>(string name, SettingsLevelEnum level) where T : ConfigurationView
+        /// <summary>The configuration of the level (an empty one when none is stored).</summary>
+        internal static T Get<T>(string name, SettingsLevelEnum level) where T : ConfigurationView, new()
+        {
+            return Stored<T>(name, level) ?? new T { Level = level };
+        }
+
+        private static T Stored<T>(string name, SettingsLevelEnum level) where T : ConfigurationView
         {
             T configuration = Model.View<T>(level == SettingsLevelEnum.CashDesk ? Model.Local(name) : Model.Rows(name).FirstOrDefault());
             if (configuration != null)
@@ -361,8 +369,10 @@ namespace Torvozo.CashDeskServices
 
     /// <summary>
     /// The cards (data carriers): the desk's card reader is a device stand-in, the file at the
-    /// cash desk's CardReader path, holding the id of the card laid on it; the server's DataCarrier
-    /// elements are the cards known (Recycled, Spoilt).
+    /// cash desk's CardReader path: a line for each card laid on it, the first one on the reader (a
+    /// blank line, a card whose id cannot be read); ejecting a card removes its line. The server's
+    /// DataCarrier elements are the cards known (Recycled, Spoilt); the operations issued on a card
+    /// (their DataCarrierId) are the products it holds.
     /// </summary>
     public class DataCarrierServiceManager
     {
@@ -373,11 +383,24 @@ namespace Torvozo.CashDeskServices
             get { return _myInstance; }
         }
 
-        private static DataCarrierView ReadCard()
+        private static string Reader
         {
-            string reader = Users.DevicePath(Model.Value(Model.CashDesk, "CardReader"));
-            string id = File.Exists(reader) ? File.ReadAllText(reader).Trim() : string.Empty;
-            return id.Length == 0 ? null : new DataCarrierView(id, Model.Value(Model.Row("DataCarrier", id), "StringRepresentation") ?? id);
+            get { return Users.DevicePath(Model.Value(Model.CashDesk, "CardReader")); }
+        }
+
+        private static string[] Cards()
+        {
+            return File.Exists(Reader) ? File.ReadAllLines(Reader) : new string[0];
+        }
+
+        /// <summary>The card on the reader, or null.</summary>
+        public DataCarrierView ReadDataCarrier()
+        {
+            string[] cards = Cards();
+            if (cards.Length == 0)
+                return null;
+            string id = cards[0].Trim();
+            return new DataCarrierView(id, Model.Value(Model.Row("DataCarrier", id), "StringRepresentation") ?? id);
         }
 
         public ValidationView GetDataCarrierRight(LoginView login, ShiftView shift, TransactionView transaction, DataCarrierFunctionEnum function)
@@ -404,9 +427,17 @@ namespace Torvozo.CashDeskServices
             return new ValidationView(true);
         }
 
+        /// <summary>The products of the card: a new operation (in no transaction) for each operation issued on it.</summary>
         public ProductOperationView[] GetProductOperationsFromDataCarrier(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, DataCarrierView dataCarrier)
         {
-            return Model.Views<ProductOperationView>("ProductOperation", e => dataCarrier != null && (string)e.Attribute("DataCarrierId") == dataCarrier.Id);
+            ProductOperationView[] operations = Model.Views<ProductOperationView>("ProductOperation", e => dataCarrier != null && !string.IsNullOrEmpty(dataCarrier.Id) && (string)e.Attribute("DataCarrierId") == dataCarrier.Id);
+            foreach (ProductOperationView operation in operations)
+            {
+                operation.Id = null;
+                operation.TransactionId = null;
+                operation.Type = ProductOperationTypeEnum.Sale;
+            }
+            return operations;
         }
 
         public bool WarnIfNullProductOperationsOnDataCarrierSelection(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, DataCarrierView dataCarrier)
@@ -416,7 +447,11 @@ namespace Torvozo.CashDeskServices
 
         public ValidationView EjectDataCarrier()
         {
-            return ReadCard() == null ? Model.Refused("There is no card on the reader.") : new ValidationView(true);
+            string[] cards = Cards();
+            if (cards.Length == 0)
+                return Model.Refused("There is no card on the reader.");
+            File.WriteAllLines(Reader, cards.Skip(1).ToArray());
+            return new ValidationView(true);
         }
 
         public ListAttributeTypeView GetRecyclingMedia(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
@@ -435,29 +470,39 @@ namespace Torvozo.CashDeskServices
             return new RecycleDataCarrierValidationView { Value = RecycleDataCarrierValidationValueEnum.Valid, Message = string.Empty };
         }
 
+        /// <summary>Erases the card and hands it on (ejects it).</summary>
         public ValidationView RecycleDataCarrier(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, DataCarrierView dataCarrier)
         {
             XElement card = Model.Row("DataCarrier", dataCarrier.Id) ?? Model.Add("DataCarrier");
             Model.Set(card, "Id", dataCarrier.Id);
             Model.Set(card, "Recycled", true);
-            return new ValidationView(true);
+            return EjectDataCarrier();
         }
 
+        /// <summary>Recycles every card laid on the reader but the spoilt ones (ejected).</summary>
         public ValidationView RecycleDataCarriers(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, AttributeView medium)
         {
-            DataCarrierView card = ReadCard();
-            return card == null ? Model.Refused("There is no card on the reader.") : RecycleDataCarrier(login, shift, transaction, productOperation, card);
+            int recycled = 0, total = 0;
+            for (DataCarrierView card = ReadDataCarrier(); card != null; card = ReadDataCarrier(), total++)
+            {
+                if (ValidateRecycleDataCarrier(login, shift, transaction, productOperation, card).Value == RecycleDataCarrierValidationValueEnum.SpoiltDataCarrier)
+                    EjectDataCarrier();
+                else if (RecycleDataCarrier(login, shift, transaction, productOperation, card).Value)
+                    recycled++;
+            }
+            if (total == 0)
+                return Model.Refused("There is no card on the reader.");
+            return new ValidationView(true, recycled + " of " + total + " cards recycled.");
         }
 
         public DataCarrierView StartRecycleDataCarrier(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, AttributeView medium)
         {
-            return ReadCard();
+            return ReadDataCarrier();
         }
 
         public DataCarrierView ContinueRecycleDataCarrier(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation)
         {
-            DataCarrierView card = ReadCard();
-            return card != null && Model.Flag(Model.Row("DataCarrier", card.Id), "Recycled") ? null : card;
+            return ReadDataCarrier();
         }
     }
 }

@@ -39,6 +39,7 @@ namespace Torvozo.CashDeskServices
             return login;
         }
 
+        /// <summary>Fills the login from its user; a supervisor login stays one.</summary>
         internal static void Fill(LoginView login, XElement user)
         {
             login.Id = Model.Value(user, "ShortName");
@@ -47,13 +48,15 @@ namespace Torvozo.CashDeskServices
             login.CompanyId = Model.Value(user, "CompanyId");
             login.CultureId = Model.Value(user, "CultureId");
             login.SaleProfileId = Model.Value(user, "SaleProfileId");
-            login.LoginMode = (LoginModeEnum)Model.Parse(Model.Value(user, "LoginMode") ?? "Normal", typeof(LoginModeEnum));
+            if (login.LoginMode != LoginModeEnum.Supervisor)
+                login.LoginMode = (LoginModeEnum)Model.Parse(Model.Value(user, "LoginMode") ?? "Normal", typeof(LoginModeEnum));
         }
     }
 
     public class LoginServiceManager
     {
         private static readonly LoginServiceManager _myInstance = new LoginServiceManager();
+        private bool _autoLogonChanged;
 
         public static LoginServiceManager MyInstance
         {
@@ -94,9 +97,19 @@ namespace Torvozo.CashDeskServices
             return user == null ? null : Users.Login(user, Model.Value(autoLogon, "SaleProfilePassword"));
         }
 
+        /// <summary>Stores the login for automatic logon (null: none); it applies from the next start.</summary>
+        public ValidationView SetAutologon(LoginView login)
+        {
+            XElement autoLogon = login == null ? null : new XElement("AutoLogon", new XAttribute("Id", login.Id), new XAttribute("SaleProfilePassword", login.SaleProfilePassword ?? string.Empty));
+            _autoLogonChanged |= !XNode.DeepEquals(autoLogon, Model.Local("AutoLogon"));
+            Model.SetLocal("AutoLogon", autoLogon);
+            return new ValidationView(true);
+        }
+
+        /// <summary>A restart applies an automatic logon that was changed.</summary>
         public ValidationView IsRestartNeededAfterSetAutologon()
         {
-            return new ValidationView(false);
+            return new ValidationView(_autoLogonChanged);
         }
 
         private static string KeyReaderPath

@@ -86,12 +86,17 @@ namespace Torvozo.CashDeskServices
             return new ValidationView(true);
         }
 
-        /// <summary>The report of a shift: its transactions and money movements.</summary>
+        /// <summary>The report of a shift: the cash desk's shifts, the shift's transactions, or (the operations, the daily action) their operations and the money movements.</summary>
         public CrystalDecisions.CrystalReports.Engine.ReportDocument GetShiftReport(LoginView login, ShiftView shift, ReportTypeEnum reportType)
         {
-            TransactionView[] transactions = Model.Rows("Transaction").Where(e => (string)e.Attribute("ShiftId") == shift.Id).Select(Transactions.View).ToArray();
+            XElement[] transactions = Model.Rows("Transaction").Where(e => (string)e.Attribute("ShiftId") == shift.Id).ToArray();
+            if (reportType == ReportTypeEnum.Shifts)
+                return Catalog.Report(GetShifts(login).Cast<object>().ToArray());
+            if (reportType == ReportTypeEnum.Transactions)
+                return Catalog.Report(transactions.Select(Transactions.View).Cast<object>().ToArray());
+            ProductOperationView[] operations = transactions.SelectMany(e => Transactions.Lines("ProductOperation", (string)e.Attribute("Id"))).Select(Model.View<ProductOperationView>).ToArray();
             MoneyMovementView[] movements = Model.Rows("MoneyMovement").Where(e => (string)e.Attribute("ShiftId") == shift.Id).Select(Model.View<MoneyMovementView>).ToArray();
-            return Catalog.Report(transactions.Cast<object>().Concat(movements).ToArray());
+            return Catalog.Report(operations.Cast<object>().Concat(movements).ToArray());
         }
 
         public ShiftPreferenceView GetShiftPreference(LoginView login, ShiftView shift)
@@ -160,6 +165,8 @@ namespace Torvozo.CashDeskServices
         {
             if (shift == null || Model.Row("Shift", shift.Id) == null)
                 return Model.Refused("There is no shift to book the movement on.");
+            if (movement.Amount <= 0)
+                return Model.Refused("The amount must be positive.");
             XElement row = Model.Element("MoneyMovement", movement);
             row.SetAttributeValue("ShiftId", shift.Id);
             row.SetAttributeValue("Id", Model.NewId("MoneyMovement"));
