@@ -56,7 +56,7 @@ namespace TorvoZo.Windows.Forms
     }
 
     /// <summary>The list of a list-data manager; the item chosen is its value.</summary>
-    public class ControlListData : Control
+    public class ControlListData : Panel
     {
         public ControlListData(IListDataControlManager manager)
         {
@@ -69,11 +69,11 @@ namespace TorvoZo.Windows.Forms
     }
 
     /// <summary>The text box of a multi-line text manager.</summary>
-    public class ControlMultilineStringData : Control
+    public class ControlMultilineStringData : Panel
     {
         public ControlMultilineStringData(IMultilineStringDataControlManager manager)
         {
-            TextBox text = new TextBox { Multiline = true, ScrollBars = ScrollBars.Vertical, Dock = DockStyle.Fill, Text = Convert.ToString(manager.Value) };
+            TextBox text = new TextBox { Dock = DockStyle.Fill, Multiline = true, ScrollBars = ScrollBars.Vertical, Text = Convert.ToString(manager.Value) };
             text.TextChanged += delegate { manager.Value = text.Text; };
             Controls.Add(text);
         }

@@ -82,8 +82,11 @@ namespace Torvozo.CashDeskServices
             return b2cCustomer == null ? null : Model.View<FamilyView>(Model.Row("Family", Model.Value(Model.Row("B2CCustomer", b2cCustomer.Id), "FamilyId")));
         }
 
+        /// <summary>The family of the customer (without customer, nothing to keep).</summary>
         public ValidationView SetPreferredFamily(LoginView login, B2CCustomerView b2cCustomer, string familyId)
         {
+            if (b2cCustomer == null)
+                return new ValidationView(true);
             XElement row = Model.Row("B2CCustomer", b2cCustomer == null ? null : b2cCustomer.Id);
             if (row == null || (familyId != null && Model.Row("Family", familyId) == null))
                 return Model.Refused("The customer or the family is unknown.");

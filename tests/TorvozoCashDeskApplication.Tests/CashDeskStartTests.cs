@@ -24,7 +24,7 @@ namespace Torvozo.CashDeskApplication.Tests
     /// </summary>
     public class CashDeskStartTests
     {
-        private static readonly bool Prepared = Prepare();
+        internal static readonly bool Prepared = Prepare();
         private static readonly string Root = Environment.GetEnvironmentVariable("G7ROOT");
 
         private static bool Prepare()
@@ -77,7 +77,7 @@ namespace Torvozo.CashDeskApplication.Tests
             return texts;
         }
 
-        private static LoginView Login(string user, string password)
+        internal static LoginView Login(string user, string password)
         {
             LoginView login = new LoginView { Id = user, SaleProfilePassword = password };
             Assert.Equal(LoginValidationValueEnum.Ok_0, LoginServiceManager.MyInstance.ValidateLogin(login).Value);
