@@ -68,4 +68,8 @@ Public Class GBString
         Value = If(Source Is Nothing OrElse IsDBNull(Source), "", Convert.ToString(Source))
     End Sub
 
+    Public Function VBtoCR() As String
+        Return (New GBGlobal).GB.VBtoCR(Value)
+    End Function
+
 End Class

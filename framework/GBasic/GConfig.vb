@@ -11,6 +11,17 @@ Public Class GConfig
     Public bUseOpenFile As Boolean
     Private ReadOnly m_Sections As New Dictionary(Of String, Dictionary(Of String, String))(StringComparer.OrdinalIgnoreCase)
 
+    Public Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Bound to the file at Path (Init), which is created empty when missing and bCreate is set.
+    ''' </summary>
+    Public Sub New(ByVal Path As String, ByVal bCreate As Boolean)
+        If bCreate AndAlso Not File.Exists(Path) Then File.WriteAllText(Path, "")
+        Init(Path)
+    End Sub
+
     Public Function Init(ByVal Path As String) As Boolean
         m_Path = Path
         m_Sections.Clear()

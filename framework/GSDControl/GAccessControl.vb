@@ -34,6 +34,8 @@ Public Enum CreateBarcodePermissionsStatusEnum
     NoPermissionBarCode
     krNoBarcode = NoPermissionBarCode
     BarCodePrintDataAvailable
+    [Error] = NotEnoughTicketsToPrint
+    NotUsed = NoPermissionBarCode
 End Enum
 
 Public Class CreateBarcodePermissionsView

@@ -7,9 +7,10 @@
 '   Table=...            table the rows come from
 '   Fields=A,B,C         its columns shown
 ' The rows are read through the ODBC DSN given to SetDatabaseLogon (as server name), filtered by
-' RecordSelectionFormula ({Table.Field} names, = <> AND OR and quoted texts) and ordered by the
-' sort fields. The text form of a report is its title, each formula set (name: value), a header
-' line and one line per row; ExportToDisk writes it.
+' RecordSelectionFormula ({Table.Field} names, = <> AND OR IN, like with * and ?, and quoted
+' texts) and ordered by the sort fields. A subreport takes its own logon. The text form of a
+' report is its title (SummaryInfo's, else the file's), each formula set (name: value), each
+' parameter (name: value), a header line and one line per row; ExportToDisk writes it.
 '----------------------------------------------------------------------------------------------
 Namespace CrystalReports.Engine
 
@@ -22,10 +23,13 @@ Namespace CrystalReports.Engine
         Private mTable As String = ""
         Private mFields As String = ""
         Private mConnect As String = ""
+        Private ReadOnly mSubreports As New Dictionary(Of String, ReportDocument)(StringComparer.OrdinalIgnoreCase)
+        Private ReadOnly mParameters As New List(Of String)
 
         Public RecordSelectionFormula As String = ""
         Public ReadOnly DataDefinition As New DataDefinition
         Public ReadOnly PrintOptions As New PrintOptions
+        Public ReadOnly SummaryInfo As New SummaryInfo
 
         Public ReadOnly Property FileName() As String
             Get
@@ -54,6 +58,17 @@ Namespace CrystalReports.Engine
             mConnect = "DSN=" & Server & If(User = "", "", ";UID=" & User) & If(Password = "", "", ";PWD=" & Password)
         End Sub
 
+        Public ReadOnly Property Subreports(ByVal Name As String) As ReportDocument
+            Get
+                If Not mSubreports.ContainsKey(Name) Then mSubreports(Name) = New ReportDocument
+                Return mSubreports(Name)
+            End Get
+        End Property
+
+        Public Sub SetParameterValue(ByVal Name As String, ByVal Value As Object)
+            mParameters.Add(Name & ": " & Convert.ToString(Value))
+        End Sub
+
         Public Sub SetDataSource(ByVal DataSource As Object)
             mDataSource = DataSource
         End Sub
@@ -65,7 +80,10 @@ Namespace CrystalReports.Engine
             If TypeOf mDataSource Is DataSet AndAlso CType(mDataSource, DataSet).Tables.Count > 0 Then Return CType(mDataSource, DataSet).Tables(0)
             If TypeOf mDataSource Is DataTable Then Return CType(mDataSource, DataTable)
             Dim SQL As String = "SELECT " & mFields & " FROM " & mTable
-            If RecordSelectionFormula <> "" Then SQL &= " WHERE " & Text.RegularExpressions.Regex.Replace(RecordSelectionFormula, "\{([^}]*)\}", "$1")
+            If RecordSelectionFormula <> "" Then
+                Dim Condition As String = Text.RegularExpressions.Regex.Replace(RecordSelectionFormula, "\{([^}]*)\}", "$1")
+                SQL &= " WHERE " & Text.RegularExpressions.Regex.Replace(Condition, "(?i)\blike\s+'((?:[^']|'')*)'", Function(m) "LIKE '" & m.Groups(1).Value.Replace("*", "%").Replace("?", "_") & "'")
+            End If
             Dim Order As New List(Of String)
             For Each Sort As SortField In DataDefinition.SortFields
                 Order.Add(Sort.Field.Trim("{"c, "}"c) & If(Sort.SortDirection = SortDirection.DescendingOrder, " DESC", ""))
@@ -80,9 +98,12 @@ Namespace CrystalReports.Engine
         Friend Function ToText() As String
             Dim Rows As DataTable = ReadRows()
             Dim Text As New System.Text.StringBuilder
-            Text.AppendLine(mTitle)
+            Text.AppendLine(If(SummaryInfo.ReportTitle <> "", SummaryInfo.ReportTitle, mTitle))
             For Each Formula As FormulaFieldDefinition In DataDefinition.FormulaFields
                 Text.AppendLine(Formula.Name & ": " & Formula.Text.Trim("'"c, """"c))
+            Next
+            For Each Parameter As String In mParameters
+                Text.AppendLine(Parameter)
             Next
             Text.AppendLine()
             Dim Cells As New List(Of String)
@@ -190,6 +211,10 @@ Namespace CrystalReports.Engine
 
     Public Class PrintOptions
         Public PrinterName As String = ""
+    End Class
+
+    Public Class SummaryInfo
+        Public ReportTitle As String = ""
     End Class
 
 End Namespace

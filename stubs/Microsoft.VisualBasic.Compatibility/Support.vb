@@ -42,6 +42,13 @@ Namespace VB6
             Return Result.ToString()
         End Function
 
+        ' Twips (1/1440 inch) to pixels at the screen's horizontal resolution
+        Public Function TwipsToPixelsX(ByVal X As Double) As Single
+            Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
+                Return CSng(X * g.DpiX / 1440)
+            End Using
+        End Function
+
     End Module
 
 End Namespace

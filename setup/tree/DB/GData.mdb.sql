@@ -1,9 +1,10 @@
--- General data of the installation: its company and settings, the users of the cash desks and
--- their rights, payment types, contract customers, units, tickets and groups of tickets
-CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT, NewFontsCodingUnit INTEGER NOT NULL DEFAULT 1);
-INSERT INTO GDConfig (CompanyCode, TermPayment_Code) VALUES ('59', 'TERM');
-CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL);
-INSERT INTO Company (Code, Name) VALUES ('59', 'Station');
+-- General data of the installation: its company and settings, the companies (those of one
+-- configuration share their price groups), the users of the cash desks and their rights, payment
+-- types, contract customers, units, tickets and groups of tickets, cash desks, supports, price groups
+CREATE TABLE GDConfig (CompanyCode TEXT NOT NULL, TermPayment_Code TEXT, NewFontsCodingUnit INTEGER NOT NULL DEFAULT 1, ReservedPriceGroup TEXT);
+INSERT INTO GDConfig (CompanyCode, TermPayment_Code, ReservedPriceGroup) VALUES ('59', 'TERM', 'RES');
+CREATE TABLE Company (Code TEXT PRIMARY KEY, Name TEXT NOT NULL, ConfigCode TEXT NOT NULL, OtherConfigSuppliers INTEGER NOT NULL);
+INSERT INTO Company (Code, Name, ConfigCode, OtherConfigSuppliers) VALUES ('59', 'Station', 'C1', 0);
 CREATE TABLE Cashier (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT, Password TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
 INSERT INTO Cashier (CompanyCode, Code, Name, Password) VALUES
  ('59', 'CHEF1', 'Chef de caisse', 'chef'),
@@ -12,7 +13,10 @@ CREATE TABLE CashierRight (CompanyCode TEXT NOT NULL, CashierCode TEXT NOT NULL,
 INSERT INTO CashierRight (CompanyCode, CashierCode, RightCode) VALUES
  ('59', 'CHEF1', 'SDeviceConfiguration'),
  ('59', 'CHEF1', 'SSale'),
- ('59', 'CAIS1', 'SSale');
+ ('59', 'CHEF1', 'SGDRideContract'),
+ ('59', 'CHEF1', 'SGDRideContractUpd'),
+ ('59', 'CAIS1', 'SSale'),
+ ('59', 'CAIS1', 'SGDRideContract');
 CREATE TABLE PaymentType (Code TEXT PRIMARY KEY, Label TEXT NOT NULL);
 INSERT INTO PaymentType (Code, Label) VALUES ('ESP', 'Espèces'), ('CB', 'Carte bancaire'), ('TERM', 'A terme');
 CREATE TABLE ContractCustomer (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Name TEXT NOT NULL, PRIMARY KEY (CompanyCode, Code));
@@ -56,4 +60,9 @@ CREATE TABLE SupportPrintParameters (SupportCompanyCode TEXT NOT NULL, SupportCo
   CashDeskCompanyCode TEXT NOT NULL DEFAULT '', CashDeskCode TEXT NOT NULL DEFAULT '', UseMetamorphosis INTEGER NOT NULL,
   HeatingTime INTEGER NOT NULL, EraseTime INTEGER NOT NULL, FastEraseTime INTEGER NOT NULL, Pressure INTEGER NOT NULL, EraseLength INTEGER NOT NULL);
 INSERT INTO SupportPrintParameters (SupportCompanyCode, SupportCode, CoderFamily, UseMetamorphosis, HeatingTime, EraseTime, FastEraseTime, Pressure, EraseLength) VALUES
- ('59', 'TRW1', '370TX', 0, 50, 60, 25, 0, 40);
+ ('59', 'TRW1', '370TX', 0, 50, 60, 25, 0, 40),
+ ('59', 'TRW1', 'Unlimited', 0, 40, 60, 30, 0, 40);
+CREATE TABLE PriceGroup (CompanyCode TEXT NOT NULL, Code TEXT NOT NULL, Label TEXT, PRIMARY KEY (CompanyCode, Code));
+INSERT INTO PriceGroup (CompanyCode, Code, Label) VALUES
+ ('59', 'AD', 'Adults'), ('59', 'CH', 'Children'), ('59', 'SE', 'Seniors'), ('59', 'ST', 'Students'),
+ ('59', 'VA', 'Valuation adults'), ('59', 'VC', 'Valuation children'), ('59', 'RES', 'Reserved');
