@@ -82,14 +82,15 @@ namespace Torvozo.CashDeskServices
             return b2cCustomer == null ? null : Model.View<FamilyView>(Model.Row("Family", Model.Value(Model.Row("B2CCustomer", b2cCustomer.Id), "FamilyId")));
         }
 
-        /// <summary>The family of a customer; without a customer, the family of the one chosen, which must be known.</summary>
+        /// <summary>The family of the customer (without customer, nothing to keep).</summary>
         public ValidationView SetPreferredFamily(LoginView login, B2CCustomerView b2cCustomer, string familyId)
         {
+            if (b2cCustomer == null)
+                return new ValidationView(true);
             XElement row = Model.Row("B2CCustomer", b2cCustomer == null ? null : b2cCustomer.Id);
-            if ((b2cCustomer != null && row == null) || (familyId != null && Model.Row("Family", familyId) == null))
+            if (row == null || (familyId != null && Model.Row("Family", familyId) == null))
                 return Model.Refused("The customer or the family is unknown.");
-            if (row != null)
-                Model.Set(row, "FamilyId", familyId);
+            Model.Set(row, "FamilyId", familyId);
             return new ValidationView(true);
         }
 

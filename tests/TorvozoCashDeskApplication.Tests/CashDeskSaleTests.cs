@@ -147,9 +147,20 @@ namespace Torvozo.CashDeskApplication.Tests
             Press("Swatch");
             Assert.True(Button("Keycard").Pressed);
             Assert.False(Button("Time").Enabled);
-            Assert.False(Button("Help").Enabled);
-            Press("Back");
-            Assert.True(Button("Customer").Enabled);
+            Assert.True(Button("Help").Enabled);
+            string help = System.IO.Path.Combine(Environment.GetEnvironmentVariable("G7ROOT"), "CashDesk", "Help", "CashDesk.txt");
+            System.IO.File.Move(help, help + ".moved");
+            try
+            {
+                Press("Back");
+                Assert.True(Button("Customer").Enabled);
+                Press("Options");
+                Assert.False(Button("Help").Enabled);
+            }
+            finally
+            {
+                System.IO.File.Move(help + ".moved", help);
+            }
         }
     }
 }

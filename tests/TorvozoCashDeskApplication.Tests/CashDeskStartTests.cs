@@ -77,7 +77,7 @@ namespace Torvozo.CashDeskApplication.Tests
             return texts;
         }
 
-        private static LoginView Login(string user, string password)
+        internal static LoginView Login(string user, string password)
         {
             LoginView login = new LoginView { Id = user, SaleProfilePassword = password };
             Assert.Equal(LoginValidationValueEnum.Ok_0, LoginServiceManager.MyInstance.ValidateLogin(login).Value);
