@@ -158,17 +158,27 @@ namespace Torvozo.CRMApplication
     /// <summary>The pad of customers; the family chosen is the one of the customer chosen.</summary>
     public class B2CCustomerObjectPadWindowManager : ObjectPadWindowManager
     {
+        private readonly bool _cardCapture;
+
         public B2CCustomerObjectPadWindowManager(LoginView login, bool cardCapture)
             : this(B2CCustomerServiceManager.MyInstance.GetB2CCustomers(null, null, null, null))
         {
+            _cardCapture = cardCapture;
         }
 
         protected B2CCustomerObjectPadWindowManager(B2CCustomerView[] customers) : base("Customers", customers)
         {
         }
 
-        /// <summary>A card read in the pad (none: the pad reads no card).</summary>
-        public string CapturedCardId { get; protected set; }
+        /// <summary>With card capture, the card on the desk's reader when the pad is left (none: null).</summary>
+        public string CapturedCardId
+        {
+            get
+            {
+                DataCarrierView card = _cardCapture ? DataCarrierServiceManager.MyInstance.ReadDataCarrier() : null;
+                return card == null ? null : card.Id;
+            }
+        }
 
         public string SelectedFamilyId
         {
