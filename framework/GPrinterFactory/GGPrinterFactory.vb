@@ -10,15 +10,23 @@ Public Class GGPrinterFactory
     ''' The printer's driver, or Nothing (traced) when its assembly or class cannot be found.
     ''' </summary>
     Public Shared Function CreatePrinterDriver(ByVal Printer As GPrinter) As GPrinterDriver
-        Dim AssemblyName As String = Printer.PrinterType.AssemblyName
+        Dim Driver As Object = CreateInstance(Printer.PrinterType.AssemblyName, Printer.PrinterType.ClassName, Printer)
+        If Driver Is Nothing Then GGDevice.TracePrintEngine.Print(GBasicCS.TraceLevel.Error, "No driver {0} in {1}.dll for printer {2}", Printer.PrinterType.ClassName, Printer.PrinterType.AssemblyName, Printer.PrinterName)
+        Return CType(Driver, GPrinterDriver)
+    End Function
+
+    ''' <summary>
+    ''' An object of the class ClassName of &lt;AssemblyName&gt;.dll made with Args, or Nothing when
+    ''' the assembly or class cannot be found.
+    ''' </summary>
+    Public Shared Function CreateInstance(ByVal AssemblyName As String, ByVal ClassName As String, ByVal ParamArray Args() As Object) As Object
         Dim Folder As String = AppDomain.CurrentDomain.BaseDirectory
         For Each FileName As String In New String() {Path.Combine(Folder, AssemblyName & ".dll"), Path.Combine(Folder, "..", AssemblyName, AssemblyName & ".dll")}
             If AssemblyName = "" OrElse Not File.Exists(FileName) Then Continue For
-            Dim DriverType As Type = Reflection.Assembly.LoadFrom(FileName).GetType(Printer.PrinterType.ClassName)
-            If DriverType Is Nothing Then Exit For
-            Return CType(Activator.CreateInstance(DriverType, Printer), GPrinterDriver)
+            Dim ClassType As Type = Reflection.Assembly.LoadFrom(FileName).GetType(ClassName)
+            If ClassType Is Nothing Then Exit For
+            Return Activator.CreateInstance(ClassType, Args)
         Next
-        GGDevice.TracePrintEngine.Print(GBasicCS.TraceLevel.Error, "No driver {0} in {1}.dll for printer {2}", Printer.PrinterType.ClassName, AssemblyName, Printer.PrinterName)
         Return Nothing
     End Function
 

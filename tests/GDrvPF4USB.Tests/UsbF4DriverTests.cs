@@ -65,6 +65,8 @@ namespace GDrvPF4USB.Tests
                 Directory.CreateDirectory(Path.GetDirectoryName(f.Replace(source, target)));
                 File.Copy(f, f.Replace(source, target));
             }
+            // The access-control module is found by its path, the test runner being the program.
+            File.AppendAllText(Path.Combine(target, "Shared", "AccessControl.INI"), "[AccessControl]\nAssembly=" + Path.Combine(Path.GetDirectoryName(typeof(StandIn).Assembly.Location), "..", "AccessControl", "AccessControl") + "\n");
             Environment.SetEnvironmentVariable("G7ROOT", target);
             new GBasic.GBGlobal().GB.Init(true);
             return target;
@@ -192,6 +194,27 @@ namespace GDrvPF4USB.Tests
                 driver.Dispose();
                 Assert.Equal(1, ReadRequest(request.GetFileName(@"PRINT\INPROCESS")).NumberOfPrinted);
                 Assert.Equal(new[] { "clip on", "clip barcode on", "an 1", "dir 3", "barset \"EAN13\",5,2,1,96", "barfont OFF", "pp 40,80", "pb \"4006381333931\"", "cut 0 on" }, printer.Job(1));
+            }
+        }
+
+        [Fact]
+        public void TicketCodesGetPermissionsWhoseBarcodeIsPrintedAndThatCancelWithdraws()
+        {
+            using (StandIn printer = new StandIn("access"))
+            {
+                GPrinterDriver driver = LoadDriver(SetPrinter(printer.Device + ",9600,n,8,1"));
+                string file = WriteRequest("A1", 1, 1, "TicketCount=2", "[Ticket1]", "TicketCode=DAY", "[Ticket2]", "TicketCode=PARK", "ValidTo=2026-04-30");
+                GRequest request = ReadRequest(file);
+                File.Delete(file);
+                string text = null;
+                Assert.Equal(GDeclaration.ERequestStatus.Printed, driver.Edit(request, ref text));
+                driver.Dispose();
+                int number = int.Parse(request.RTicketsCodes[1].PermissionSerialNumber);
+                Assert.Contains("pb \"" + number.ToString("D12") + "\"", printer.Job(1));
+                string permissions = Path.Combine(Root, "Shared", "AccessPermissions.txt");
+                Assert.Equal(new[] { number + ";C1_A1;DAY;;valid", (number + 1) + ";C1_A1;PARK;2026-04-30;valid" }, File.ReadAllLines(permissions).Skip(number - 1));
+                Assert.True(GSDControl.GAccessControl.CancelAllPermissionsInRequest(request));
+                Assert.All(File.ReadAllLines(permissions).Skip(number - 1), line => Assert.EndsWith(";withdrawn", line));
             }
         }
 
