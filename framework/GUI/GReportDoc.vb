@@ -11,7 +11,6 @@ Public Class GReportDoc
     Private mSortFields As New SortedDictionary(Of Integer, String)
     Private mParameters As New SortedDictionary(Of Integer, String)
     Private mConnects As New Dictionary(Of String, String)
-    Private mAction As Integer
 
     Public ReportFileName As String = ""
     ' The subreport that Connect applies to; "" for the report itself
@@ -36,56 +35,32 @@ Public Class GReportDoc
         Destination = GReportViewer.DestinationEnum.RptToWindow
     End Sub
 
-    Public Property FFormulas(ByVal Index As Integer) As String
-        Get
-            Dim Value As String = ""
-            mFormulas.TryGetValue(Index, Value)
-            Return Value
-        End Get
+    Public WriteOnly Property FFormulas(ByVal Index As Integer) As String
         Set(ByVal Value As String)
             mFormulas(Index) = Value
         End Set
     End Property
 
-    Public Property Connect() As String
-        Get
-            Dim Value As String = ""
-            mConnects.TryGetValue(SubreportToChange, Value)
-            Return Value
-        End Get
+    Public WriteOnly Property Connect() As String
         Set(ByVal Value As String)
             mConnects(SubreportToChange) = Value
         End Set
     End Property
 
-    Public Property ParameterFields(ByVal Index As Integer) As String
-        Get
-            Dim Value As String = ""
-            mParameters.TryGetValue(Index, Value)
-            Return Value
-        End Get
+    Public WriteOnly Property ParameterFields(ByVal Index As Integer) As String
         Set(ByVal Value As String)
             mParameters(Index) = Value
         End Set
     End Property
 
-    Public Property SortFields(ByVal Index As Integer) As String
-        Get
-            Dim Value As String = ""
-            mSortFields.TryGetValue(Index, Value)
-            Return Value
-        End Get
+    Public WriteOnly Property SortFields(ByVal Index As Integer) As String
         Set(ByVal Value As String)
             mSortFields(Index) = Value
         End Set
     End Property
 
-    Public Property Action() As Integer
-        Get
-            Return mAction
-        End Get
+    Public WriteOnly Property Action() As Integer
         Set(ByVal Value As Integer)
-            mAction = Value
             If Value = 1 Then Run()
         End Set
     End Property
