@@ -61,7 +61,6 @@ Public Class GConfig
 
     Public Function ReadLong(ByVal Section As String, ByVal Key As String, ByVal DefaultValue As Integer, ByRef Value As Integer) As Boolean
         Dim s As String = ""
-        Value = DefaultValue
         If Not ReadString(Section, Key, "", s, False) OrElse Not Integer.TryParse(s, Value) Then
             Value = DefaultValue
             Return False

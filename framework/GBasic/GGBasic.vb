@@ -4,7 +4,7 @@
 ''' G7ROOT itself (GPath), G7ROOT\G7 (G7Path), G7ROOT\Local (GLocalPath), G7ROOT\Shared
 ''' (GSharedPath); the workstation key is read from GLocalPath\LocalIni\Workstation.INI.
 ''' </summary>
-Partial Public Class GGBasic
+Public Class GGBasic
 
     Public Enum EInitMessages
         EMessageNotFound
@@ -19,8 +19,8 @@ Partial Public Class GGBasic
     Private m_Init As Boolean
     Private m_Batch As Boolean
     Private m_GPath As String = ""
-    ' Workstation settings (Workstation.INI), open to the other parts of this class.
-    Friend Settings As New GConfig
+    ' Workstation settings (Workstation.INI)
+    Private ReadOnly Settings As New GConfig
     Private ReadOnly m_Error As New GError
     Private ReadOnly m_FSystem As New GFSystem
 
@@ -43,6 +43,16 @@ Partial Public Class GGBasic
         m_Init = True
         Return True
     End Function
+
+    ''' <summary>
+    ''' Records a start-up error as the framework's last error; it is also shown unless the
+    ''' framework was started in batch mode.
+    ''' </summary>
+    Public Sub ErrorInitMessage(ByVal Message As String, ByVal ClassName As String, ByVal MethodName As String)
+        m_Error.InitWithString(Message, GDeclaration.EErrorLevel.Error, ClassName, MethodName, "", "", 0)
+        Console.Error.WriteLine(m_Error.ToString())
+        If Not m_Batch Then MsgBox(m_Error.ToString(), MsgBoxStyle.Exclamation)
+    End Sub
 
     Public ReadOnly Property GPath() As String
         Get
@@ -75,13 +85,36 @@ Partial Public Class GGBasic
     End Property
 
     ''' <summary>
+    ''' The working folder of the program, offered by its save dialogs.
+    ''' </summary>
+    Public ReadOnly Property GCurrentPath() As String
+        Get
+            Return Directory.GetCurrentDirectory()
+        End Get
+    End Property
+
+    ' A setting of Workstation.INI; "" when none is set
+    Private Function Setting(ByVal Section As String, ByVal Key As String) As String
+        Dim Value As String = ""
+        Settings.ReadString(Section, Key, "", Value, False)
+        Return Value
+    End Function
+
+    ''' <summary>
+    ''' Code of the active season ([Season] Active of Workstation.INI); "" when none is set.
+    ''' </summary>
+    Public ReadOnly Property ActiveSeasonCode() As String
+        Get
+            Return Setting("Season", "Active")
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The active season's label ([Season] Label of Workstation.INI).
     ''' </summary>
     Public ReadOnly Property ActiveSeasonLabel() As String
         Get
-            Dim Value As String = ""
-            Settings.ReadString("Season", "Label", "", Value, False)
-            Return Value
+            Return Setting("Season", "Label")
         End Get
     End Property
 
@@ -100,17 +133,20 @@ Partial Public Class GGBasic
     ''' </summary>
     Public ReadOnly Property UserName() As String
         Get
-            Dim Value As String = ""
-            Settings.ReadString("Database", "UserName", "", Value, False)
-            Return Value
+            Return Setting("Database", "UserName")
         End Get
     End Property
 
     Public ReadOnly Property Password() As String
         Get
-            Dim Value As String = ""
-            Settings.ReadString("Database", "Password", "", Value, False)
-            Return Value
+            Return Setting("Database", "Password")
+        End Get
+    End Property
+
+    ' Database user of the access-control SQL databases ([SDControl] User of Workstation.INI).
+    Public ReadOnly Property SDControlUserName() As String
+        Get
+            Return Setting("SDControl", "User")
         End Get
     End Property
 
@@ -147,6 +183,13 @@ Partial Public Class GGBasic
         Return Found
     End Function
 
+    ' Splits a full path into its folder (without the last separator) and its file name.
+    Public Sub AnalyzePath(ByVal Path As String, ByRef Directory As String, ByRef FileName As String)
+        Dim Pos As Integer = Path.LastIndexOfAny(New Char() {"\"c, "/"c})
+        Directory = Path.Substring(0, Math.Max(Pos, 0))
+        FileName = Path.Substring(Pos + 1)
+    End Sub
+
     ''' <summary>
     ''' Text for a quoted string of a report formula: the quote doubled.
     ''' </summary>
@@ -168,6 +211,47 @@ Partial Public Class GGBasic
             Case Else
                 Return "Message file could not be opened for"
         End Select
+    End Function
+
+    ''' <summary>
+    ''' Writes the picture of the file Source into Destination, turned by Direction degrees
+    ''' clockwise (0, 90, 180 or 270) and then sized Width by Height pixels, as a BMP (of 24-bit
+    ''' colours for BMP24Bits). False when the source cannot be read or the result not written.
+    ''' </summary>
+    Public Shared Function ConvertPicture(ByVal Source As String, ByVal Destination As String, ByVal Format As GDeclaration.EPictureFormat, ByVal Width As Integer, ByVal Height As Integer, ByVal Direction As Integer) As Boolean
+        Try
+            Using Picture As New System.Drawing.Bitmap(Source.Replace("\"c, Path.DirectorySeparatorChar))
+                Select Case Direction
+                    Case 90 : Picture.RotateFlip(System.Drawing.RotateFlipType.Rotate90FlipNone)
+                    Case 180 : Picture.RotateFlip(System.Drawing.RotateFlipType.Rotate180FlipNone)
+                    Case 270 : Picture.RotateFlip(System.Drawing.RotateFlipType.Rotate270FlipNone)
+                End Select
+                Using Sized As New System.Drawing.Bitmap(Picture, Width, Height), Result As System.Drawing.Bitmap = Sized.Clone(New System.Drawing.Rectangle(0, 0, Width, Height), If(Format = GDeclaration.EPictureFormat.BMP24Bits, System.Drawing.Imaging.PixelFormat.Format24bppRgb, Sized.PixelFormat))
+                    Result.Save(Destination.Replace("\"c, Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Bmp)
+                End Using
+            End Using
+            Return True
+        Catch ex As Exception
+            Call (New GBGlobal).GB.Error.InitWithString("Picture not converted", GDeclaration.EErrorLevel.Error, "GGBasic", "ConvertPicture", Source, ex.Message, 0)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The printed form of a ticket's serial number, "AAA-BBBBBBK-R": its first 3 digits, the next
+    ''' 6 followed by the Luhn key of those 9 digits, then the digits left (the random key). A
+    ''' serial number of fewer than 9 digits, or holding anything but digits, is answered as it
+    ''' is. The form is the same for keycards (bKeycard) and paper tickets.
+    ''' </summary>
+    Public Shared Function FormatSerialNumberWithLuhnKey(ByVal SerialNumber As String, ByVal bKeycard As Boolean) As String
+        If SerialNumber Is Nothing OrElse Not System.Text.RegularExpressions.Regex.IsMatch(SerialNumber, "^[0-9]{9,}$") Then Return SerialNumber
+        Dim Sum As Integer = 0
+        For i As Integer = 0 To 8
+            ' From the right, every other digit starting with the last one is doubled.
+            Dim Digit As Integer = If((8 - i) Mod 2 = 0, 2, 1) * (AscW(SerialNumber(i)) - AscW("0"c))
+            Sum += Digit \ 10 + Digit Mod 10
+        Next
+        Return SerialNumber.Substring(0, 3) & "-" & SerialNumber.Substring(3, 6) & ((10 - Sum Mod 10) Mod 10) & "-" & SerialNumber.Substring(9)
     End Function
 
 End Class
