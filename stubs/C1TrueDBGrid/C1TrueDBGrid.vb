@@ -28,7 +28,6 @@ Public Class C1TrueDBGrid
     Private m_PropBag As String = ""
     Private m_DataSource As Object
     Private m_Updating As Boolean
-    Private m_RowHeight As Integer
 
     Public Property CaptionHeight As Integer
     ' The last visible column takes the width left
@@ -65,14 +64,7 @@ Public Class C1TrueDBGrid
     End Property
 
     ' Rows are at least as high as a line of the grid's font
-    Public Property RowHeight() As Integer
-        Get
-            Return m_RowHeight
-        End Get
-        Set(ByVal Value As Integer)
-            m_RowHeight = Value
-        End Set
-    End Property
+    Public Property RowHeight As Integer
 
     ''' <summary>
     ''' The design-time columns: one Column element each, with its Caption and whether it is
@@ -111,7 +103,7 @@ Public Class C1TrueDBGrid
             For i As Integer = 0 To m_Columns.Count - 1
                 m_Columns(i).GridColumn.DataPropertyName = If(Table IsNot Nothing AndAlso i < Table.Columns.Count, Table.Columns(i).ColumnName, "")
             Next
-            Grid.RowTemplate.Height = Math.Max(m_RowHeight, Grid.Font.Height + 6)
+            Grid.RowTemplate.Height = Math.Max(RowHeight, Grid.Font.Height + 6)
             Grid.DataSource = Value
         End Set
     End Property
@@ -188,17 +180,11 @@ End Class
 Public Class ColEventArgs
     Inherits EventArgs
 
-    Private ReadOnly m_ColIndex As Integer
+    Public ReadOnly Property ColIndex As Integer
 
     Public Sub New(ByVal ColIndex As Integer)
-        m_ColIndex = ColIndex
+        Me.ColIndex = ColIndex
     End Sub
-
-    Public ReadOnly Property ColIndex() As Integer
-        Get
-            Return m_ColIndex
-        End Get
-    End Property
 End Class
 
 Public Class C1DataColumnCollection
