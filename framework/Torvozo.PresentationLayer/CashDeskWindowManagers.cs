@@ -32,7 +32,6 @@ namespace Torvozo.CashDeskPresentationLayer
         private EnabledActions4CashDeskWindowEnum _enabledActions;
         private bool _isLocked;
 
-        public event EventHandler<WaitingFormEventArgs> WaitingFormRequired;
         public event EventHandler<DataCarrierViewWindowEventArgs> DataCarrierViewWindowRequired;
 
         public virtual string InformationDataMiddleLeft { get { return string.Empty; } }
@@ -111,13 +110,10 @@ namespace Torvozo.CashDeskPresentationLayer
         public virtual void DoDayChange() { }
         public virtual void OnShown() { }
 
+        /// <summary>Runs the task while its waiting window is shown.</summary>
         public virtual void OnWaitingFormRequired(WaitingFormEventArgs e)
         {
-            EventHandler<WaitingFormEventArgs> handler = WaitingFormRequired;
-            if (handler != null)
-                handler(this, e);
-            else
-                e.Run();
+            e.Run();
         }
 
         public virtual void OnDataCarrierViewWindowRequired(DataCarrierViewWindowEventArgs e)
@@ -138,7 +134,6 @@ namespace Torvozo.CashDeskPresentationLayer
         private string _deviceVersion;
 
         public event EventHandler<OpenFileDialogEventArgs> OpenFileDialogRequired;
-        public event EventHandler<WaitingFormEventArgs> WaitingFormRequired;
 
         public bool CleanThermoHeadEnabled { get { return _cleanThermoHeadEnabled; } set { Set(ref _cleanThermoHeadEnabled, value, "CleanThermoHeadEnabled"); } }
         public bool TestThermoHeadEnabled { get { return _testThermoHeadEnabled; } set { Set(ref _testThermoHeadEnabled, value, "TestThermoHeadEnabled"); } }
@@ -157,13 +152,10 @@ namespace Torvozo.CashDeskPresentationLayer
                 handler(this, e);
         }
 
+        /// <summary>Runs the task while its waiting window is shown.</summary>
         public virtual void OnWaitingFormRequired(WaitingFormEventArgs e)
         {
-            EventHandler<WaitingFormEventArgs> handler = WaitingFormRequired;
-            if (handler != null)
-                handler(this, e);
-            else
-                e.Run();
+            e.Run();
         }
     }
 

@@ -12,7 +12,7 @@ namespace Torvozo.CashDeskPresentationLayer
     /// the operation being built (its lines, quantity, prices, in the colour of the lights mode),
     /// the transaction's rows and amount, the information areas, the action pad and the buttons
     /// (validate, delete, sale/refund, close). It forwards keys, clicks and its timers (day change,
-    /// server status) to the manager and runs the waiting and card windows it asks for.
+    /// server status) to the manager and shows the card windows it asks for.
     /// </summary>
     public class FormCashDesk : WindowManagerForm
     {
@@ -110,7 +110,6 @@ namespace Torvozo.CashDeskPresentationLayer
                 close.Enabled = (manager.EnabledActions & EnabledActions4CashDeskWindowEnum.EnableButtonClose) != 0;
             });
 
-            manager.WaitingFormRequired += Manager_WaitingFormRequired;
             manager.DataCarrierViewWindowRequired += Manager_DataCarrierViewWindowRequired;
             _statusTimer.Tick += delegate { ShowStatus(manager.GetServersStatus()); };
             _dayTimer.Tick += delegate
@@ -184,11 +183,6 @@ namespace Torvozo.CashDeskPresentationLayer
             }
         }
 
-        private void Manager_WaitingFormRequired(object sender, WaitingFormEventArgs e)
-        {
-            e.Run();
-        }
-
         private void Manager_DataCarrierViewWindowRequired(object sender, DataCarrierViewWindowEventArgs e)
         {
             PresentationLayerHelper.ShowSecondaryWindow(this, new SecondaryWindowEventArgs((ISecondaryWindowManager)e.Manager, null));
@@ -211,7 +205,6 @@ namespace Torvozo.CashDeskPresentationLayer
         {
             _statusTimer.Stop();
             _dayTimer.Stop();
-            _manager.WaitingFormRequired -= Manager_WaitingFormRequired;
             _manager.DataCarrierViewWindowRequired -= Manager_DataCarrierViewWindowRequired;
             base.OnFormClosed(e);
         }

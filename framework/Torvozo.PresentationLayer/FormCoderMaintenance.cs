@@ -8,7 +8,7 @@ namespace Torvozo.CashDeskPresentationLayer
     /// <summary>
     /// The coder maintenance: the coder's serial number and version, and its actions (clean and
     /// test the thermal head, update the firmware), each enabled as the manager says. It shows the
-    /// file choice and the waiting window the manager asks for.
+    /// file choice the manager asks for.
     /// </summary>
     public class FormCoderMaintenance : WindowManagerForm
     {
@@ -31,7 +31,6 @@ namespace Torvozo.CashDeskPresentationLayer
             actions.Controls.Add(Action("Update the firmware", "UpdateFirmwareEnabled", manager.OnUpdateFirmware));
             CancelButton = AddButton("Close", delegate { CloseWith(DialogResult.OK); });
             manager.OpenFileDialogRequired += Manager_OpenFileDialogRequired;
-            manager.WaitingFormRequired += Manager_WaitingFormRequired;
         }
 
         private Button Action(string text, string enabledProperty, Action action)
@@ -51,15 +50,9 @@ namespace Torvozo.CashDeskPresentationLayer
             }
         }
 
-        private void Manager_WaitingFormRequired(object sender, WaitingFormEventArgs e)
-        {
-            e.Run();
-        }
-
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
             _manager.OpenFileDialogRequired -= Manager_OpenFileDialogRequired;
-            _manager.WaitingFormRequired -= Manager_WaitingFormRequired;
             base.OnFormClosed(e);
         }
     }

@@ -11,8 +11,8 @@ namespace Torvozo.PresentationLayer
     /// <summary>
     /// The window of a window manager: it shows the manager's title, icon, cursor and header
     /// (ControlHeader, DefinitionText, DefinitionImage), keeps the controls bound to the manager's
-    /// properties in step with PropertyChanged, and honours the manager's requests: message box,
-    /// secondary window, closing.
+    /// properties in step with PropertyChanged, and honours the manager's requests: secondary
+    /// window, closing (the manager shows its message boxes itself).
     /// </summary>
     public class WindowManagerForm : Form
     {
@@ -43,7 +43,6 @@ namespace Torvozo.PresentationLayer
             OnRefresh("DefinitionText", delegate { definition.Text = manager.DefinitionText; });
             OnRefresh("DefinitionImage", delegate { image.Image = manager.DefinitionImage; });
             manager.PropertyChanged += Manager_PropertyChanged;
-            manager.StandardMessageBoxRequired += Manager_StandardMessageBoxRequired;
             manager.SecondaryWindowRequired += Manager_SecondaryWindowRequired;
             manager.CloseWindowRequired += Manager_CloseWindowRequired;
         }
@@ -59,7 +58,6 @@ namespace Torvozo.PresentationLayer
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
             WindowManager.PropertyChanged -= Manager_PropertyChanged;
-            WindowManager.StandardMessageBoxRequired -= Manager_StandardMessageBoxRequired;
             WindowManager.SecondaryWindowRequired -= Manager_SecondaryWindowRequired;
             WindowManager.CloseWindowRequired -= Manager_CloseWindowRequired;
             base.OnFormClosed(e);
@@ -76,11 +74,6 @@ namespace Torvozo.PresentationLayer
             if (!_writing && _refreshers.TryGetValue(e.PropertyName ?? string.Empty, out refreshers))
                 foreach (Action refresh in refreshers.ToArray())
                     refresh();
-        }
-
-        private void Manager_StandardMessageBoxRequired(object sender, StandardMessageBoxEventArgs e)
-        {
-            e.Result = StandardMessageBox.Show(e.Parameters);
         }
 
         private void Manager_SecondaryWindowRequired(object sender, SecondaryWindowEventArgs e)
