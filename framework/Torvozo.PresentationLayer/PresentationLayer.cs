@@ -7,6 +7,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Torvozo.CashDeskPresentationLayer;
+using Torvozo.Services;
 using TorvoZo.Windows.Forms;
 
 namespace Torvozo.PresentationLayer
@@ -220,14 +221,11 @@ namespace Torvozo.PresentationLayer
             CancelButton = AddButton("Cancel", delegate { CloseWith(DialogResult.Cancel); });
         }
     }
-}
 
-namespace Torvozo.PresentationLayer
-{
     /// <summary>A pad of views (their Id chosen, their text shown).</summary>
     public class ObjectPadWindowManager : SecondaryWindowManager, IObjectPadWindowManager
     {
-        public ObjectPadWindowManager(string title, System.Collections.Generic.IEnumerable<Torvozo.Services.BaseView> views)
+        public ObjectPadWindowManager(string title, IEnumerable<BaseView> views)
         {
             TitleText = title;
             ControlHeader = title;
