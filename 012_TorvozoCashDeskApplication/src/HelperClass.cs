@@ -312,8 +312,7 @@ namespace Torvozo.CashDeskApplication
 
         internal static void ShowWarningMessageBox(WindowManager owner, string text, string detailText)
         {
-            StandardMessageBoxEventArgs e = new StandardMessageBoxEventArgs(text, owner.TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Warning, detailText);
-            owner.OnStandardMessageBoxRequired(e);
+            Torvozo.Application.HelperClass.ShowWarningMessageBox(owner, text, detailText);
         }
 
         internal static void ShowInformationMessageBox(WindowManager owner, string text)
@@ -323,8 +322,7 @@ namespace Torvozo.CashDeskApplication
 
         internal static void ShowInformationMessageBox(WindowManager owner, string text, string detailText)
         {
-            StandardMessageBoxEventArgs e = new StandardMessageBoxEventArgs(text, owner.TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Information, detailText);
-            owner.OnStandardMessageBoxRequired(e);
+            Torvozo.Application.HelperClass.ShowInformationMessageBox(owner, text, detailText);
         }
 
         /// <summary>An information answered by buttons of its own; returns the one chosen.</summary>
