@@ -87,7 +87,7 @@ namespace Torvozo.CashDeskServices
         {
             if (b2cCustomer == null)
                 return new ValidationView(true);
-            XElement row = Model.Row("B2CCustomer", b2cCustomer == null ? null : b2cCustomer.Id);
+            XElement row = Model.Row("B2CCustomer", b2cCustomer.Id);
             if (row == null || (familyId != null && Model.Row("Family", familyId) == null))
                 return Model.Refused("The customer or the family is unknown.");
             Model.Set(row, "FamilyId", familyId);

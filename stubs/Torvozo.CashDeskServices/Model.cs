@@ -56,16 +56,6 @@ namespace Torvozo.CashDeskServices
             }
         }
 
-        /// <summary>Forgets what is in memory: the next use reads both files again.</summary>
-        internal static void Reload()
-        {
-            lock (_lock)
-            {
-                _server = null;
-                _local = null;
-            }
-        }
-
         internal static IEnumerable<XElement> Rows(string name)
         {
             lock (_lock)

@@ -219,7 +219,6 @@ namespace Torvozo.CashDeskServices
             return new ValidationView(true);
         }
 
-        /// <summary>The notifications published after the given time.</summary>
         /// <summary>The notifications published since; one without a date is published when first asked for.</summary>
         public ServerNotificationView[] GetServerNotifications(DateTime since)
         {
