@@ -80,7 +80,10 @@ namespace GBasicCS
             }
         }
 
-        /// <summary>Opens a device file, once to read and once to write.</summary>
+        /// <summary>
+        /// Opens a device file, once to read and once to write: a stream that reads ahead would
+        /// write back over what it read before it writes.
+        /// </summary>
         protected static void OpenDevice(string path, out Stream input, out Stream output)
         {
             input = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1);
@@ -174,10 +177,21 @@ namespace GBasicCS
         protected override void Open(out Stream input, out Stream output)
         {
             string parity = _settings.Parity == 'n' ? "-parenb" : "parenb " + (_settings.Parity == 'o' || _settings.Parity == 'm' ? "parodd" : "-parodd") + (_settings.Parity == 'm' || _settings.Parity == 's' ? " cmspar" : " -cmspar");
-            Process stty = Process.Start(new ProcessStartInfo("stty", string.Format("-F {0} {1} raw -echo cs{2} {3} {4}cstopb", _portName, _settings.BaudRate, _settings.DataBits, parity, _settings.StopBits == 2 ? "" : "-")) { UseShellExecute = false });
-            stty.WaitForExit();
-            if (stty.ExitCode != 0) throw new IOException("Serial port " + _portName + " cannot be set");
-            OpenDevice(_portName, out input, out output);
+            OpenLine(_portName, string.Format("{0} cs{1} {2} {3}cstopb", _settings.BaudRate, _settings.DataBits, parity, _settings.StopBits == 2 ? "" : "-"), out input, out output);
+        }
+
+        /// <summary>
+        /// Sets the line of a serial device file with stty (raw, no echo, then mode) and opens the
+        /// file once to read and once to write; throws when the line cannot be set.
+        /// </summary>
+        public static void OpenLine(string portName, string mode, out Stream input, out Stream output)
+        {
+            using (Process stty = Process.Start(new ProcessStartInfo("stty", "-F " + portName + " raw -echo " + mode) { UseShellExecute = false, RedirectStandardError = true }))
+            {
+                stty.WaitForExit();
+                if (stty.ExitCode != 0) throw new IOException("Serial port " + portName + " cannot be set: " + stty.StandardError.ReadToEnd().Trim());
+            }
+            OpenDevice(portName, out input, out output);
         }
     }
 

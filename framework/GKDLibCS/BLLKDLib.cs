@@ -2,6 +2,7 @@ using System;
 using System.Diagnostics;
 using System.IO;
 using System.Text;
+using GBasicCS;
 
 namespace GKDLibCS
 {
@@ -14,29 +15,12 @@ namespace GKDLibCS
     public class BLLKDLib : BLLDevice
     {
         private readonly KDLibPort _port;
-        private readonly int _option;
-        // Two streams: one that reads a FileStream may write back what it read ahead before it writes
-        private FileStream _stream, _output;
+        private Stream _stream, _output;
         private readonly object _lock = new object();
 
         public BLLKDLib(KDLibPort port, int option)
         {
             _port = port;
-            _option = option;
-        }
-
-        public string DevicePath
-        {
-            get
-            {
-                int n = (int)_port - 300;
-                return Environment.GetEnvironmentVariable("COM" + n) ?? "/dev/ttyS" + (n - 1);
-            }
-        }
-
-        public bool IsConnected
-        {
-            get { return _stream != null; }
         }
 
         /// <summary>Opens the link (nothing when open) and drops what the coder sent before; throws when the port cannot be opened.</summary>
@@ -46,15 +30,8 @@ namespace GKDLibCS
             {
                 if (_stream != null)
                     return;
-                string path = DevicePath;
-                using (Process stty = Process.Start(new ProcessStartInfo("stty", "-F " + path + " raw -echo min 0 time 1") { UseShellExecute = false, RedirectStandardError = true }))
-                {
-                    stty.WaitForExit();
-                    if (stty.ExitCode != 0)
-                        throw new IOException(stty.StandardError.ReadToEnd().Trim());
-                }
-                _stream = new FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite, 1);
-                _output = new FileStream(path, FileMode.Open, FileAccess.Write, FileShare.ReadWrite, 1);
+                int n = (int)_port - 300;
+                SerialComm.OpenLine(Environment.GetEnvironmentVariable("COM" + n) ?? "/dev/ttyS" + (n - 1), "min 0 time 1", out _stream, out _output);
                 byte[] buffer = new byte[256];
                 while (_stream.Read(buffer, 0, buffer.Length) > 0)
                 {
