@@ -1,11 +1,10 @@
 using System;
-using System.Diagnostics;
 using System.IO;
 using System.Linq;
-using System.Threading;
 using System.Windows.Forms;
 using GDevice;
 using Xunit;
+using static PrintTree;
 
 namespace GDrvCoUnlimited.Tests
 {
@@ -15,23 +14,6 @@ namespace GDrvCoUnlimited.Tests
 	/// </summary>
 	public class GGDrvCoUnlimitedTests
 	{
-		private static readonly string Root = MakeTree();
-
-		private static string MakeTree()
-		{
-			string source = Environment.GetEnvironmentVariable("G7ROOT").TrimEnd('/');
-			string target = Path.Combine(Path.GetTempPath(), "GDrvCoUnlimited.Tests." + Process.GetCurrentProcess().Id);
-			foreach (string f in Directory.GetFiles(source, "*", SearchOption.AllDirectories))
-			{
-				Directory.CreateDirectory(Path.GetDirectoryName(f.Replace(source, target)));
-				File.Copy(f, f.Replace(source, target));
-			}
-			Directory.CreateDirectory(Path.Combine(target, "Shared", "Firmware"));
-			Environment.SetEnvironmentVariable("G7ROOT", target);
-			new GBasic.GBGlobal().GB.Init(true);
-			return target;
-		}
-
 		private static string Ini
 		{
 			get { return Path.Combine(Root, "Local", "LocalIni", new GBasic.GBGlobal().GB.ActiveSeasonCode, "GDrvCOUnlimited.ini"); }
@@ -62,27 +44,9 @@ namespace GDrvCoUnlimited.Tests
 			return file.Replace("WAIT", "INPROCESS");
 		}
 
-		private static GRequest ReadRequest(string file)
-		{
-			GRequest request = null;
-			return File.Exists(file) && new GDevGlobal().GDev.FindRequest(file, ref request) ? request : null;
-		}
-
 		private static GRequest Request(string code, int type, params string[] lines)
 		{
 			return ReadRequest(WriteRequest("INPROCESS", code, type, lines));
-		}
-
-		/// <summary>Runs the print task with -autorun until done holds or 30 s pass, then ends it.</summary>
-		private static void RunTask(Func<bool> done)
-		{
-			Process task = Process.Start(new ProcessStartInfo("mono", Path.Combine(Path.GetDirectoryName(typeof(GGDrvCoUnlimitedTests).Assembly.Location), "GTSKPrinting.exe") + " -autorun") { UseShellExecute = false });
-			DateTime limit = DateTime.Now.AddSeconds(30);
-			while (!task.HasExited && !done() && DateTime.Now < limit)
-				Thread.Sleep(200);
-			if (!task.HasExited)
-				task.Kill();
-			task.WaitForExit();
 		}
 
 		[Fact]
@@ -189,6 +153,7 @@ namespace GDrvCoUnlimited.Tests
 			using (Co460StandIn coder = new Co460StandIn(s => s.Replace("CU hex 3.2.5", "CU hex " + mainVersion)))
 			{
 				string folder = Path.Combine(Root, "Shared", "Firmware");
+				Directory.CreateDirectory(folder);
 				foreach (string f in Directory.GetFiles(folder))
 					File.Delete(f);
 				foreach (string name in new[] { "CU030100.hex", "CU030300.hex", "CE010400_24Mhz.bin", "CE010500_24Mhz.bin", "XX030300.hex" })

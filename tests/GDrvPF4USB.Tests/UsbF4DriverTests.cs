@@ -7,6 +7,7 @@ using System.Threading;
 using System.Windows.Forms;
 using GDevice;
 using Xunit;
+using static PrintTree;
 
 namespace GDrvPF4USB.Tests
 {
@@ -58,18 +59,9 @@ namespace GDrvPF4USB.Tests
 
         static string MakeTree()
         {
-            string source = Environment.GetEnvironmentVariable("G7ROOT").TrimEnd('/');
-            string target = Path.Combine(Path.GetTempPath(), "GDrvPF4USB.Tests." + Process.GetCurrentProcess().Id);
-            foreach (string f in Directory.GetFiles(source, "*", SearchOption.AllDirectories))
-            {
-                Directory.CreateDirectory(Path.GetDirectoryName(f.Replace(source, target)));
-                File.Copy(f, f.Replace(source, target));
-            }
             // The access-control module is found by its path, the test runner being the program.
-            File.AppendAllText(Path.Combine(target, "Shared", "AccessControl.INI"), "[AccessControl]\nAssembly=" + Path.Combine(Path.GetDirectoryName(typeof(StandIn).Assembly.Location), "..", "AccessControl", "AccessControl") + "\n");
-            Environment.SetEnvironmentVariable("G7ROOT", target);
-            new GBasic.GBGlobal().GB.Init(true);
-            return target;
+            File.AppendAllText(Path.Combine(PrintTree.Root, "Shared", "AccessControl.INI"), "[AccessControl]\nAssembly=" + Path.Combine(Path.GetDirectoryName(typeof(StandIn).Assembly.Location), "..", "AccessControl", "AccessControl") + "\n");
+            return PrintTree.Root;
         }
 
         /// <summary>Makes printer 1 of this workstation a PF4 on Param; USB devices go in Workstation.INI.</summary>
@@ -95,22 +87,6 @@ namespace GDrvPF4USB.Tests
             Directory.CreateDirectory(Path.GetDirectoryName(file));
             File.WriteAllText(file, "[Request]\nCode=" + code + "\nCashDeskCode=C1\nLocalPrinterCode=1\nDistantPrinterCode=1\nType=" + type + "\nQuantity=" + quantity + "\n" + string.Join("\n", lines) + "\n");
             return file;
-        }
-
-        static GRequest ReadRequest(string file)
-        {
-            GRequest request = null;
-            return File.Exists(file) && new GDevGlobal().GDev.FindRequest(file, ref request) ? request : null;
-        }
-
-        /// <summary>Runs the print task with -autorun until done holds or 20 s pass, then ends it.</summary>
-        static void RunTask(Func<bool> done)
-        {
-            Process task = Process.Start(new ProcessStartInfo("mono", Path.Combine(Path.GetDirectoryName(typeof(UsbF4DriverTests).Assembly.Location), "GTSKPrinting.exe") + " -autorun") { UseShellExecute = false });
-            DateTime limit = DateTime.Now.AddSeconds(20);
-            while (!task.HasExited && !done() && DateTime.Now < limit) Thread.Sleep(200);
-            if (!task.HasExited) task.Kill();
-            task.WaitForExit();
         }
 
         [Fact]
