@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using System.Globalization;
-using System.Text;
 using GBasicCS;
 
 namespace GKDLibCS
@@ -125,18 +124,7 @@ namespace GKDLibCS
         /// <summary>Draws the picture in black and white (dark dots black) at x, y in dots; throws when refused.</summary>
         public void PrintPicture(int x, int y, Bitmap bmp)
         {
-            StringBuilder rows = new StringBuilder();
-            for (int row = 0; row < bmp.Height; row++)
-            {
-                for (int col = 0; col < bmp.Width; col += 8)
-                {
-                    int bits = 0;
-                    for (int i = 0; i < 8; i++)
-                        if (col + i < bmp.Width && bmp.GetPixel(col + i, row).GetBrightness() < 0.5f)
-                            bits |= 0x80 >> i;
-                    rows.Append(bits.ToString("X2"));
-                }
-            }
+            string rows = BitConverter.ToString(PrintContext.GetBitmapPixelData(bmp, 0)).Replace("-", "");
             _bll.Execute("DI " + x + " " + y + " " + bmp.Width + " " + bmp.Height + " " + rows);
         }
 
