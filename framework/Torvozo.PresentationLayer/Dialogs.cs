@@ -133,12 +133,15 @@ namespace Torvozo.CashDeskPresentationLayer
         {
             ClientSize = new Size(420, 220);
             DateTimePicker picker = new DateTimePicker { Width = 260, Format = manager.TimeOnly ? DateTimePickerFormat.Time : DateTimePickerFormat.Long, ShowUpDown = manager.TimeOnly };
-            picker.MinDate = manager.MinValue;
-            picker.MaxDate = manager.MaxValue;
             picker.Value = manager.SelectedDateTime < manager.MinValue ? manager.MinValue : manager.SelectedDateTime > manager.MaxValue ? manager.MaxValue : manager.SelectedDateTime;
             AddField(AddFields(), manager.TimeOnly ? "Time" : "Date", picker);
             AcceptButton = AddButton("OK", delegate
             {
+                if (picker.Value < manager.MinValue || picker.Value > manager.MaxValue)
+                {
+                    WindowManager.OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs("Choose a date from " + manager.MinValue.ToShortDateString() + " to " + manager.MaxValue.ToShortDateString() + ".", WindowManager.TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+                    return;
+                }
                 manager.SelectedDateTime = picker.Value;
                 CloseWith(DialogResult.OK);
             });
@@ -169,8 +172,12 @@ namespace Torvozo.CashDeskPresentationLayer
             AcceptButton = AddButton("Pay", delegate
             {
                 decimal value;
-                if (decimal.TryParse(amount.Text, out value))
-                    SetProperty("Amount", value);
+                if (!decimal.TryParse(amount.Text, out value))
+                {
+                    WindowManager.OnStandardMessageBoxRequired(new StandardMessageBoxEventArgs("Enter the amount as a number.", WindowManager.TitleText, StandardMessageBoxButtons.OK, StandardMessageBoxIcon.Exclamation));
+                    return;
+                }
+                SetProperty("Amount", value);
                 if (manager.AddPayment())
                     CloseWith(DialogResult.OK);
             });

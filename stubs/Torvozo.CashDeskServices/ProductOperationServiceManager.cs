@@ -95,10 +95,10 @@ namespace Torvozo.CashDeskServices
             return Catalog.Products(productOperation);
         }
 
-        /// <summary>The product must be one of the operation's catalog and categories.</summary>
+        /// <summary>The product must be one of the operation's catalog; it comes with its own categories.</summary>
         public ValidationView ValidateProduct(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, ProductView product)
         {
-            return product != null && Catalog.Products(productOperation).Any(p => p.Id == product.Id) ? new ValidationView(true) : Model.Refused("This product is not available with the categories chosen.");
+            return product != null && Catalog.Products(new ProductOperationView { CatalogId = productOperation.CatalogId }).Any(p => p.Id == product.Id) ? new ValidationView(true) : Model.Refused("This product is not available in the catalog chosen.");
         }
 
         public ValidationView GetProductRight(LoginView login, ShiftView shift, TransactionView transaction, ProductOperationView productOperation, ProductFunctionEnum function)

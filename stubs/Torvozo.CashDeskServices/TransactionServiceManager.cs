@@ -438,14 +438,17 @@ namespace Torvozo.CashDeskServices
         /// <summary>
         /// The order's lines (its ProductOperation elements) into the transaction: to be changed
         /// when the transaction captures the order (its OrderId), else to be closed with what the
-        /// order was paid.
+        /// order was paid, which must be its amount.
         /// </summary>
         public ValidationView UpdateShiftFromOrder(LoginView login, ShiftView shift, TransactionView transaction, OrderView order)
         {
             XElement row = Model.Row("Order", order == null ? null : order.Id);
             if (row == null || Model.Value(row, "State") == "Closed")
                 return Model.Refused("The order is unknown or closed.");
-            foreach (XElement line in Model.Rows("ProductOperation").Where(e => (string)e.Attribute("OrderId") == order.Id))
+            XElement[] lines = Model.Rows("ProductOperation").Where(e => (string)e.Attribute("OrderId") == order.Id).ToArray();
+            if (transaction.OrderId != order.Id && Model.Amount(row, "Paid") < lines.Sum(e => Model.Amount(e, "Amount")))
+                return Model.Refused("The order is not paid.");
+            foreach (XElement line in lines)
                 Copy(line, "TransactionId", transaction.Id);
             if (transaction.OrderId != order.Id)
                 Pay(transaction, row);

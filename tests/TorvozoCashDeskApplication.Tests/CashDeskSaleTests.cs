@@ -86,6 +86,25 @@ namespace Torvozo.CashDeskApplication.Tests
         }
 
         [Fact]
+        public void EditingALineOfOtherCategoriesTakesBackItsProduct()
+        {
+            Press("Catalog");
+            Press("Sledging");
+            Press("Category");
+            Press("Rentals");
+            Press("3");
+            Press("Add");
+            Press("Catalog");
+            Press("Lift tickets");
+            Press("Validity");
+            Press("6 days");
+            _manager.EditOperation(_manager.Operations[0].Identifier);
+            Assert.Equal("Product" + Environment.NewLine + "Sledge rental", Button("Product").Text);
+            Assert.Equal("CHF 45.00", _manager.CurrentOperationPrice.Text);
+            Assert.True(Button("Add").Enabled);
+        }
+
+        [Fact]
         public void QuantityKeysTakeDigitsWithinTheFilterAndZeroResets()
         {
             Key('2');
@@ -128,6 +147,23 @@ namespace Torvozo.CashDeskApplication.Tests
             Press("Card");
             Assert.Equal(new[] { "The amount due is 0.00." }, _messages);
             Assert.Empty(_manager.Operations);
+        }
+
+        [Fact]
+        public void UnpaidOrderIsNotClosedAndTheSaleGoesOn()
+        {
+            _manager.SecondaryWindowRequired += delegate(object sender, SecondaryWindowEventArgs e)
+            {
+                PresentationLayer.ObjectPadWindowManager pad = (PresentationLayer.ObjectPadWindowManager)e.Manager;
+                pad.SelectedIds = new object[] { "ORD-1" };
+                pad.DialogResult = DialogResult.OK;
+            };
+            Press("Orders");
+            Press("Pending orders");
+            Press("Back");
+            Assert.True(Button("Add").Enabled);
+            Assert.Empty(_manager.Operations);
+            Assert.Equal(new[] { "Leave this order open?", "The order is not paid." }, _messages);
         }
 
         [Fact]
