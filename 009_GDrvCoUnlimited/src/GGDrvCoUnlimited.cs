@@ -871,10 +871,11 @@ namespace GDrvCoUnlimited
 
 			Bitmap bmp = answer.bmp;
 
-	        // Rotation is shifted by 180 degrees before being mapped to a flip, so a requested 0
-	        // turns the bitmap by 180 and a requested 180 leaves it unrotated. Values that are not
-	        // multiples of 90 fall to the default and leave the bitmap as rendered.
-	        switch ((answer.Rotation + 180) % 360)
+	        // Rotation is shifted by 90 degrees before being mapped to a flip, the quarter turn of
+	        // the page onto the device axes below, so a requested 0 turns the bitmap by 90 and a
+	        // requested 270 leaves it unrotated. Values that are not multiples of 90 fall to the
+	        // default and leave the bitmap as rendered.
+	        switch ((answer.Rotation + 90) % 360)
 	        {
 				case 90:     bmp.RotateFlip(RotateFlipType.Rotate90FlipNone);  break;
 	            case 180:    bmp.RotateFlip(RotateFlipType.Rotate180FlipNone); break;
@@ -919,10 +920,12 @@ namespace GDrvCoUnlimited
 				hImg = Printer.PrinterType.PictureHeight;
 			}
 
-			int direction = (field.WritingDirection + 180) % 360;
+			// As for text, the picture is turned a quarter more and sized on the device axes,
+			// where the field's height is the width.
+			int direction = (field.WritingDirection + 90) % 360;
 
 			string tempPathFileName = Path.Combine(GGlobal.GB.FSystem.GetTempDir(), field.Info + ".BMP");
-			if (!GGBasic.ConvertPicture(pathFileName, tempPathFileName, GBasic.GDeclaration.EPictureFormat.BMP24Bits, wImg, hImg, direction))
+			if (!GGBasic.ConvertPicture(pathFileName, tempPathFileName, GBasic.GDeclaration.EPictureFormat.BMP24Bits, hImg, wImg, direction))
 			{
 				GGlobal.Trace(TraceLevel.Severe, "Error ConvertPicture <{0}> to {1} : {2}", pathFileName, tempPathFileName, GGlobal.GB.Error.ToString());
 				return;

@@ -1,7 +1,9 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using GBasicCS;
 using GDevice;
 using Xunit;
 using static PrintTree;
@@ -88,6 +90,37 @@ namespace GDrvCoUnlimited.Tests
 				Assert.Equal("4006381333931", read.BarcodeData);
 				Assert.True(File.Exists(Path.Combine(coder.Folder, "out", "card-0002.txt")));
 				driver.Dispose();
+			}
+		}
+
+		[Fact]
+		public void TextFieldsLandOnTheCardWhereTheLayoutPutsThemReadingInTheirDirection()
+		{
+			using (Co460StandIn coder = new Co460StandIn())
+			{
+				GPrinterDriver driver = LoadDriver(coder.Param);
+				GRequest ticket = Request("T1", 1, "PaperSource=12", "SupportCode=P1", "SupportCompanyCode=59", "FieldCount=2",
+					"[Field1]", "FieldType=1", "Info=Tageskarte", "XPos=5", "YPos=5", "XDim=3", "YDim=5",
+					"[Field2]", "FieldType=1", "Info=Quer", "XPos=70", "YPos=5", "XDim=3", "YDim=5", "WritingDirection=90");
+				string text = null;
+				Assert.Equal(GDeclaration.ERequestStatus.DriverReady, driver.Edit(ticket, ref text));
+				driver.Dispose();
+				using (Bitmap card = new Bitmap(Path.Combine(coder.Folder, "out", "card-0001.png")))
+				{
+					// The card turned back to the layout's axes; the driver counts device x back from 639.
+					card.RotateFlip(RotateFlipType.Rotate270FlipNone);
+					foreach (var field in new[] { Tuple.Create("Tageskarte", 5, 0), Tuple.Create("Quer", 70, 90) })
+					{
+						PrintTextAnswer answer = new PrintContext(1023, 639, 12).PrintText(field.Item1, new PointF(field.Item2, 5), new PrintTextParam { FontHeight = 5, FontWidth = 3, Rotation = field.Item3 });
+						BWBitmap expected = new BWBitmap(answer.bmp, answer.Rotation);
+						int wrong = 0;
+						for (int x = 0; x < expected.Width; x++)
+							for (int y = 0; y < expected.Height; y++)
+								if (expected.GetPixel(x, y) != card.GetPixel(answer.Location.X + x, answer.Location.Y + 1 + y).GetBrightness() < 0.5f)
+									wrong++;
+						Assert.Equal(0, wrong);
+					}
+				}
 			}
 		}
 

@@ -174,6 +174,26 @@ namespace GDrvPF4USB.Tests
         }
 
         [Fact]
+        public void NarrowTextIsPrintedWholeEachCharacterInItsXDim()
+        {
+            using (StandIn printer = new StandIn("narrow"))
+            {
+                GPrinterDriver driver = LoadDriver(SetPrinter(printer.Device + ",9600,n,8,1"));
+                GRequest request = ReadRequest(WriteRequest("N1", 1, 1, "FieldCount=1", "[Field1]", "FieldType=1", "Info=1 2 3 4 5 6 7 8 9 0", "XPos=5", "YPos=5", "XDim=1", "YDim=2"));
+                string text = null;
+                Assert.Equal(GDeclaration.ERequestStatus.Printed, driver.Edit(request, ref text));
+                driver.Dispose();
+                using (Bitmap bitmap = new Bitmap(Path.Combine(printer.Output, "job1-1.png")))
+                {
+                    // Columns holding ink, one run a digit.
+                    string ink = new string(Enumerable.Range(0, bitmap.Width).Select(x => Enumerable.Range(0, bitmap.Height).Any(y => bitmap.GetPixel(x, y).GetBrightness() < 0.5f) ? '#' : ' ').ToArray());
+                    Assert.Equal(new Size(152, 16), bitmap.Size);
+                    Assert.Equal(10, ink.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries).Length);
+                }
+            }
+        }
+
+        [Fact]
         public void TicketCodesGetPermissionsWhoseBarcodeIsPrintedAndThatCancelWithdraws()
         {
             using (StandIn printer = new StandIn("access"))
