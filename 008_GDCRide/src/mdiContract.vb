@@ -78,14 +78,14 @@ Friend Class mdiContract
 		' constants.
 		SQL = "SELECT IPriceGroup_Code as IPGCode,IPriceGroup_CompanyCode as IPGCompany,1 as PGUsed,"
 		SQL = SQL & "RPriceGroup_Code as RPGCode,RPriceGroup_CompanyCode as RPGCompany"
-		SQL = SQL & " FROM ContractPriceGroupLink WHERE CompanyCode" & MyCompany.Code.VBtoSQLEgal
+		SQL = SQL & " FROM ContractPriceGroupLink WHERE CompanyCode" & Contract.CompanyCode.VBtoSQLEgal
 		SQL = SQL & " AND Contract_Code" & Contract.Code.VBtoSQLEgal
 		SQL = SQL & " UNION SELECT  PriceGroup_Code,PriceGroup_CompanyCode,0, NULL,NULL"
 		SQL = SQL & " FROM ContractPriceGroup"
-		SQL = SQL & " WHERE ContractPriceGroup.CompanyCode" & MyCompany.Code.VBtoSQLEgal
+		SQL = SQL & " WHERE ContractPriceGroup.CompanyCode" & Contract.CompanyCode.VBtoSQLEgal
 		SQL = SQL & " AND ContractPriceGroup.Contract_Code" & Contract.Code.VBtoSQLEgal
 		SQL = SQL & " AND PriceGroup_Code NOT IN (SELECT IPriceGroup_Code"
-		SQL = SQL & " FROM ContractPriceGroupLink WHERE CompanyCode" & MyCompany.Code.VBtoSQLEgal
+		SQL = SQL & " FROM ContractPriceGroupLink WHERE CompanyCode" & Contract.CompanyCode.VBtoSQLEgal
 		SQL = SQL & " AND Contract_Code" & Contract.Code.VBtoSQLEgal
 		SQL = SQL & ")"
 		

@@ -220,16 +220,20 @@ Public Class GDCRideTests
     End Sub
 
     <Fact>
-    Public Sub ContractOfAnotherCompanyOpensReadOnly()
+    Public Sub ContractOfAnotherCompanyOpensReadOnlyWithItsLinks()
         Assert.True(Component.ExecuteQuery("INSERT INTO Contract VALUES ('60', 'OTHER', 'Other company', '2025-11-01', '2025-11-01', '', '', 0, NULL)"))
+        Assert.True(Component.ExecuteQuery("INSERT INTO ContractPriceGroupLink VALUES ('60', 'OTHER', '60', 'FA', '59', 'VA')"))
         Try
             Dim Window As mdiContract = Open(Find("60", "OTHER"), False)
             Assert.False(Window.mskLabel.Enabled)
             Assert.False(Window.cmdAddPG.Enabled)
             Assert.True(Window.lblCompanyCodeValue.Visible)
             Assert.False(Window.cmdOK.Enabled)
+            Dim Row As DataGridViewRow = CType(Window.TDBGrid1.Controls(0), DataGridView).Rows(0)
+            Assert.Equal({"FA", "VA|59"}, {Row.Cells(0).Value, Row.Cells(3).Value})
             Window.Close()
         Finally
+            Assert.True(Component.ExecuteQuery("DELETE FROM ContractPriceGroupLink WHERE CompanyCode='60'"))
             Assert.True(Component.ExecuteQuery("DELETE FROM Contract WHERE CompanyCode='60'"))
         End Try
     End Sub
