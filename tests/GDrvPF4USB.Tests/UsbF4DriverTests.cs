@@ -179,7 +179,9 @@ namespace GDrvPF4USB.Tests
             using (StandIn printer = new StandIn("narrow"))
             {
                 GPrinterDriver driver = LoadDriver(SetPrinter(printer.Device + ",9600,n,8,1"));
-                GRequest request = ReadRequest(WriteRequest("N1", 1, 1, "FieldCount=1", "[Field1]", "FieldType=1", "Info=1 2 3 4 5 6 7 8 9 0", "XPos=5", "YPos=5", "XDim=1", "YDim=2"));
+                string file = WriteRequest("N1", 1, 1, "FieldCount=1", "[Field1]", "FieldType=1", "Info=1 2 3 4 5 6 7 8 9 0", "XPos=5", "YPos=5", "XDim=1", "YDim=2");
+                GRequest request = ReadRequest(file);
+                File.Delete(file);
                 string text = null;
                 Assert.Equal(GDeclaration.ERequestStatus.Printed, driver.Edit(request, ref text));
                 driver.Dispose();
