@@ -12,7 +12,8 @@ passed=0; failed=0; rc=0
 for dll in bin/*.Tests/*.Tests.dll; do
   [ -f "$dll" ] || continue
   xml="$PWD/.run/$(basename "$dll" .dll).xml"
-  xvfb-run -a mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" || rc=1
+  # -noreset: the server does not restart when its last program leaves, refusing the next one meanwhile
+  xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$runner" "$dll" -noappdomain -parallel none -xml "$xml" || rc=1
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0}))
 done

@@ -108,7 +108,7 @@ namespace GBasicCS
             try
             {
                 int n;
-                while ((n = input.Read(buffer, 0, buffer.Length)) > 0)
+                while ((n = input.Read(buffer, 0, buffer.Length)) > 0 && input == _input)
                 {
                     lock (_received)
                     {
@@ -122,17 +122,25 @@ namespace GBasicCS
             }
             // The device went away: the next send opens the link again.
             if (input == _input) Dispose();
+            // Only this thread closes its input: closed under a read it has begun, the read would
+            // go on in whatever file is opened next under the same number.
+            Close(input);
         }
 
+        /// <summary>Closes the output; the reading thread closes the input when its read ends.</summary>
         public virtual void Dispose()
         {
-            Stream input = _input, output = _output;
+            Stream output = _output;
             _input = null;
             _output = null;
+            Close(output);
+        }
+
+        private static void Close(Stream stream)
+        {
             try
             {
-                if (output != null) output.Dispose();
-                if (input != null && input != output) input.Dispose();
+                if (stream != null) stream.Dispose();
             }
             catch (Exception)
             {

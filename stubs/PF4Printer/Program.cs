@@ -113,9 +113,7 @@ namespace PF4Printer
             if (Regex.IsMatch(c, @"^(input|nasc)\s", RegexOptions.IgnoreCase)) return "";
             if (c.Equals("pf", StringComparison.OrdinalIgnoreCase))
             {
-                // Written aside and then moved, so a reader never finds it half written.
-                File.WriteAllLines(Path.Combine(_out, "ticket.tmp"), _ticket);
-                File.Move(Path.Combine(_out, "ticket.tmp"), Path.Combine(_out, "job" + _job + ".txt"));
+                File.WriteAllLines(Path.Combine(_out, "job" + _job + ".txt"), _ticket);
                 _ticket.Clear();
                 _job++;
                 _bitmaps = 0;

@@ -36,12 +36,10 @@ namespace GDrvPF4USB.Tests
             return File.Exists(log) ? File.ReadAllLines(log) : new string[0];
         }
 
-        /// <summary>The layout commands of printed ticket n (1 for the first), once the stand-in has written them.</summary>
+        /// <summary>The layout commands of printed ticket n (1 for the first).</summary>
         public string[] Job(int n)
         {
-            string file = Path.Combine(Output, "job" + n + ".txt");
-            for (int i = 0; i < 50 && !File.Exists(file); i++) Thread.Sleep(100);
-            return File.ReadAllLines(file);
+            return File.ReadAllLines(Path.Combine(Output, "job" + n + ".txt"));
         }
 
         public void Dispose()
@@ -187,7 +185,6 @@ namespace GDrvPF4USB.Tests
                 string text = null;
                 Assert.Equal(GDeclaration.ERequestStatus.Printed, driver.Edit(request, ref text));
                 driver.Dispose();
-                printer.Job(1);
                 using (Bitmap bitmap = new Bitmap(Path.Combine(printer.Output, "job1-1.png")))
                 {
                     // Columns holding ink, one run a digit.
