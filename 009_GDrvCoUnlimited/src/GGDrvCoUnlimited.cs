@@ -1260,7 +1260,11 @@ namespace GDrvCoUnlimited
 
 			if (request.IsPaper())
 			{
-				this.ReadPermissionBarCode(request);
+				if (!this.ReadPermissionBarCode(request))
+				{
+					request.Status = GDeclaration.ERequestStatus.krReadingMediaError;
+					return false;
+				}
 			}
 			else
 			{

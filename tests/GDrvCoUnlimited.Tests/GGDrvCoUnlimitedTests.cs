@@ -89,6 +89,9 @@ namespace GDrvCoUnlimited.Tests
 				Assert.True(((IPrinterReadPermission)driver).ReadPermission(read));
 				Assert.Equal("4006381333931", read.BarcodeData);
 				Assert.True(File.Exists(Path.Combine(coder.Folder, "out", "card-0002.txt")));
+				GRequest none = Request("R3", 3, "PaperSource=12");
+				Assert.False(((IPrinterReadPermission)driver).ReadPermission(none));
+				Assert.Equal(GDeclaration.ERequestStatus.krReadingMediaError, none.Status);
 				driver.Dispose();
 			}
 		}
