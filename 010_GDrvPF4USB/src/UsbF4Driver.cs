@@ -188,7 +188,7 @@ namespace GDrvPF4USB {
 					return GDeclaration.ERequestStatus.PrintingPaused;
 
                 // Out of paper is asked again up to 3 more times, 50 ms apart. If the bit is still
-                // set after that, execution falls through and PrinterReady is returned.
+                // set after that, PrinterError is returned.
                 if ((status & 4) != 0) { // out of paper, j'insiste et retente
                     GGlobal.Trace(TraceLevel.Information, @"GetStatus: Out of paper Status={0} nCount={1}", status, nCount);
                     if (nCount < 3) {
@@ -196,6 +196,7 @@ namespace GDrvPF4USB {
                         ++nCount;
                         continue;
                     }
+                    return GDeclaration.ERequestStatus.PrinterError;
                 }
                 return GDeclaration.ERequestStatus.PrinterReady;
                 #endregion Analyze content

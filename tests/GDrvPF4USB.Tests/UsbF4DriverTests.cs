@@ -142,7 +142,7 @@ namespace GDrvPF4USB.Tests
         [InlineData(8, GDeclaration.ERequestStatus.CorrectPaperJamm, 1)]
         [InlineData(128, GDeclaration.ERequestStatus.PrintingPaused, 1)]
         [InlineData(9, GDeclaration.ERequestStatus.CoverOpen, 1)]
-        [InlineData(4, GDeclaration.ERequestStatus.PrinterReady, 4)]
+        [InlineData(4, GDeclaration.ERequestStatus.PrinterError, 4)]
         public void PrinterStatusBitsGiveTheRequestStatus(int bits, GDeclaration.ERequestStatus expected, int queries)
         {
             using (StandIn printer = new StandIn("status" + bits))
