@@ -528,10 +528,9 @@ namespace GDrvPF4USB
 
       // Split the result.
       string[] lines = info.Split('\n');
-      // The last split element is skipped; it is the text after the final '\n', which is empty
-      // when the reply ends with a newline. For example, "A.1  B.2\nC.1\n" yields A.1, B.2 and
-      // C.1.
-      for (int i = 0; i < lines.Length - 1; i++)
+      // Every split element is read, since the suppressed "Ok" also removes the final '\n'. For
+      // example, "A.1  B.2\nC.1" yields A.1, B.2 and C.1.
+      for (int i = 0; i < lines.Length; i++)
       {
         string txt = lines[i].Trim(' ');
         // The first blank line ends the list; any lines after it are ignored.
