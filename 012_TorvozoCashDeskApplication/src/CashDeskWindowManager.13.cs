@@ -233,7 +233,7 @@ namespace Torvozo.CashDeskApplication
                                             _currentContext.Transaction,
                                             _currentContext.ProductOperation);
                                     }
-                                    this._dateMode = (validityStartDatePreferenceView.TomorrowHour.TimeOfDay > TimeSpan.Zero && DateTime.Now.TimeOfDay >= validityStartDatePreferenceView.TomorrowHour.TimeOfDay) ?
+                                    this._dateMode = (validityStartDatePreferenceView != null && validityStartDatePreferenceView.TomorrowHour.TimeOfDay > TimeSpan.Zero && DateTime.Now.TimeOfDay >= validityStartDatePreferenceView.TomorrowHour.TimeOfDay) ?
                                         DateMode.Tomorrow2 :
                                         DateMode.Tomorrow;
                                 }
