@@ -38,7 +38,7 @@ namespace Torvozo.CashDeskApplication
 			}
 
 			// The caller's cursor is kept so it can be put back after the action. It is restored
-			// only on the normal path at the end of the try block, so if an action throws, the
+			// only on the normal return paths of the try block, so if an action throws, the
 			// wait cursor stays set.
 			cursor = Cursor;
 			Cursor = Cursors.WaitCursor;
@@ -61,6 +61,7 @@ namespace Torvozo.CashDeskApplication
 				// concatenation state is kept.
 				if (actionInfo.Action == ActionPadActionEnum.SelectSwatch || actionInfo.Action == ActionPadActionEnum.SelectBarcode || actionInfo.Action == ActionPadActionEnum.SelectRFID || actionInfo.Action == ActionPadActionEnum.ChangeWithQuantity || actionInfo.Action == ActionPadActionEnum.ManualFeed)
 				{
+					this.Cursor = cursor;
 					return false;
 				}
 
