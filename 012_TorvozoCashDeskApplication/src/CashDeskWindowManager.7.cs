@@ -197,7 +197,7 @@ namespace Torvozo.CashDeskApplication
             if (HelperClass.IsOKForNumbers(e.KeyChar))
             {
                 // A quantity of Int32.MinValue blocks digit entry for this operation.
-                if (_currentContext.ProductOperation != null && _currentContext.ProductOperation.Quantity == Int32.MinValue)
+                if (_currentContext.ProductOperation == null || _currentContext.ProductOperation.Quantity == Int32.MinValue)
                 {
                     return;
                 }
