@@ -319,7 +319,7 @@ namespace Torvozo.CashDeskApplication
         {
             // Only cashier and supervisor logins receive server notifications. Other modes never
             // start the timer.
-            if (_currentContext.Login.LoginMode != LoginModeEnum.Cashier && _currentContext.Login.LoginMode != LoginModeEnum.Supervisor)
+            if (_currentContext == null || (_currentContext.Login.LoginMode != LoginModeEnum.Cashier && _currentContext.Login.LoginMode != LoginModeEnum.Supervisor))
                 return;
 
             // The first call only sets up the timer and always fetches. Later calls are throttled
@@ -455,7 +455,7 @@ namespace Torvozo.CashDeskApplication
             // The loop runs over a copy because items are removed from the list while iterating.
             foreach (ServerNotificationView informationNotification in _informationNotifications.ToArray())
             {
-                if (informationNotification.ToTimestamp < DateTime.Now)
+                if (informationNotification.ToTimestamp != DateTime.MinValue && informationNotification.ToTimestamp < DateTime.Now)
                     _informationNotifications.Remove(informationNotification);
             } // foreach
             _informationNotifications.TrimExcess();
@@ -819,6 +819,8 @@ namespace Torvozo.CashDeskApplication
                             ));
 
                         this.Cursor = Cursors.WaitCursor;
+                        if (_cashierLogin == null)
+                            _cashierLogin = _currentContext.Login;
                         DisconnectSupervisor();
                     }
                     else

@@ -128,7 +128,7 @@ namespace Torvozo.CashDeskApplication.Tests
         [Fact]
         public void SupervisorMustBeAnotherUserThanTheCashier()
         {
-            Queue<string> users = new Queue<string>(new[] { "anna", "1234", "chef", "chef" });
+            Queue<string> users = new Queue<string>(new[] { "anna", "1234", "chef", "chef", "chef", "chef" });
             CashDeskWindowManager desk = Desk("anna", "1234", (window, control) =>
             {
                 LoginWindowManager login = (LoginWindowManager)window;
@@ -143,6 +143,11 @@ namespace Torvozo.CashDeskApplication.Tests
             Assert.Equal("Marc Chef", desk.InformationDataBottom);
             Do(desk, ActionPadActionEnum.ConnectDisconnect);
             Assert.Equal(_shift.StringRepresentation, desk.InformationDataBottom);
+            // A shift closed meanwhile can't be opened for the supervisor, and the cashier stays.
+            Assert.True(ShiftServiceManager.MyInstance.CloseShift(null, _shift).Value);
+            Do(desk, ActionPadActionEnum.ConnectDisconnect);
+            Assert.Equal(_shift.StringRepresentation, desk.InformationDataBottom);
+            Assert.Equal("Shift " + _shift.StringRepresentation + " is closed.", _texts.Last());
             Assert.Empty(users);
         }
 
