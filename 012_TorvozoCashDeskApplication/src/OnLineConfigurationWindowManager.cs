@@ -152,7 +152,7 @@ namespace Torvozo.CashDeskApplication
 
                         // The first reader type is the fallback selection. Any item whose id
                         // equals the saved KeyLoginReaderTypeId replaces it.
-                        if (_keyLoginReaderType.RelatedObject == null || _onLineConfigurationView.KeyLoginReaderTypeId == _keyLoginReaderTypesItem.Id)
+                        if (_keyLoginReaderType.RelatedObject == null || (_onLineConfigurationView != null && _onLineConfigurationView.KeyLoginReaderTypeId == _keyLoginReaderTypesItem.Id))
                             _keyLoginReaderType = _keyLoginReaderTypeItem;
                     }
 
@@ -287,6 +287,8 @@ namespace Torvozo.CashDeskApplication
                         KeyLoginPort = _keyLoginPort;
                     else if (AvailableKeyLoginPorts != null && 0 < AvailableKeyLoginPorts.Length)
                     {
+                        KeyLoginPort = new OneToOneRelationStruct();
+
                         foreach (OneToOneRelationStruct _keyLoginPortItem in AvailableKeyLoginPorts)
                         {
                             if (KeyLoginPort.RelatedObject == null)
@@ -295,7 +297,7 @@ namespace Torvozo.CashDeskApplication
                             {
                                 if (_keyLoginPortItem.RelatedObject is ListItemView)
                                 {
-                                    if (((ListItemView) _keyLoginPortItem.RelatedObject).Id == _onLineConfigurationView.KeyLoginPortId)
+                                    if (_onLineConfigurationView != null && ((ListItemView) _keyLoginPortItem.RelatedObject).Id == _onLineConfigurationView.KeyLoginPortId)
                                     {
                                         KeyLoginPort = _keyLoginPortItem;
                                         break;
