@@ -45,12 +45,28 @@ namespace TorvoZo.DeviceMaintenanceApplication
 				// this start.
 				foreach (Process p in Process.GetProcessesByName(currentProcess.ProcessName))
 					if (p.Id != currentProcess.Id 
-						&& String.Compare(p.MainModule.FileName, currentProcess.MainModule.FileName, StringComparison.OrdinalIgnoreCase) == 0)
+						&& String.Compare(ModuleFileName(p), currentProcess.MainModule.FileName, StringComparison.OrdinalIgnoreCase) == 0)
 					{
 						SetForegroundWindow(p.MainWindowHandle);
 						return true;
 					}
 				return false;
+			}
+
+			private static string ModuleFileName(Process p)
+			{
+				try
+				{
+					return p.MainModule.FileName;
+				}
+				catch (System.ComponentModel.Win32Exception)
+				{
+					return null;
+				}
+				catch (InvalidOperationException)
+				{
+					return null;
+				}
 			}
 		}
 	}
