@@ -1577,6 +1577,7 @@ LFin:
     End Sub
 
     Public Function ReadPermission(Request As GDevice.GRequest) As Boolean Implements GDevice.IPrinterReadPermission.ReadPermission
+        Dim BarCodeRead As Boolean = True
         If Not OpenPortNoUpdateRequest(Request) Then Return False
 
         If GGlobal.bInitAfterError Then
@@ -1608,15 +1609,15 @@ LFin:
                         Exit Select
                     End If
 
-                    ReadBarCode(Request)
+                    BarCodeRead = ReadBarCode(Request)
                     Co370.CO_ExitTicket()
                 End If
         End Select
 
-        ' Success is reported whatever the read returned.
-        Request.Status = ERequestStatus.krSuccess
+        ' Success is reported unless a barcode was looked for and not read.
+        Request.Status = If(BarCodeRead, ERequestStatus.krSuccess, ERequestStatus.krReadingMediaError)
         GGlobal._bll.Disconnect()
-        Return True
+        Return BarCodeRead
     End Function
 
     Private Function ReadBarCode(ByRef Request As GDevice.GRequest) As Boolean

@@ -47,6 +47,9 @@ Public Class GGSD360Tests
         Assert.Equal(ERequestStatus.krUnsealedKeycard, Cancel.Status)
         Assert.True(CType(Driver, IPrinterReadPermission).ReadPermission(Read))
         Assert.Equal("", Read.PermissionsRawData)
+        Dim Blank As GRequest = Coder.Request("R2", "Type=3", "PaperSource=1")
+        Assert.False(CType(Driver, IPrinterReadPermission).ReadPermission(Blank))
+        Assert.Equal(ERequestStatus.krReadingMediaError, Blank.Status)
     End Sub
 
     <Fact>
