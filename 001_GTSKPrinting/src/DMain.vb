@@ -425,10 +425,10 @@ TreatError2:
             Dim ErrorMessage As String
 
             ErrorMessage = Nothing
-            Dim loadPrinterError As Boolean = LoadPrinters(ErrorMessage)
+            Dim printersLoaded As Boolean = LoadPrinters(ErrorMessage)
             ' False from LoadPrinters means failure. Its message goes to SignalStatus and the task
             ' ends.
-            If loadPrinterError = False Then
+            If printersLoaded = False Then
                 GDevice.GTskPrinting.SignalStatus(False, ErrorMessage)
                 Return
             End If
@@ -507,7 +507,7 @@ TreatError2:
     End Sub
 
     Public Function CheckTskPaused() As Boolean
-        Dim bPausedByFileOld As Boolean
+        Dim bPausedByFileNow As Boolean
 
         ' Config and menu pauses take precedence, and the pause file is not read while either is
         ' set.
@@ -515,11 +515,11 @@ TreatError2:
             Return True
         Else
             'Print paused by file
-            bPausedByFileOld = GDeviceGDevGlobal_definst.GDev.GetPausePrint()
+            bPausedByFileNow = GDeviceGDevGlobal_definst.GDev.GetPausePrint()
             ' The form is refreshed only when the file flag changes, so UpdateContext is not
             ' called on every poll.
-            If bPausedByFileOld <> bPausedByFile Then
-                bPausedByFile = bPausedByFileOld
+            If bPausedByFileNow <> bPausedByFile Then
+                bPausedByFile = bPausedByFileNow
                 UpdateContext()
             End If
             Return bPausedByFile
@@ -844,7 +844,7 @@ TreatError2:
     ''' left alone.
     ''' </summary>
     Private Sub CheckOldRequest()
-        Dim sCashDesk As String
+        Dim requestFile As String
         Dim filePath As String
         Dim Request As GRequest
 
@@ -854,9 +854,9 @@ TreatError2:
         Dim fileEntries As String() = IO.Directory.GetFiles(filePath)
 
         For Each f As String In fileEntries
-            sCashDesk = f
+            requestFile = f
             Request = New GRequest
-            If GDeviceGDevGlobal_definst.GDev.FindRequest(sCashDesk, Request) = True Then
+            If GDeviceGDevGlobal_definst.GDev.FindRequest(requestFile, Request) = True Then
                 Select Case Request.Status
                     Case GDeclaration.ERequestStatus.Open,
                                 GDeclaration.ERequestStatus.InProgress,
@@ -873,7 +873,7 @@ TreatError2:
                 Request.UpdateInProcess()
             Else
                 Try
-                    IO.File.Delete(sCashDesk)
+                    IO.File.Delete(requestFile)
                 Catch ex As Exception
                 End Try
             End If
