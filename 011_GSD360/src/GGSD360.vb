@@ -325,7 +325,7 @@ LFin:
             ReInitParameters()
         End If
         StringToPrint = ""
-        Dim bErrorAfterAC As Boolean
+        Dim bCodingSucceeded As Boolean
 
         If Not GetStatusInternal(Request) Then
             Request.LogMessage = "GSD360.Edit (1) : " & Request.NumberOfPrinted & "/" & Request.Quantity & " (" & Request.Status & " - " & Request.StatusText & ")"
@@ -339,7 +339,7 @@ LFin:
         ' Starts after the tickets already printed, so a resubmitted request goes on where it
         ' stopped.
         For RequestNb = Request.NumberOfPrinted + 1 To Request.Quantity
-            bErrorAfterAC = False
+            bCodingSucceeded = False
 
             If Not CheckTemperature(Request) Then
                 GoTo EdError
@@ -429,7 +429,7 @@ LFin:
                     End If
 
                     ' GetCoder has been launched
-                    bErrorAfterAC = IsCodingSucceeded(Request)
+                    bCodingSucceeded = IsCodingSucceeded(Request)
 
 
                     ' Re Preparer les champs
@@ -448,7 +448,7 @@ LFin:
                             ' the request: the ticket is ejected, bInitAfterError forces a reheat
                             ' on the next call, and the loop goes on to the next ticket. Only a
                             ' print failure before any PermissionUPID is set jumps to EdError.
-                            If Not bErrorAfterAC Then
+                            If Not bCodingSucceeded Then
                                 GoTo EdError
                             End If
                             ' Il y a eu des erreurs pendant l'impression
@@ -962,7 +962,7 @@ LFin:
 
             Case Else
                 ' Any paper source not listed here fails with this error code.
-                rc = -1101
+                rc = CO_ERROR.CO_ERROR_PaperSource
         End Select
 
         If rc = CO_ERROR.CO_ERROR_None Then
@@ -1213,11 +1213,11 @@ LFin:
         Loop While Time1 + TimeOut > GGlobal.GetTickCount()
 
         ' On timeout the last prtPosition chooses the error code. A failed poll also leaves it
-        ' False, which gives -1201.
+        ' False, which gives CO_ERROR_TicketNotReady.
         If prtPosition Then
-            Return -1302
+            Return CO_ERROR.CO_ERROR_TicketPosition
         Else
-            Return -1201
+            Return CO_ERROR.CO_ERROR_TicketNotReady
         End If
     End Function
 
@@ -1519,7 +1519,6 @@ LFin:
         bdResult = GAccessControl.CurrentAccessControl.CreateBarcodePermissions(Request)
         Select Case (bdResult.Status)
             Case CreateBarcodePermissionsStatusEnum.krError
-                Request.Status = Request.Status
                 Return False
 
             Case CreateBarcodePermissionsStatusEnum.krNoBarcode
@@ -1840,7 +1839,7 @@ LErr:
     End Function
 
     Public Function TreatMonetic(Request As GDevice.GRequest) As GDevice.GDeclaration.ERequestStatus Implements GDevice.IPrinterMonetic.TreatMonetic
-        Dim bPreinsert As Boolean
+        Dim bEjectAtEnd As Boolean
 
         ' The paper source is checked before the port is opened, so a rejected source never
         ' connects.
@@ -1880,8 +1879,8 @@ LErr:
 
 
         ' A ticket is ejected at the end only when MoneticWithEject is set and it is not an Up
-        ' keycard. Errors before this line leave bPreinsert False.
-        bPreinsert = Request.MoneticWithEject And Request.PaperSource <> EPaperSource.krPaperSourceUp
+        ' keycard. Errors before this line leave bEjectAtEnd False.
+        bEjectAtEnd = Request.MoneticWithEject And Request.PaperSource <> EPaperSource.krPaperSourceUp
 
         Select Case Request.MoneticFunction
             ' Insert only positions the ticket, which the first Select already did.
@@ -1898,7 +1897,7 @@ LErr:
 
         Request.Status = ERequestStatus.krSuccess
 LErr:
-        If bPreinsert Then
+        If bEjectAtEnd Then
             Co370.CO_ExitTicket()
         End If
 
