@@ -211,7 +211,7 @@ Friend Class SD350
         End If
 
         If GBasic.GMDB.ERecord.ERecordNone = ReturnValue Then
-            Return 1
+            Return True
         End If
         If GBasic.GMDB.ERecord.ERecordFind <> ReturnValue Then
             Return False

@@ -336,8 +336,7 @@ namespace GDrvPF4USB
           break;
 
         // Convert to string.
-        string tmp = Encoding.ASCII.GetString(data);
-        result += tmp;
+        result += Encoding.ASCII.GetString(data);
 
         result = result.Replace("\r\n", "\n");
         endFound = result.EndsWith("\nOk\n");

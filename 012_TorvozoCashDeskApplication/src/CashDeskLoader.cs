@@ -60,8 +60,7 @@ namespace Torvozo.CashDeskApplication {
         /// </summary>
         private const int _cLocalizationDomain = 26;
         internal static string FindMessage(LocalizationEnum localizationNumber) {
-            int localizationNumberInt = (int)localizationNumber;
-            return LocalizedText.MyInstance.GetLocalizedText(MyLocalization.MdbFileName, _cLocalizationDomain, localizationNumberInt);
+            return LocalizedText.MyInstance.GetLocalizedText(MyLocalization.MdbFileName, _cLocalizationDomain, (int)localizationNumber);
         }
 
         #endregion Localization Enum

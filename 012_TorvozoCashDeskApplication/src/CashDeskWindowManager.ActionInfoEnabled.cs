@@ -590,9 +590,7 @@ namespace Torvozo.CashDeskApplication
                                 return false;
                             }
 
-                            bool displayPreferenceObjectPadAllowed = ConfiguratorApplicationHelper.IsDisplayPreferenceObjectPadAllowed(_currentContext.Login.GetServicesLogin());
-
-                            return displayPreferenceObjectPadAllowed;
+                            return ConfiguratorApplicationHelper.IsDisplayPreferenceObjectPadAllowed(_currentContext.Login.GetServicesLogin());
                         }
                     case ActionPadActionEnum.SelectLoginProperty:
                         {

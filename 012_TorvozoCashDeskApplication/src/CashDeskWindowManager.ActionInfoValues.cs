@@ -316,9 +316,7 @@ namespace Torvozo.CashDeskApplication
                         return _currentContext.Login.LoginMode == LoginModeEnum.H;
 
                     case ActionPadActionEnum.Keycard:
-                        // Keycard counts as pressed while the medium mode still has its zero
-                        // value, as well as in KeycardAndBlocked.
-                        return _ticketMediumTypeMode == 0 || _ticketMediumTypeMode == TicketMediumTypeMode.KeycardAndBlocked;
+                        return _ticketMediumTypeMode == TicketMediumTypeMode.Keycard || _ticketMediumTypeMode == TicketMediumTypeMode.KeycardAndBlocked;
 
                     case ActionPadActionEnum.Barcode:
                         return _ticketMediumTypeMode == TicketMediumTypeMode.Barcode || _ticketMediumTypeMode == TicketMediumTypeMode.BarcodeAndBlocked;
