@@ -719,7 +719,7 @@ namespace Torvozo.CashDeskApplication
 				return;
 			}
 
-			TransactionCancellationModeEnum tps = TransactionCancellationModeEnum.Default;
+			TransactionCancellationModeEnum cancellationMode = TransactionCancellationModeEnum.Default;
 			StandardMessageBoxEventArgs e;
 
 			// Only cashier logins holding the CancelTransaction right are offered negative sales.
@@ -745,7 +745,7 @@ namespace Torvozo.CashDeskApplication
 					
 					if (e.Result == StandardMessageBoxButtons.Yes)
 					{
-						tps = TransactionCancellationModeEnum.NegativeSales;
+						cancellationMode = TransactionCancellationModeEnum.NegativeSales;
 					}
 				}
 			}
@@ -776,16 +776,16 @@ namespace Torvozo.CashDeskApplication
 
 					if (e.Result == StandardMessageBoxButtons.Yes)
 					{
-						tps = tps == TransactionCancellationModeEnum.Default ? TransactionCancellationModeEnum.CancelProductAndPayment : TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales;
+						cancellationMode = cancellationMode == TransactionCancellationModeEnum.Default ? TransactionCancellationModeEnum.CancelProductAndPayment : TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales;
 					}
 				}
 				else if (productOperations != null && productOperations.Length > 0)
 				{
-					tps = tps == TransactionCancellationModeEnum.Default ? TransactionCancellationModeEnum.CancelProductAndPayment : TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales;
+					cancellationMode = cancellationMode == TransactionCancellationModeEnum.Default ? TransactionCancellationModeEnum.CancelProductAndPayment : TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales;
 				}
 				else if (paymentOperations != null && paymentOperations.Length > 0)
 				{
-					tps = TransactionCancellationModeEnum.CancelProductAndPayment;
+					cancellationMode = TransactionCancellationModeEnum.CancelProductAndPayment;
 				}
 				else
 				{
@@ -827,7 +827,7 @@ namespace Torvozo.CashDeskApplication
 				{
 					// Gestion de l'annulation
 
-					ProductOperationView[] cancelledOperations = ShiftServiceManager.MyInstance.CancelTransaction(_currentContext.Login, _currentContext.Shift, _currentContext.Transaction, transactionToCancel, tps);
+					ProductOperationView[] cancelledOperations = ShiftServiceManager.MyInstance.CancelTransaction(_currentContext.Login, _currentContext.Shift, _currentContext.Transaction, transactionToCancel, cancellationMode);
 
 					_showTransactionEnd = false;
 
@@ -863,7 +863,7 @@ namespace Torvozo.CashDeskApplication
 			if (validationView == null || validationView.Value)
 			{
 				// Only modes that also cancel payments end the transaction.
-				if (tps == TransactionCancellationModeEnum.CancelProductAndPayment || tps == TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales)
+				if (cancellationMode == TransactionCancellationModeEnum.CancelProductAndPayment || cancellationMode == TransactionCancellationModeEnum.CancelProductAndPaymentWithNegativeSales)
 				{
 					EndTransaction();
 				}
