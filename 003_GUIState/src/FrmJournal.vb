@@ -92,6 +92,7 @@ Friend Class FrmJournal
 		Dim GDContractCustomer As New GData.GContractCustomer
 		
         Dim StringValue2 As New GBasic.GBString
+        Dim TicketList As String = ""
 
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 		
@@ -536,23 +537,28 @@ Friend Class FrmJournal
 
 
             GroupCode.SQLToVB(Recordset.rdoColumns("Ticket_Code"))
+            If TicketList <> "" Then TicketList = TicketList & ","
+            TicketList = TicketList & GroupCode.VBtoSQL
+            Recordset.MoveNext()
+        Loop
 
+        If TicketList <> "" Then
             ' This subtracts what was paid on those same sales by any non-term payment, which
             ' leaves the part still on credit. For example, credit sales of 300 with 100 paid
             ' immediately give ASCRE 200.
             SQLQuery = "SELECT CS.CashDeskModelCode, Sum(PO.Amount) as Montant "
-            SQLQuery = SQLQuery & " FROM CashState AS CS INNER JOIN (PaymentOperation AS PO INNER JOIN SaleOperation AS SO ON"
-            SQLQuery = SQLQuery & " PO.TransactionCode = SO.TransactionCode) ON"
-            SQLQuery = SQLQuery & " (CS.InternalRef = SO.CashState_InternalRef)"
-            SQLQuery = SQLQuery & " AND (CS.CompanyCode = SO.CompanyCode)"
-            SQLQuery = SQLQuery & " AND (CS.InternalRef = PO.CashState_InternalRef)"
+            SQLQuery = SQLQuery & " FROM CashState AS CS INNER JOIN PaymentOperation AS PO ON"
+            SQLQuery = SQLQuery & " (CS.InternalRef = PO.CashState_InternalRef)"
             SQLQuery = SQLQuery & " AND (CS.CompanyCode = PO.CompanyCode)"
             SQLQuery = SQLQuery & " WHERE CS.AccountingDate<=" & GDToDate.DateTimeVBtoSQL(GAccountGAGlobal_definst.GA.BaseType)
             SQLQuery = SQLQuery & " AND (CS.AccountingDate)>=" & GDFromDate.DateTimeVBtoSQL(GAccountGAGlobal_definst.GA.BaseType)
             SQLQuery = SQLQuery & " AND PO.PaymentTypeCode" & GDataGDGlobal_definst.GD.GDConfig.TermPayment_Code.VBtoSQLDiff
-            SQLQuery = SQLQuery & " AND SO.TicketCode" & GroupCode.VBtoSQLEgal
+            SQLQuery = SQLQuery & " AND EXISTS (SELECT * FROM SaleOperation AS SO WHERE PO.TransactionCode = SO.TransactionCode"
+            SQLQuery = SQLQuery & " AND (CS.InternalRef = SO.CashState_InternalRef)"
+            SQLQuery = SQLQuery & " AND (CS.CompanyCode = SO.CompanyCode)"
+            SQLQuery = SQLQuery & " AND SO.TicketCode IN (" & TicketList & ")"
             SQLQuery = SQLQuery & " AND SO.ContractCustomerCode IS NOT NULL"
-            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & StringValue2.TranslateLikeCriteria(False)
+            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & StringValue2.TranslateLikeCriteria(False) & ")"
             SQLQuery = SQLQuery & " GROUP BY CS.CashDeskModelCode"
 
             IsSuccess = GAccountGAGlobal_definst.GA.ExecuteQueryWithResult(SQLQuery, rs, NbRows)
@@ -572,8 +578,7 @@ Friend Class FrmJournal
             Loop
 
             IntegerValue = 0
-            Recordset.MoveNext()
-        Loop
+        End If
 
         IntegerValue = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
