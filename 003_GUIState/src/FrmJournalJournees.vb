@@ -271,6 +271,7 @@ EH:
                     DJA.QteTotale = DJA.QteAss + DJA.QteNonAss
                     ToBeProceed = GSTATEGSGLobal_definst.GSTA.AddnewInsDay(DJA, True)
                     If Not ToBeProceed Then
+                        rs.Close()
                         MsgBox("Erreur sur l'insertion dans la table temporaire")
                         MakeJournalJournée = False
                         Exit Function
@@ -339,6 +340,8 @@ EH:
             rs.MoveNext()
         Loop
 
+
+        rs.Close()
 
         ' Days are flushed only when the date changes, so the last day is written here after the
         ' loop ends.
