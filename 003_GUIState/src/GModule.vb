@@ -97,6 +97,7 @@ Friend Class Gregistry
                     Buffer = Microsoft.VisualBasic.Left(Buffer, Length - 1)
                     Value = Buffer
                 End If
+                RegCloseKey(Handle)
             End If
         End If
 
@@ -133,6 +134,7 @@ Friend Class Gregistry
             Else
                 LResult = RegSetValueEx(Handle, Key, 0, 1, Value, Len(Value) + 1)
                 If LResult <> 0 Then Result = False
+                RegCloseKey(Handle)
             End If
         End If
 
@@ -167,6 +169,7 @@ Friend Class Gregistry
             Else
                 LResult = RegDeleteValue(Handle, Key)
                 If LResult <> 0 Then Result = False
+                RegCloseKey(Handle)
             End If
         End If
 
@@ -207,6 +210,7 @@ Module ModulePrincipal
     '*** Registry entry
     Declare Function RegCreateKey Lib "advapi32.dll" Alias "RegCreateKeyA" (ByVal HKey As Integer, ByVal lpSubKey As String, ByRef phkResult As Integer) As Integer
     Declare Function RegDeleteKey Lib "advapi32.dll" Alias "RegDeleteKeyA" (ByVal HKey As Integer, ByVal lpSubKey As String) As Integer
+    Declare Function RegCloseKey Lib "advapi32.dll" (ByVal HKey As Integer) As Integer
     Declare Function RegDeleteValue Lib "advapi32.dll" Alias "RegDeleteValueA" (ByVal HKey As Integer, ByVal lpSubKey As String) As Integer
     Declare Function RegQueryValueEx Lib "advapi32.dll" Alias "RegQueryValueExA" (ByVal HKey As Integer, ByVal lpValueName As String, ByVal lpReserved As Integer, ByRef lpType As Integer, ByRef lpData As Integer, ByRef lpcbData As Integer) As Integer
     ''' <summary>
