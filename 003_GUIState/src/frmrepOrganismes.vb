@@ -234,6 +234,13 @@ Friend Class FrmRepOrganismes
             r.Action = 1 'print the report "Preview"
         End If
 
+        If (Not RSaleOperation Is Nothing) Then
+            RSaleOperation.Close()
+        End If
+        If (Not RComptmt Is Nothing) Then
+            RComptmt.Close()
+        End If
+
         Cursor.Current = Cursors.Default
     End Sub
 
