@@ -92,12 +92,9 @@ Public MustInherit Class TimePeriodSeriesBase
     <System.Xml.Serialization.XmlElementAttribute(DataType:="date", ElementName:="ValidFrom")> _
     Public Property ValidFrom() As Date
         Get
-            ' The getter converts to UTC while the setter stores the value as given. A value
-            ' with Kind Unspecified is treated as local time by ToUniversalTime. With DataType
-            ' date only the date part of the UTC value is written. Example: local midnight in
-            ' a UTC+1 zone reads back as 23:00 of the previous day, so the previous day is
-            ' what gets serialized.
-            Return Me.validFromField.ToUniversalTime()
+            ' The getter returns the value as the setter stored it. With DataType date only
+            ' the date part of the stored value is written.
+            Return Me.validFromField
         End Get
         Set(ByVal value As Date)
             ' ValidFromSpecified is raised only when the new value differs from the stored
@@ -114,7 +111,7 @@ Public MustInherit Class TimePeriodSeriesBase
     <System.Xml.Serialization.XmlElementAttribute(DataType:="date", ElementName:="ValidTo")> _
     Public Property ValidTo() As Date
         Get
-            Return Me.validToField.ToUniversalTime()
+            Return Me.validToField
         End Get
         Set(ByVal value As Date)
             ' Same rule as ValidFrom: ValidToSpecified becomes True only when the assigned
@@ -127,13 +124,13 @@ Public MustInherit Class TimePeriodSeriesBase
     End Property
 
     ''' <summary>
-    ''' With DataType time only the time-of-day part of the UTC value is written. This member
+    ''' With DataType time only the time-of-day part of the stored value is written. This member
     ''' has no Specified flag, so StartTime is always emitted, even when it was never set.
     ''' </summary>
     <System.Xml.Serialization.XmlElementAttribute(DataType:="time", ElementName:="StartTime")> _
     Public Property StartTime() As Date
         Get
-            Return Me.startTimeField.ToUniversalTime()
+            Return Me.startTimeField
         End Get
         Set(ByVal value As Date)
             If (Date.Compare(Me.startTimeField, value) <> 0) Then
@@ -143,13 +140,13 @@ Public MustInherit Class TimePeriodSeriesBase
     End Property
 
     ''' <summary>
-    ''' With DataType time only the time-of-day part of the UTC value is written. This member
+    ''' With DataType time only the time-of-day part of the stored value is written. This member
     ''' has no Specified flag, so EndTime is always emitted, even when it was never set.
     ''' </summary>
     <System.Xml.Serialization.XmlElementAttribute(DataType:="time", ElementName:="EndTime")> _
     Public Property EndTime() As Date
         Get
-            Return Me.endTimeField.ToUniversalTime()
+            Return Me.endTimeField
         End Get
         Set(ByVal value As Date)
             If (Date.Compare(Me.endTimeField, value) <> 0) Then
@@ -279,12 +276,12 @@ Public Class TimeRange
 
     ''' <summary>
     ''' Start and End have no Specified flag, so both are always written as a date, taken from
-    ''' the UTC value of the stored date.
+    ''' the stored date.
     ''' </summary>
     <System.Xml.Serialization.XmlElementAttribute(DataType:="date", ElementName:="Start")> _
     Public Property Start() As Date
         Get
-            Return Me.startField.ToUniversalTime()
+            Return Me.startField
         End Get
         Set(ByVal value As Date)
             ' The field is assigned only when the value differs. Storing an equal value
@@ -298,7 +295,7 @@ Public Class TimeRange
     <System.Xml.Serialization.XmlElementAttribute(DataType:="date", ElementName:="End")> _
     Public Property [End]() As Date
         Get
-            Return Me.endField.ToUniversalTime()
+            Return Me.endField
         End Get
         Set(ByVal value As Date)
             If (Date.Compare(Me.endField, value) <> 0) Then
