@@ -1023,6 +1023,8 @@ Public Class TicketProduct
     ''' </summary>
     Public Sub New(Id As String)
         MyBase.New(Id)
+        Me.codingField = True
+        Me.printingField = True
     End Sub
 
 End Class
