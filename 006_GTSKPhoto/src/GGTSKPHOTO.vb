@@ -284,13 +284,19 @@ Friend Class GGTSKPhoto
         ' Both a server and a database name are required to build the DSN.
         If Not GSDC_MyCompany.Find(GD.CompanyCode) OrElse String.IsNullOrEmpty(GSDC_MyCompany.DAZServer.Value) OrElse String.IsNullOrEmpty(GSDC_MyCompany.DAZDatabase.Value) Then
             MsgBox("DAZ connection is not configured yet : Check configuration in Access Adapter module")
+            GD.DisconnectDB()
+            GSDC.DisconnectDB()
             Return False
         End If
 
         SqlPassword = GSDC.CommonConfig.SqlPassword
         DAZDsn = New GBasic.GDsn
         DAZDsn.InitSQLServer(strDSN, GSDC_MyCompany.DAZServer.Value, GSDC_MyCompany.DAZDatabase.Value)
-        If Not DAZDsn.Save(False) Then Return False
+        If Not DAZDsn.Save(False) Then
+            GD.DisconnectDB()
+            GSDC.DisconnectDB()
+            Return False
+        End If
 
         GD.DisconnectDB()
         GSDC.DisconnectDB()
