@@ -26,6 +26,8 @@ Public Class GGDCitizen
 
         On Error GoTo Erreur
 
+        If MyMScomm Is Nothing Then MyMScomm = New MSComm
+
         With MyMScomm
             ' The port number is taken from the fourth character of Param onward, e.g. "COM3"
             ' gives 3. Text that is not a number jumps to Erreur.

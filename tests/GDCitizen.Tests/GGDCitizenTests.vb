@@ -49,7 +49,7 @@ Public Class GGDCitizenTests
     End Sub
 
     <Fact>
-    Public Sub InitFailsWithItsErrorOnAParamWithoutPortOrWithoutDevice()
+    Public Sub InitFailsWithItsErrorOnAParamWithoutPortOrDeviceAndStartsOnceTheDeviceIsThere()
         Environment.SetEnvironmentVariable("COM8", Path.Combine(Work, "none"))
         For Each Param As String In {"XYZ", "COM8"}
             Dim Driver As New GGDCitizen(New GDisplay(Param))
@@ -58,6 +58,21 @@ Public Class GGDCitizenTests
             Assert.Equal("Erreur lors de l'initialisation de l'afficheur Citizen", Err.Message.Message)
             Assert.Equal(Param, Err.Info)
         Next
+        ' the same driver starts once its device is there
+        Dim Driver8 As New GGDCitizen(New GDisplay("COM8")), Screen As String = Path.Combine(Work, "display8.txt")
+        Assert.False(Driver8.Init())
+        Dim StandIn As String = Path.Combine(Path.GetDirectoryName(GetType(GGDCitizenTests).Assembly.Location), "PoleDisplay.exe")
+        Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,rawer,link=" & Path.Combine(Work, "none") & " EXEC:""mono " & StandIn & " " & Screen & """") With {.UseShellExecute = False})
+        Try
+            AssertShown(Screen, Space(20), Space(20))
+            Assert.True(Driver8.Init())
+            Driver8.Display("Café", "12,50")
+            AssertShown(Screen, "Café" & Space(16), Space(15) & "12,50")
+            Driver8.Dispose()
+        Finally
+            Socat.Kill()
+            Socat.WaitForExit()
+        End Try
     End Sub
 
 End Class
