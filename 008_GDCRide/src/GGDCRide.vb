@@ -22,7 +22,7 @@ Public Class GGDCRide
 
         StrHelp = ""
 
-        ' Setup runs only on the first call; later calls return True without touching the globals
+        ' Setup runs until a call succeeds; later calls return True without touching the globals
         ' again.
         If Not InitOK Then
 
@@ -91,9 +91,9 @@ Public Class GGDCRide
                 MHelp.FileName = GBasicGBGlobal_definst.GB.GHelpPath & "\" & StrHelp
             End If
 
-            ' Marked done even when initret is False, so a failed setup is not retried on the next
+            ' Marked done only when initret is True, so a failed setup is retried on the next
             ' call.
-            InitOK = True
+            InitOK = initret
 
         End If
         Init = initret

@@ -3,7 +3,7 @@ Option Explicit On
 
 Module GGlobal
     ''' <summary>
-    ''' Set by Init even after a failed step, so setup runs once.
+    ''' Set by Init once its setup succeeds, so a failed setup runs again.
     ''' </summary>
     Public InitOK As Boolean
 
