@@ -225,7 +225,7 @@ Friend Class GMRideContract
             End If
         End If
 
-        myResult.Close()
+        If myResult IsNot Nothing Then myResult.Close()
 
         FindContractWithCustomer = Ok
     End Function
@@ -487,6 +487,7 @@ Friend Class GMRideContract
         Else
             FindContractPriceGroupLink = False
         End If
+        If myResult IsNot Nothing Then myResult.Close()
     End Function
 
     Public Sub InitContractPriceGroupLink(ByRef ContractPGLink As GContractPriceGroupLink, ByVal myResult As GBasic.GMDBResultSet)
