@@ -309,6 +309,7 @@ Friend Class mdiContract
 						PGLink.RPriceGroup_CompanyCode.Value = SplitPGLabel(1)
 						PGLink.RPriceGroup_Code.Value = SplitPGLabel(0)
 						Res = PGLink.AddNew(False)
+						If Not Res Then Exit For
 					End If
 				Next 
 			End If
@@ -506,7 +507,7 @@ Friend Class mdiContract
 				lstPGCustomer.SetItemChecked(0, True)
 			End If
 			cmdDeletePG.Enabled = (lstPGCustomer.Items.Count > 0)
-			For Ind = X.LowerBound(1) To X.UpperBound(1)
+			For Ind = X.UpperBound(1) To X.LowerBound(1) Step -1
 				' Rows are matched on label and company because the code column holds the label.
 				If X.Value(Ind, CIPGCODE) = Co.Label AndAlso X.Value(Ind, CIPGCOMPANY) = Co.Suffix Then
 					X.Delete(1, Ind)

@@ -220,6 +220,20 @@ Public Class GDCRideTests
     End Sub
 
     <Fact>
+    Public Sub RemovedPriceGroupTakesItsRowAndTheRowsLeftDecideTheSave()
+        Dim Window As mdiContract = Open(Find("59", "HOTEL"), False)
+        Dim Grid As DataGridView = CType(Window.TDBGrid1.Controls(0), DataGridView)
+        ' CH's row unused: only AD's row is used, and removing AD leaves no used row to save
+        SetCell(Window, 1, 2, 0)
+        Assert.True(Window.cmdOK.Enabled)
+        Window.lstPGCustomer.SelectedIndex = 0
+        Assert.Single(Messages(DialogResult.Yes, Sub() Window.cmdDeletePG.PerformClick()))
+        Assert.Equal({"CH Children"}, Grid.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow).Select(Function(r) CStr(r.Cells(0).Value)))
+        Assert.False(Window.cmdOK.Enabled)
+        Assert.Single(Messages(DialogResult.Yes, Sub() Window.cmdCancel.PerformClick()))
+    End Sub
+
+    <Fact>
     Public Sub ContractOfAnotherCompanyOpensReadOnlyWithItsLinks()
         Assert.True(Component.ExecuteQuery("INSERT INTO Contract VALUES ('60', 'OTHER', 'Other company', '2025-11-01', '2025-11-01', '', '', 0, NULL)"))
         Assert.True(Component.ExecuteQuery("INSERT INTO ContractPriceGroupLink VALUES ('60', 'OTHER', '60', 'FA', '59', 'VA')"))
