@@ -387,6 +387,7 @@ Friend Class frmConfigureAndTest
 
         If CoMDIVal <> 0 Then
             Display("Error SetPreheating: " & CoMDIVal)
+            If Me.cmbSource.SelectedIndex <> 1 Then ObjPr.Co370.CO_ExitTicket()
             Exit Sub
         End If
 
@@ -680,6 +681,9 @@ Friend Class frmConfigureAndTest
 
         Catch ex As Exception
             Display(New GSDKeyD.DevStatusAndInfo(ex).ToString())
+            If bConnected = False Then
+                cerr = ObjPr.Co370.CO_ExitTicket()
+            End If
             Exit Sub
         End Try
 
@@ -779,7 +783,11 @@ Friend Class frmConfigureAndTest
     Private Sub cmdHeadState_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdHeadState.Click
         Dim frm As frmThermalHeadStatus
         frm = New frmThermalHeadStatus()
-        frm.ShowDialog()
+        Try
+            frm.ShowDialog()
+        Finally
+            frm.Dispose()
+        End Try
     End Sub
 
     Private Sub cmdVersions_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdVersions.Click
