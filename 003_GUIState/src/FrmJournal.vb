@@ -65,7 +65,7 @@ Friend Class FrmJournal
         Dim InterReport As New GUI.GReportDoc
 		Dim ReportECART As New GUI.GReportDoc
 		Dim StringValue As String = ""
-		Dim IntegerValue As Double
+		Dim RowTotal As Double
 		Dim GDFromDate As New GBasic.GBDate
 		Dim GDToDate As New GBasic.GBDate
 		Dim GroupTypeArray() As Double
@@ -91,7 +91,7 @@ Friend Class FrmJournal
 		Dim GroupCode As New GBasic.GBString
 		Dim GDContractCustomer As New GData.GContractCustomer
 		
-        Dim StringValue2 As New GBasic.GBString
+        Dim ExcludedCustomers As New GBasic.GBString
         Dim TicketList As String = ""
 
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -222,7 +222,7 @@ Friend Class FrmJournal
             ' is added after the flush, so it counts toward the new type.
             If GDCurrentCode.Value <> GDCashDeskModelCode.Value Then
                 Call GDataGDGlobal_definst.GD.FindPaymentType(GDCashDeskModelCode, GDPaymentTypeCode)
-                IntegerValue = 0
+                RowTotal = 0
                 SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
                 For GDPosition = 1 To CShort(NumberOfGroup)
                     SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -231,11 +231,11 @@ Friend Class FrmJournal
                 SQLQuery = SQLQuery & "," & GDPaymentTypeCode.Label.VBtoSQL
                 For GDPosition = 1 To CShort(NumberOfGroup)
                     GDAmount.Value = GroupTypeArray(GDPosition)
-                    IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+                    RowTotal = RowTotal + GroupTypeArray(GDPosition)
                     GroupTypeArray(GDPosition) = 0
                     SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
                 Next GDPosition
-                GDAmount.Value = IntegerValue
+                GDAmount.Value = RowTotal
                 SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
                 IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -255,7 +255,7 @@ Friend Class FrmJournal
         ' follows it. When the query returns no rows, this still inserts one row whose amounts are
         ' all zero.
         Call GDataGDGlobal_definst.GD.FindPaymentType(GDCurrentCode, GDPaymentTypeCode)
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -264,11 +264,11 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & "," & GDPaymentTypeCode.Label.VBtoSQL
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeArray(GDPosition)
             GroupTypeArray(GDPosition) = 0
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -302,7 +302,7 @@ Friend Class FrmJournal
 
             If GDCurrentCode.Value <> GDCashDeskModelCode.Value Then
                 GDataGDGlobal_definst.GD.FindContractCustomer(GDataGDGlobal_definst.GD.CompanyCode, GDCashDeskModelCode, GDContractCustomer)
-                IntegerValue = 0
+                RowTotal = 0
                 SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
                 For GDPosition = 1 To CShort(NumberOfGroup)
                     SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -311,11 +311,11 @@ Friend Class FrmJournal
                 SQLQuery = SQLQuery & "," & GDContractCustomer.Name.VBtoSQL
                 For GDPosition = 1 To CShort(NumberOfGroup)
                     GDAmount.Value = GroupTypeArray(GDPosition)
-                    IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+                    RowTotal = RowTotal + GroupTypeArray(GDPosition)
                     GroupTypeArray(GDPosition) = 0
                     SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
                 Next GDPosition
-                GDAmount.Value = IntegerValue
+                GDAmount.Value = RowTotal
                 SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
                 IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -333,7 +333,7 @@ Friend Class FrmJournal
         ' back.
         GDataGDGlobal_definst.GD.FindContractCustomer(GDataGDGlobal_definst.GD.CompanyCode, GDCurrentCode, GDContractCustomer)
 
-        IntegerValue = 0
+        RowTotal = 0
 
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
@@ -343,11 +343,11 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & "," & GDContractCustomer.Name.VBtoSQL
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeArray(GDPosition)
             GroupTypeArray(GDPosition) = 0
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -378,7 +378,7 @@ Friend Class FrmJournal
             rs.MoveNext()
         Loop
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -386,10 +386,10 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & " TotalAmount) VALUES ( 'CATOT','CATOT', 'Total CA'"
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeTotalYear(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeTotalYear(GDPosition)
+            RowTotal = RowTotal + GroupTypeTotalYear(GDPosition)
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -448,7 +448,7 @@ Friend Class FrmJournal
             Recordset.MoveNext()
         Loop
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -456,15 +456,15 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & " TotalAmount) VALUES ( 'ASSUR','ASTOT', 'Total CA Assurance'"
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeArray(GDPosition)
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -477,17 +477,17 @@ Friend Class FrmJournal
             ' give 800 here and 750 in FANET.
             GroupTypeTotalYear(GDPosition) = GroupTypeTotalYear(GDPosition) - GroupTypeArray(GDPosition)
             GDAmount.Value = GroupTypeTotalYear(GDPosition)
-            IntegerValue = IntegerValue + GDAmount.Value
+            RowTotal = RowTotal + GDAmount.Value
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
 
 
         IsSuccess = Config.ReadString("Parameters", "ccexclus", "", StringValue)
-        StringValue2.Value = StringValue
+        ExcludedCustomers.Value = StringValue
 
 
         ' This reuses the insurance ticket list fetched above.
@@ -509,7 +509,7 @@ Friend Class FrmJournal
             ' Insurance sales billed to a contract customer whose code does not match the ccexclus
             ' pattern are added to GroupTypeTotalArray as credit.
             SQLQuery = SQLQuery & " AND SO.ContractCustomerCode IS NOT NULL"
-            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & StringValue2.TranslateLikeCriteria(False)
+            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & ExcludedCustomers.TranslateLikeCriteria(False)
             SQLQuery = SQLQuery & " GROUP BY CS.CashDeskModelCode"
 
             IsSuccess = GAccountGAGlobal_definst.GA.ExecuteQueryWithResult(SQLQuery, rs, NbRows)
@@ -558,7 +558,7 @@ Friend Class FrmJournal
             SQLQuery = SQLQuery & " AND (CS.CompanyCode = SO.CompanyCode)"
             SQLQuery = SQLQuery & " AND SO.TicketCode IN (" & TicketList & ")"
             SQLQuery = SQLQuery & " AND SO.ContractCustomerCode IS NOT NULL"
-            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & StringValue2.TranslateLikeCriteria(False) & ")"
+            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & ExcludedCustomers.TranslateLikeCriteria(False) & ")"
             SQLQuery = SQLQuery & " GROUP BY CS.CashDeskModelCode"
 
             IsSuccess = GAccountGAGlobal_definst.GA.ExecuteQueryWithResult(SQLQuery, rs, NbRows)
@@ -577,10 +577,10 @@ Friend Class FrmJournal
                 rs.MoveNext()
             Loop
 
-            IntegerValue = 0
+            RowTotal = 0
         End If
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -588,16 +588,16 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & " TotalAmount) VALUES ( 'ASSUR','ASCRE', 'Total Ass crédit'"
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeTotalArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeTotalArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeTotalArray(GDPosition)
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
 
         'Ici, on enregistre ce qui est en comptant
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -608,12 +608,12 @@ Friend Class FrmJournal
             ' ASCRE 200 gives ASCPT 300. Both arrays are zeroed for the divers section, while
             ' GroupTypeTotalYear is kept for FANET.
             GDAmount.Value = GroupTypeArray(GDPosition) - GroupTypeTotalArray(GDPosition)
-            IntegerValue = IntegerValue + GDAmount.Value
+            RowTotal = RowTotal + GDAmount.Value
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
             GroupTypeArray(GDPosition) = 0
             GroupTypeTotalArray(GDPosition) = 0
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -660,7 +660,7 @@ Friend Class FrmJournal
             Recordset.MoveNext()
         Loop
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -668,10 +668,10 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & " TotalAmount) VALUES ( 'DIVER','DITOT', 'Total CA Divers'"
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeArray(GDPosition)
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
@@ -688,7 +688,7 @@ Friend Class FrmJournal
             SQLQuery = SQLQuery & " AND (CS.AccountingDate)>=" & GDFromDate.DateTimeVBtoSQL(GAccountGAGlobal_definst.GA.BaseType)
             SQLQuery = SQLQuery & " AND SO.TicketCode" & GroupCode.VBtoSQLEgal
             SQLQuery = SQLQuery & " AND SO.ContractCustomerCode IS NOT NULL"
-            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & StringValue2.TranslateLikeCriteria(False)
+            SQLQuery = SQLQuery & " AND SO.ContractCustomerCode NOT LIKE " & ExcludedCustomers.TranslateLikeCriteria(False)
             SQLQuery = SQLQuery & " GROUP BY CS.CashDeskModelCode"
 
             IsSuccess = GAccountGAGlobal_definst.GA.ExecuteQueryWithResult(SQLQuery, rs, NbRows)
@@ -709,7 +709,7 @@ Friend Class FrmJournal
             Recordset.MoveNext()
         Loop
 
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -717,16 +717,16 @@ Friend Class FrmJournal
         SQLQuery = SQLQuery & " TotalAmount) VALUES ( 'DIVER','DICRE', 'Total Divers crédit'"
         For GDPosition = 1 To CShort(NumberOfGroup)
             GDAmount.Value = GroupTypeTotalArray(GDPosition)
-            IntegerValue = IntegerValue + GroupTypeTotalArray(GDPosition)
+            RowTotal = RowTotal + GroupTypeTotalArray(GDPosition)
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
 
         'Ici, on enregistre ce qui est en comptant
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -736,16 +736,16 @@ Friend Class FrmJournal
             ' GroupTypeArray is not zeroed afterwards because it still holds the divers totals
             ' needed by the FANET row.
             GDAmount.Value = GroupTypeArray(GDPosition) - GroupTypeTotalArray(GDPosition)
-            IntegerValue = IntegerValue + GDAmount.Value
+            RowTotal = RowTotal + GDAmount.Value
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
 
         ' Insérer résultat CA sans assurance et sans divers
-        IntegerValue = 0
+        RowTotal = 0
         SQLQuery = "INSERT INTO JournalTmp (Section, Code, Label,"
         For GDPosition = 1 To CShort(NumberOfGroup)
             SQLQuery = SQLQuery & " Amount" & Trim(CStr(GDPosition)) & ","
@@ -756,10 +756,10 @@ Friend Class FrmJournal
             ' GroupTypeArray still holds the divers totals, so each column is total minus
             ' insurance minus divers.
             GDAmount.Value = GroupTypeTotalYear(GDPosition) - GroupTypeArray(GDPosition)
-            IntegerValue = IntegerValue + GDAmount.Value
+            RowTotal = RowTotal + GDAmount.Value
             SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL
         Next GDPosition
-        GDAmount.Value = IntegerValue
+        GDAmount.Value = RowTotal
         SQLQuery = SQLQuery & ", " & GDAmount.VBtoSQL & ")"
 
         IsSuccess = GSTATEGSGLobal_definst.GSTA.ExecuteQuery(SQLQuery)
