@@ -65,8 +65,7 @@ Friend Class FrmRepOrganismes
 		Dim r As New GUI.GReportDoc
         Dim DateDebut As New GBasic.GBDate
         Dim DateFin As New GBasic.GBDate
-        Dim DateTmp1 As New GBasic.GBDate
-        Dim DateTmp2 As New GBasic.GBDate
+        Dim EnteredEndDate As New GBasic.GBDate
 		
 		Dim SQLQuery As String
         Dim i, j As Integer
@@ -80,7 +79,7 @@ Friend Class FrmRepOrganismes
         Dim AccpacBusiness As New GSTATE.GASSU
         Dim AssTmp As GSTATE.AssTmp
         Dim TicketFound As Boolean
-        Dim SerialTmp As String
+        Dim TicketCode As String
         Dim NbRowComptmt, NbRowSaleOp As Integer
         Dim Ticket As GData.GTicket = New GData.GTicket()
 
@@ -88,11 +87,11 @@ Friend Class FrmRepOrganismes
 
 		If IsDate(MaskDDebut.Text) And IsDate(MaskDFin.Text) Then
             DateDebut.Value = MaskDDebut.Text
-            DateTmp1.Value = MaskDFin.Text
+            EnteredEndDate.Value = MaskDFin.Text
             ' The end date is pushed one day later only for this check, so a start date equal to
             ' the end date passes. For example, 05/03/2024 to 05/03/2024 compares 05/03 against
             ' 06/03.
-            DateFin.Value = DateTime.FromOADate(DateTmp1.Value.ToOADate() + 1)
+            DateFin.Value = DateTime.FromOADate(EnteredEndDate.Value.ToOADate() + 1)
             If Not DateDebut.IsInfTo(DateFin) Then
                 MsgBox("Votre date de début est ultérieure à votre date de fin.")
                 MaskDDebut.Focus()
@@ -132,7 +131,7 @@ Friend Class FrmRepOrganismes
 
             RComptmt.MoveFirst()
             For i = 1 To NbRowComptmt
-                SerialTmp = RComptmt.rdoColumns("Ticket_Code").Value
+                TicketCode = RComptmt.rdoColumns("Ticket_Code").Value
                 ' The previous ticket's result set is closed before the variable is reused for the
                 ' next query.
                 If (Not RSaleOperation Is Nothing) Then
@@ -147,7 +146,7 @@ Friend Class FrmRepOrganismes
                     ClauseWhere += "AND (CashState.CompanyCode = SaleOperation.CompanyCode) "
 
                     'la suite de la clause where
-                    ClauseWhere += "WHERE SaleOperation.TicketCode= '" & Replace(SerialTmp, "'", "''")
+                    ClauseWhere += "WHERE SaleOperation.TicketCode= '" & Replace(TicketCode, "'", "''")
                     ClauseWhere += "' AND SaleOperation.TicketCode is not null AND "
 
                     ClauseWhere += "CashState.AccountingDate between " & DateDebut.DateTimeVBtoSQL(GAccountGAGlobal_definst.GA.BaseType) & " and " & DateFin.DateTimeVBtoSQL(GAccountGAGlobal_definst.GA.BaseType)
@@ -173,9 +172,9 @@ Friend Class FrmRepOrganismes
                                 AssTmp = New GSTATE.AssTmp
                                 AssTmp.duree = Usage
                                 TicketFound = GSTATEGSGLobal_definst.GSTA.FindTmp(AssTmp)
-                                Ticket = GData.GDataProxy.GetTicket(New GBasic.GBString("59"), New GBasic.GBString(SerialTmp), Usage)
+                                Ticket = GData.GDataProxy.GetTicket(New GBasic.GBString("59"), New GBasic.GBString(TicketCode), Usage)
                                 If (Ticket Is Nothing) Then
-                                    MsgBox(String.Format("Titre non trouvé (code={0})", SerialTmp), MsgBoxStyle.Exclamation)
+                                    MsgBox(String.Format("Titre non trouvé (code={0})", TicketCode), MsgBoxStyle.Exclamation)
                                 Else
                                     ' Any customer type other than the configured child code goes
                                     ' into the adult columns.
@@ -218,9 +217,9 @@ Friend Class FrmRepOrganismes
             GSTATEGSGLobal_definst.GSTA.ConnectGState()
 
             r.FFormulas(0) = "DateDebut='" & DateDebut.Value & "'"
-            ' DateTmp1 still holds the end date as entered, so that is the date printed on the
+            ' EnteredEndDate still holds the end date as entered, so that is the date printed on the
             ' report.
-            r.FFormulas(1) = "DateFin='" & DateTmp1.Value & "'"
+            r.FFormulas(1) = "DateFin='" & EnteredEndDate.Value & "'"
             r.FFormulas(2) = "copyright='" & Copy & "'"
 
             OK = GGlobal.Config.ReadString("Parameters", "report", "", PathFile, False)
