@@ -576,8 +576,6 @@ Friend Class FrmJournal
 
                 rs.MoveNext()
             Loop
-
-            RowTotal = 0
         End If
 
         RowTotal = 0
