@@ -10,7 +10,6 @@ Public Class GGDCRide
 
     Overrides Function Init() As Boolean
         Dim DsnEntry As GBasic.GDsn
-        Dim InitS As Boolean
         Dim initret As Boolean
         Dim strMessage, StrHelp As String
 
@@ -66,9 +65,7 @@ Public Class GGDCRide
                 ' DSN is inherited; ConnectDB opens whatever name is read here.
                 initret = Config.ReadString("Database", "GDCRide", "", DSN)
                 If Not initret Then
-                    If Not initret Then
-                        GBasicGBGlobal_definst.GB.ErrorInitMessage(GBasic.GGBasic.MessageForInit(GBasic.GGBasic.EInitMessages.EIMErrorIniFile) & " GDCRide.ini", Me.GetType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name)
-                    End If
+                    GBasicGBGlobal_definst.GB.ErrorInitMessage(GBasic.GGBasic.MessageForInit(GBasic.GGBasic.EInitMessages.EIMErrorIniFile) & " GDCRide.ini", Me.GetType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name)
                 Else
                     ' When the DSN is not registered yet, an Access entry pointing at
                     ' DB\GDCRide.MDB under GPath is added before connecting.
