@@ -494,13 +494,12 @@ Friend Class mdiContract
 		Dim Ind As Integer
 		
 		On Error GoTo Err_Renamed
-		Dim i As GUI.GDeclaration.ETypeMessageBox = GUI.GDeclaration.ETypeMessageBox.EM_ASERASE
 		
-		If (GUI.GMessageBox.Display(i) = MsgBoxResult.Yes) Then
+		If (GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EM_ASERASE) = MsgBoxResult.Yes) Then
 			Modify = True
 			Checked = lstPGCustomer.GetItemChecked(lstPGCustomer.SelectedIndex)
 			Co = lstPGCustomer.SelectedItem
-			Dim Ind1 As Integer = lstPG.Items.Add(Co)
+			lstPG.Items.Add(Co)
 			lstPGCustomer.Items.RemoveAt(lstPGCustomer.SelectedIndex)
 			' If the removed group was privileged, the first remaining group takes over.
 			If Checked And (lstPGCustomer.Items.Count > 0) Then
@@ -634,12 +633,10 @@ Err_Renamed:
 		TDBGrid1.Refresh()
 	End Sub
 	Private Sub mdiContract_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Dim i As GUI.GDeclaration.ETypeMessageBox
 		' The prompt appears only when there are changes the user could have saved. Answering No
 		' keeps the form open.
 		If Modify And AllowUpd Then
-            i = GUI.GDeclaration.ETypeMessageBox.EM_ASQUIT
-            If GUI.GMessageBox.Display(i) = MsgBoxResult.No Then
+            If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EM_ASQUIT) = MsgBoxResult.No Then
                 e.Cancel = True
                 Exit Sub
             End If
