@@ -19,11 +19,18 @@ Public Class GGDCitizenTests
         Assert.Equal(Line1 & vbLf & Line2 & vbLf, Text)
     End Sub
 
+    ''' <summary>
+    ''' Starts the display stand-in behind a pseudo-terminal linked at Port; it shows its lines in Screen.
+    ''' </summary>
+    Private Shared Function StartDisplay(ByVal Port As String, ByVal Screen As String) As Process
+        Dim StandIn As String = Path.Combine(Path.GetDirectoryName(GetType(GGDCitizenTests).Assembly.Location), "PoleDisplay.exe")
+        Return Process.Start(New ProcessStartInfo("socat", "pty,rawer,link=" & Port & " EXEC:""mono " & StandIn & " " & Screen & """") With {.UseShellExecute = False})
+    End Function
+
     <Fact>
     Public Sub DisplayShowsLine1LeftAndLine2RightInTheDisplaysCharacters()
         Dim Port As String = Path.Combine(Work, "COM7"), Screen As String = Path.Combine(Work, "display.txt")
-        Dim StandIn As String = Path.Combine(Path.GetDirectoryName(GetType(GGDCitizenTests).Assembly.Location), "PoleDisplay.exe")
-        Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,rawer,link=" & Port & " EXEC:""mono " & StandIn & " " & Screen & """") With {.UseShellExecute = False})
+        Dim Socat As Process = StartDisplay(Port, Screen)
         Try
             AssertShown(Screen, Space(20), Space(20))
             Environment.SetEnvironmentVariable("COM7", Port)
@@ -61,8 +68,7 @@ Public Class GGDCitizenTests
         ' the same driver starts once its device is there
         Dim Driver8 As New GGDCitizen(New GDisplay("COM8")), Screen As String = Path.Combine(Work, "display8.txt")
         Assert.False(Driver8.Init())
-        Dim StandIn As String = Path.Combine(Path.GetDirectoryName(GetType(GGDCitizenTests).Assembly.Location), "PoleDisplay.exe")
-        Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,rawer,link=" & Path.Combine(Work, "none") & " EXEC:""mono " & StandIn & " " & Screen & """") With {.UseShellExecute = False})
+        Dim Socat As Process = StartDisplay(Path.Combine(Work, "none"), Screen)
         Try
             AssertShown(Screen, Space(20), Space(20))
             Assert.True(Driver8.Init())
