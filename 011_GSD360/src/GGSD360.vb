@@ -1589,7 +1589,8 @@ LFin:
                 23
                 Co370.CO_SetOptimizePrintMode(CO_OPTIMIZEPRINTMODE.CO_OPTIMIZEPRINTMODE_Normal)
                 If Not GetTicket(Request) Then
-                    Exit Select
+                    GGlobal._bll.Disconnect()
+                    Return False
                 End If
 
                 GKDEncode.ReadPermission(GGlobal._bll, Request, Request.PaperSource = EPaperSource.krPaperSourceUp)
@@ -1605,7 +1606,8 @@ LFin:
                 If Co370.CO_CheckBarcodeScanner() = CO_ERROR.CO_ERROR_None Then
                     Co370.CO_SetOptimizePrintMode(CO_OPTIMIZEPRINTMODE.CO_OPTIMIZEPRINTMODE_Normal)
                     If Not GetTicket(Request) Then
-                        Exit Select
+                        GGlobal._bll.Disconnect()
+                        Return False
                     End If
 
                     BarCodeRead = ReadBarCode(Request)
@@ -1613,7 +1615,7 @@ LFin:
                 End If
         End Select
 
-        ' Success is reported unless a barcode was looked for and not read.
+        ' Success is reported unless no ticket came or a barcode was looked for and not read.
         Request.Status = If(BarCodeRead, ERequestStatus.krSuccess, ERequestStatus.krReadingMediaError)
         GGlobal._bll.Disconnect()
         Return BarCodeRead
