@@ -462,6 +462,7 @@ LFin:
                     Request.Status = ERequestStatus.krPaperSourceError
                     GoTo EdError
             End Select
+            Request.NumberOfPrinted = RequestNb
 
         Next RequestNb
 
@@ -1414,11 +1415,11 @@ LFin:
 
         While bResult
             ' Auto-increment fields add AutoIncr once per ticket already printed. For example,
-            ' Info "100", AutoIncr 5 and NumberOfPrinted 3 give 100 + 5 * 2 = 110. When
-            ' NumberOfPrinted is 1, the value is used as is.
-            If Not field.AutoIncr = 0 And Not Request.NumberOfPrinted = 1 Then
+            ' Info "100", AutoIncr 5 and NumberOfPrinted 2 give 100 + 5 * 2 = 110. When
+            ' NumberOfPrinted is 0, the value is used as is.
+            If Not field.AutoIncr = 0 And Not Request.NumberOfPrinted = 0 Then
                 Dim newValue As Integer
-                newValue = CInt(Val(field.Info) + field.AutoIncr * (Request.NumberOfPrinted - 1))
+                newValue = CInt(Val(field.Info) + field.AutoIncr * Request.NumberOfPrinted)
                 field.Info = Trim(Str(newValue))
             End If
 

@@ -31,6 +31,10 @@ Public Class GRField
         Return New GBasicCS.PrintTextParam With {.FontHeight = YDim, .FontWidth = XDim, .Rotation = WritingDirection}
     End Function
 
+    Public Function Copy() As GRField
+        Return DirectCast(MemberwiseClone(), GRField)
+    End Function
+
 End Class
 
 ''' <summary>

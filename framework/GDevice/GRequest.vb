@@ -109,9 +109,13 @@ Public Class GRequest
         Return FindNextField(Field)
     End Function
 
+    ''' <summary>
+    ''' Hands out a copy of the next field of the layout, so that what a driver fills in for one
+    ''' ticket (a date, a number) leaves the layout as it is for the next.
+    ''' </summary>
     Public Function FindNextField(ByRef Field As GRField) As Boolean
         If m_FieldIndex >= m_Fields.Count Then Return False
-        Field = m_Fields(m_FieldIndex)
+        Field = m_Fields(m_FieldIndex).Copy()
         m_FieldIndex += 1
         Return True
     End Function

@@ -54,6 +54,15 @@ Public Class GGSD360Tests
 
     <Fact>
     Public Sub TrayCardIsEncodedPrintedWithItsNumbersAndTheNextOneEjected()
+        ' A batch of 7 from tray 2, which holds 5 cards: each card takes the next number, and the request counts the 5 printed
+        Dim Batch As GRequest = Coder.Request("E4", "Quantity=7", "PaperSource=10", "MainTicketCode=T3", "PrintingFormatCode=F1", "FieldCount=1", "[Field1]", "FieldType=1", "Info=100", "AutoIncr=5", "XPos=5", "YPos=10", "XDim=2", "YDim=3")
+        Assert.NotEqual(ERequestStatus.krSuccess, Driver.Edit(Batch, ""))
+        Assert.Equal(5, Batch.NumberOfPrinted)
+        For i As Integer = 1 To 5
+            Assert.Contains("text """ & (95 + 5 * i) & """", File.ReadAllText(Assert.Single(Directory.GetFiles(Coder.Output, "card-*30000" & i & "???.txt"))))
+        Next
+        Assert.False(CType(Driver, IPrinterReadPermission).ReadPermission(Coder.Request("R3", "Type=3", "PaperSource=10")))
+
         Dim Edit As GRequest = Coder.Request("E1", "PaperSource=9", "MainTicketCode=T2", "PrintingFormatCode=F1", "FieldCount=2", "[Field1]", "FieldType=1", "Info=Day pass", "XPos=5", "YPos=10", "XDim=2", "YDim=3", "[Field2]", "FieldType=11", "XPos=5", "YPos=20", "XDim=2", "YDim=2")
         Assert.Equal(ERequestStatus.krSuccess, Driver.Edit(Edit, ""))
         Assert.Equal(1, Edit.NumberOfPrinted)
