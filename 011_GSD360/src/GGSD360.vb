@@ -2080,6 +2080,7 @@ LErr:
         Catch ex As Exception
             GGlobal.Trace(GBasicCS.TraceLevel.Error, "Error Update firmware {0} : {1}", firmwareUpdate.Filename, ex)
             GGlobal._bll.Disconnect()
+            Return False
         End Try
 
         ' 10 sec de temps mort le temps que la MAJ commence à etre appliquée

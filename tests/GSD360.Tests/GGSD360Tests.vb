@@ -121,6 +121,9 @@ Public Class GGSD360Tests
         Assert.True(Updatable.ApplyFirmwareUpdate(Offered))
         Assert.InRange(Updatable.GetFirmwareUpdateProgress().Percent, 15, 25)
         Assert.Null(Updatable.QueryFirmwareUpdates())
+        Dim Refused As String = Path.Combine(Coder.Output, "TX010500.x70")
+        File.WriteAllText(Refused, "not a firmware" & vbLf)
+        Assert.False(Updatable.ApplyFirmwareUpdate(New GFirmwareUpdate(Refused)))
     End Sub
 
     <Fact>
