@@ -230,6 +230,7 @@ LFin:
         Request.UpdateInProcess()
 
         GGlobal._bll.Disconnect()
+        Return Request.Status
     End Function
 #End Region
 #Region "Config Get/Set"

@@ -43,7 +43,7 @@ Public Class GGSD360Tests
         Assert.Equal("Jane Doe", Perso.PersoClient)
 
         Dim Cancel As GRequest = Coder.Request("C1", "Type=2", "PaperSource=3")
-        Driver.Cancel(Cancel)
+        Assert.Equal(ERequestStatus.krUnsealedKeycard, Driver.Cancel(Cancel))
         Assert.Equal(ERequestStatus.krUnsealedKeycard, Cancel.Status)
         Assert.True(CType(Driver, IPrinterReadPermission).ReadPermission(Read))
         Assert.Equal("", Read.PermissionsRawData)
