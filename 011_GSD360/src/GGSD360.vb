@@ -141,7 +141,7 @@ Public Class GGSD360
 
         Dim bResult As Boolean
         Select Case Request.PaperSource
-            Case 0, 4, 9, 10,
+            Case 0, 2, 4, 9, 10,
              11, 20, 21, 22, 23
                 bResult = ACCancelKeycard(GGlobal._bll, Request, Request.PaperSource = EPaperSource.krPaperSourceUp)
 

@@ -75,6 +75,9 @@ Public Class GGSD360Tests
         Dim Ejected As Integer = File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length
         Assert.True(CType(Driver, IPrinterReadPermission).EjectCard(Coder.Request("E3", "PaperSource=9")))
         Assert.Equal(Ejected + 1, File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length)
+        ' A keycard cancelled from the back is cleared and given back
+        Assert.Equal(ERequestStatus.krSuccess, Driver.Cancel(Coder.Request("C2", "Type=2", "PaperSource=2")))
+        Assert.Equal(Ejected + 2, File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length)
     End Sub
 
     <Fact>
