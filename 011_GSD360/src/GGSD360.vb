@@ -265,6 +265,7 @@ LFin:
         End With
 
         GGlobal._bll.Disconnect()
+        Return True
     End Function
 #End Region
 #Region "Edit"

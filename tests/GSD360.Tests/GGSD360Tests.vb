@@ -140,7 +140,7 @@ Public Class GGSD360Tests
                                    CType(Dialog.Controls.Find("cmdOK", True)(0), Windows.Forms.Button).PerformClick()
                                End Sub
         Click.Start()
-        Driver.ConfigureAndTest()
+        Assert.True(Driver.ConfigureAndTest())
         Dim Ini As String = File.ReadAllText(Path.Combine(Coder.Root, "Local", "LocalIni", "2425", "GSD360.ini"))
         Assert.Contains("RecycleBack=True", Ini)
         Assert.Contains("DeleteExpiredLevels=False", Ini)
