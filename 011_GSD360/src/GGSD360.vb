@@ -332,6 +332,7 @@ LFin:
         If Not GetStatusInternal(Request) Then
             Request.LogMessage = "GSD360.Edit (1) : " & Request.NumberOfPrinted & "/" & Request.Quantity & " (" & Request.Status & " - " & Request.StatusText & ")"
             Request.UpdateInProcess()
+            GGlobal._bll.Disconnect()
             Return Request.Status
         End If
         Request.Status = ERequestStatus.krPlainPaper

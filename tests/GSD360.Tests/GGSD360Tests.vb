@@ -21,6 +21,8 @@ Public Class GGSD360Tests
         Assert.Equal(ERequestStatus.krSuccess, Driver.GetStatus())
         File.WriteAllText(Path.Combine(Coder.Output, "COVER"), "")
         Assert.Equal(ERequestStatus.CoverOpen, Driver.GetStatus())
+        ' An edit stopped by the open cover lets go of the link, so a coder gone since is seen off-line
+        Assert.Equal(ERequestStatus.CoverOpen, Driver.Edit(Coder.Request("E5", "PaperSource=9"), ""))
         File.Delete(Path.Combine(Coder.Output, "COVER"))
         Environment.SetEnvironmentVariable("COM1", Coder.Port & ".none")
         Assert.Equal(ERequestStatus.krPrinterNotOnLine, Driver.GetStatus())
