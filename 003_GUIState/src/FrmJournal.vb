@@ -245,6 +245,10 @@ Friend Class FrmJournal
             ' Every CashDeskModelCode returned must be listed under one of the ListeN keys, and
             ' its group number selects the accumulator slot. Several sale points in the same group
             ' add into the same slot.
+            If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                Exit Sub
+            End If
             GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
             GDPosition = CShort(GDGroup.Value)
             GroupTypeArray(GDPosition) = GroupTypeArray(GDPosition) + rs.rdoColumns("Montant").Value
@@ -323,6 +327,10 @@ Friend Class FrmJournal
 
             End If
 
+            If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                Exit Sub
+            End If
             GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
             GDPosition = CShort(GDGroup.Value)
             GroupTypeArray(GDPosition) = GroupTypeArray(GDPosition) + rs.rdoColumns("Montant").Value
@@ -370,6 +378,10 @@ Friend Class FrmJournal
 
         Do While Not rs.EOF
 
+            If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                Exit Sub
+            End If
             GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
             GDPosition = CShort(GDGroup.Value)
 
@@ -430,8 +442,8 @@ Friend Class FrmJournal
             Do While Not rs.EOF
 
                 GDGroup = Nothing
-                ' Only this loop checks for a sale point missing from the config. It exits with
-                ' rows already in JournalTmp and without showing any report.
+                ' Like every loop here, this one stops on a sale point missing from the config. It
+                ' exits with rows already in JournalTmp and without showing any report.
                 If (CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))) Then
                     GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
                 Else
@@ -520,6 +532,10 @@ Friend Class FrmJournal
 
             Do While Not rs.EOF
                 GDGroup = Nothing
+                If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                    MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                    Exit Sub
+                End If
                 GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
                 GDPosition = CShort(GDGroup.Value)
 
@@ -570,6 +586,10 @@ Friend Class FrmJournal
 
             Do While Not rs.EOF
 
+                If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                    MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                    Exit Sub
+                End If
                 GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
                 GDPosition = CShort(GDGroup.Value)
                 GroupTypeTotalArray(GDPosition) = GroupTypeTotalArray(GDPosition) - rs.rdoColumns("Montant").Value
@@ -650,6 +670,10 @@ Friend Class FrmJournal
 
             Do While Not rs.EOF
                 GDGroup = Nothing
+                If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                    MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                    Exit Sub
+                End If
                 GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
                 GDPosition = CShort(GDGroup.Value)
                 GroupTypeArray(GDPosition) = GroupTypeArray(GDPosition) + rs.rdoColumns("Montant").Value
@@ -697,6 +721,10 @@ Friend Class FrmJournal
 
             Do While Not rs.EOF
                 GDGroup = Nothing
+                If Not CollectionGroupPOS.ExistItem(Trim(rs.rdoColumns("CashDeskModelCode").Value)) Then
+                    MsgBox("Point de vente : " & Trim(rs.rdoColumns("CashDeskModelCode").Value) & " non présent dans la config")
+                    Exit Sub
+                End If
                 GDGroup = CollectionGroupPOS.FindItem(Trim(rs.rdoColumns("CashDeskModelCode").Value))
                 GDPosition = CShort(GDGroup.Value)
                 ' Unlike ASCRE, divers credit subtracts no payments. It is the full sales amount
