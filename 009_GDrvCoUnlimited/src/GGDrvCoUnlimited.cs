@@ -1876,7 +1876,7 @@ namespace GDrvCoUnlimited
             {
                 Version fw = this.co460.Bll4Device.BootloaderVersionInfo.FwVersion;
                 this.AddFirmwareUpdate(
-                    firmwareUpdates, updateDirectory, string.Format("{0:00}.{1:00}.{2:00}", fw.Major, fw.Minor+9, fw.Build), FirmwareType.RfidBoot);
+                    firmwareUpdates, updateDirectory, string.Format("{0:00}.{1:00}.{2:00}", fw.Major, fw.Minor, fw.Build), FirmwareType.RfidBoot);
             }
             
             // check application

@@ -192,13 +192,13 @@ namespace GDrvCoUnlimited.Tests
 				Directory.CreateDirectory(folder);
 				foreach (string f in Directory.GetFiles(folder))
 					File.Delete(f);
-				foreach (string name in new[] { "CU030100.hex", "CU030300.hex", "CE010400_24Mhz.bin", "CE010500_24Mhz.bin", "XX030300.hex" })
+				foreach (string name in new[] { "CU030100.hex", "CU030300.hex", "CE010400_24Mhz.bin", "CE010500_24Mhz.bin", "CB010700_24Mhz.bin", "XX030300.hex" })
 					File.WriteAllBytes(Path.Combine(folder, name), new byte[9000]);
 				GPrinterDriver driver = LoadDriver(coder.Param);
 				IFirmwareUpdatable firmware = (IFirmwareUpdatable)driver;
 				GFirmwareUpdate[] updates = firmware.QueryFirmwareUpdates();
-				Assert.Equal(new[] { "CU030300.hex", "CE010500_24Mhz.bin" }, updates.Select(u => Path.GetFileName(u.Filename)));
-				Assert.Equal(new[] { "Co460 Firmware", "RF805 Firmware" }, updates.Select(u => u.Name));
+				Assert.Equal(new[] { "CU030300.hex", "CB010700_24Mhz.bin", "CE010500_24Mhz.bin" }, updates.Select(u => Path.GetFileName(u.Filename)));
+				Assert.Equal(new[] { "Co460 Firmware", "RF805 Boot", "RF805 Firmware" }, updates.Select(u => u.Name));
 				foreach (GFirmwareUpdate update in updates)
 				{
 					Assert.True(firmware.ApplyFirmwareUpdate(update));
