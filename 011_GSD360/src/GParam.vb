@@ -100,13 +100,15 @@ Friend Class GParam
     End Sub
 
     ''' <summary>
-    ''' Several sources share one flag: LC1, LC4 and LC7 use Stack1, and LC2 and LC6 use Stack2.
+    ''' Several sources share one flag, the one of their first tray: LC1, LC4, LC5 and LC7 use
+    ''' Stack1, and LC2 and LC6 use Stack2.
     ''' Any source not listed never recycles.
     ''' </summary>
     Public Function IsAutoRecycle(ByVal paperSource As EPaperSource) As Boolean
         Select Case paperSource
             Case EPaperSource.ePaperSourceLC1, _
                 EPaperSource.ePaperSourceLC4, _
+                EPaperSource.ePaperSourceLC5, _
                 EPaperSource.ePaperSourceLC7
                 Return RecycleStack1
             Case EPaperSource.ePaperSourceBW

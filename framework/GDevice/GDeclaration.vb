@@ -77,6 +77,7 @@ Public Module GDeclaration
         ePaperSourceLC2 = 10
         ePaperSourceLC3 = 11
         ePaperSourceLC4 = 20
+        ePaperSourceLC5 = 21
         ePaperSourceLC6 = 22
         ePaperSourceLC7 = 23
         SourceMDP1 = 12
