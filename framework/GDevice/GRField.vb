@@ -31,7 +31,7 @@ Public Class GRField
         Return New GBasicCS.PrintTextParam With {.FontHeight = YDim, .FontWidth = XDim, .Rotation = WritingDirection}
     End Function
 
-    Public Function Copy() As GRField
+    Friend Function Copy() As GRField
         Return DirectCast(MemberwiseClone(), GRField)
     End Function
 

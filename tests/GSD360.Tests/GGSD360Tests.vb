@@ -74,12 +74,13 @@ Public Class GGSD360Tests
         Dim Log As String = Path.Combine(Coder.Output, "CO370.log")
         Assert.Contains("ejected card " & Edit.SerialNumber.Value, File.ReadAllText(Log))
         ' PreInsert fed the next card of the tray: EjectCard takes it out
-        Dim Ejected As Integer = File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length
+        Dim EjectedCards As Func(Of Integer) = Function() File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length
+        Dim Ejected As Integer = EjectedCards()
         Assert.True(CType(Driver, IPrinterReadPermission).EjectCard(Coder.Request("E3", "PaperSource=9")))
-        Assert.Equal(Ejected + 1, File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length)
+        Assert.Equal(Ejected + 1, EjectedCards())
         ' A keycard cancelled from the back is cleared and given back
         Assert.Equal(ERequestStatus.krSuccess, Driver.Cancel(Coder.Request("C2", "Type=2", "PaperSource=2")))
-        Assert.Equal(Ejected + 2, File.ReadAllText(Log).Split(New String() {"ejected card"}, StringSplitOptions.None).Length)
+        Assert.Equal(Ejected + 2, EjectedCards())
     End Sub
 
     <Fact>
